@@ -1,0 +1,123 @@
+Imports System.Windows
+Imports System.Windows.Controls
+Imports System.Windows.Navigation
+Imports Microsoft.Phone.Controls
+Imports Microsoft.Phone.UserData
+
+Partial Public Class Settings
+    Inherits PhoneApplicationPage
+
+    Protected Overrides Sub OnNavigatedTo(ByVal e As System.Windows.Navigation.NavigationEventArgs)
+        MyBase.OnNavigatedTo(e)
+
+        MainPage.BackFromSettings = True
+
+        remove_marketplace(Nothing, Nothing)
+
+        ' A set word is added with the currently selected colour before the list is rebuilt, so it
+        ' shows up immediately.
+        If CurrentWord IsNot Nothing Then
+            MainPage.WortListe.Add(New ColorItem With {.Text = CurrentWord, .Color = MainPage.SelectedColor})
+        End If
+
+        ' The list is cleared and rebuilt from WortListe each time, so it shows the current words
+        ' only once.
+        TaskList().Items.Clear()
+        For Each wort As ColorItem In MainPage.WortListe
+            Dim myListBoxItem As New ListBoxItem()
+            Dim text As New TextBlock()
+            text.Text = wort.Text
+            text.FontSize = CType(System.Windows.Application.Current.Resources("PhoneFontSizeNormal"), Double)
+
+            text.Foreground = wort.Color
+            myListBoxItem.Content = text
+            TaskList().Items.Add(myListBoxItem)
+        Next
+
+
+        GetColorPreview().Fill = MainPage.colorWeekStandard
+        ColorRectangle().Fill = MainPage.colorWeekFullday
+        AccentRectangle().Fill = MainPage.colorWeekFortsetzung
+        MarkerRectangle().Fill = MainPage.TileColor
+        ReminderToggle().IsChecked = MainPage.AccountsFarbe
+
+
+        ' Values outside 0 to 6 leave every start view button unchecked.
+        Select Case MainPage.StartWithWeekView
+
+            Case 0
+                WeeklyRadio().IsChecked = True
+            Case 1
+                GetStartWeekRadio().IsChecked = True
+            Case 2
+                GetStartMonthRadio().IsChecked = True
+            Case 3
+                GetStartWeekGraphRadio().IsChecked = True
+            Case 4
+                GetStartDayGraphRadio().IsChecked = True
+            Case 5
+                DailyRadio().IsChecked = True
+            Case 6
+                GetStartThisWeekRadio().IsChecked = True
+        End Select
+
+        MainPage.MainpageLoaded = True
+
+        ' Stored values below 2, including an unset 0, become 5, and that value is also written
+        ' back to MainPage.
+        If MainPage.DisplayDaysPerWeek < 2 Then MainPage.DisplayDaysPerWeek = 5
+        GetDisplayDaysPerWeekBox().Text = MainPage.DisplayDaysPerWeek.ToString
+        GetStartDisplayTextBox().Text = MainPage.DisplayStart.ToString
+        GetEndDisplayTextBox().Text = MainPage.DisplayEnde.ToString
+
+
+        GetAppFrameFillToggle().IsChecked = MainPage.AppRahmenFill
+        GetNormalTileToggle().IsChecked = MainPage.ShowNormaltile
+        GetAllDayTileToggle().IsChecked = MainPage.ShowAlldaytile
+        GetMonthTileToggle().IsChecked = MainPage.ShowMonthtile
+        GetWeekTileToggle().IsChecked = MainPage.ShowWeektile
+
+        generate_AccountRct()
+
+        Dim i = 0
+
+        ' The page runs this on every navigation to it, so the switches are cleared first to avoid
+        ' duplicates.
+        GetDisplayPanel().Children.Clear()
+        For Each acc In (New Appointments()).Accounts
+
+            i += 1
+            Dim Toggle As New ToggleSwitch
+            Toggle.Header = acc.Name.ToString
+            ' Account switches are numbered from 1, so Kalender is read 1-based and its slots
+            ' follow the order Accounts returns. The number is stored in Toggle.Name so the click
+            ' handler can find the matching slot.
+            If MainPage.Kalender(i) = True Then
+                Toggle.IsChecked = True
+            Else
+                Toggle.IsChecked = False
+            End If
+            Toggle.Name = i.ToString
+            AddHandler Toggle.Click, AddressOf toggle_Button_Click
+            GetDisplayPanel().Children.Add(Toggle)
+        Next
+
+        StartDateBox().Text = MainPage.NumZeilenPortraitMonatNormal.ToString
+        WochenzeilenPortraitMonatHoch().Text = MainPage.NumZeilenPortraitMonatHoch.ToString
+
+        AmountBox().Text = MainPage.NumSpaltenPortraitMonatNormal.ToString
+        NoteBox().Text = MainPage.NumSpaltenPortraitMonatHoch.ToString
+
+        TagBox().Text = MainPage.NumZeilenLandscapeMonatNormal.ToString
+        LocationBox().Text = MainPage.NumZeilenLandscapeMonatHoch.ToString
+
+        LinkBox().Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString
+        SearchBox().Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString
+
+        GetMonthFontSizeBox().Text = MainPage.Monthfontsize.ToString
+        GetDayFontSizeBox().Text = MainPage.Dayfontsize.ToString
+
+
+    End Sub
+
+End Class

@@ -1,0 +1,324 @@
+Imports System.Globalization
+Imports System.Windows
+Imports System.Windows.Controls
+Imports System.Windows.Shapes
+Imports Microsoft.Phone.Controls
+Imports Microsoft.Phone.Shell
+
+Partial Public Class Settings
+    Inherits PhoneApplicationPage
+
+    Friend WithEvents ColorConverter As ColorToBrushConverter
+    Friend WithEvents LayoutGrid As Grid
+    Friend WithEvents ColumnsPanel As StackPanel
+    Friend WithEvents HeaderText As TextBlock
+    Friend WithEvents SettingsPivot As Pivot
+    Friend WithEvents GeneralPivotItem As PivotItem
+    Friend WithEvents RowsPanel As StackPanel
+    Friend WithEvents ColumnsGrid As Grid
+    Friend WithEvents FirstColumn As ColumnDefinition
+    Friend WithEvents SecondColumn As ColumnDefinition
+    Friend WithEvents ColumnsLabel As TextBlock
+    Friend WithEvents ColumnsInput As TextBox
+    Friend WithEvents ColumnsInfoText As TextBlock
+    Friend WithEvents HorizonBackBox As TextBox
+    Friend WithEvents HorizonInfoText As TextBlock
+    Friend WithEvents DisplayPanel As StackPanel
+    Friend WithEvents ColorsPivotItem As PivotItem
+    Friend WithEvents ColorsGrid As Grid
+    Friend WithEvents ColorsColumn As ColumnDefinition
+    Friend WithEvents ColorsLabel As TextBlock
+    Friend WithEvents BackPanel As StackPanel
+    Friend WithEvents WeekStandardColorPanel As StackPanel
+    Friend WithEvents ColorPreview As Rectangle
+
+#Region "Kalender"
+    Private Sub ValidateMonthColumnsNormal(sender As Object, e As System.Windows.RoutedEventArgs)
+
+        If (isInteger(AmountBox.Text, NumberStyles.Integer)) Then
+            MainPage.NumSpaltenPortraitMonatNormal = Integer.Parse(AmountBox.Text)
+            If (MainPage.NumSpaltenPortraitMonatNormal < 2) Then
+                MainPage.NumSpaltenPortraitMonatNormal = 2
+                AmountBox.Text = MainPage.NumSpaltenPortraitMonatNormal.ToString
+            End If
+            If (MainPage.NumSpaltenPortraitMonatNormal > 7) Then
+                MainPage.NumSpaltenPortraitMonatNormal = 7
+                AmountBox.Text = MainPage.NumSpaltenPortraitMonatNormal.ToString
+            End If
+        Else
+            AmountBox.Text = MainPage.NumSpaltenPortraitMonatNormal.ToString
+        End If
+        ' The first application bar button is turned back on after every check, and
+        ' DisableSaveButton turns it off, so that button has to stay at index 0.
+        Dim but = ApplicationBar.Buttons(0)
+        Dim CurbuttonMonat As ApplicationBarIconButton = CType(but, ApplicationBarIconButton)
+        CurbuttonMonat.IsEnabled = True
+
+    End Sub
+    Private Sub ValidateMonthColumnsTall(sender As Object, e As System.Windows.RoutedEventArgs)
+
+        If (isInteger(NoteBox.Text, NumberStyles.Integer)) Then
+            MainPage.NumSpaltenPortraitMonatHoch = Integer.Parse(NoteBox.Text)
+            ' The tall layout allows a single column, while the normal layout needs at least two.
+            If (MainPage.NumSpaltenPortraitMonatHoch < 1) Then
+                MainPage.NumSpaltenPortraitMonatHoch = 1
+                NoteBox.Text = MainPage.NumSpaltenPortraitMonatHoch.ToString
+            End If
+            If (MainPage.NumSpaltenPortraitMonatHoch > 7) Then
+                MainPage.NumSpaltenPortraitMonatHoch = 7
+                NoteBox.Text = MainPage.NumSpaltenPortraitMonatHoch.ToString
+            End If
+        Else
+            NoteBox.Text = MainPage.NumSpaltenPortraitMonatHoch.ToString
+        End If
+        Dim but = ApplicationBar.Buttons(0)
+        Dim CurbuttonMonat As ApplicationBarIconButton = CType(but, ApplicationBarIconButton)
+        CurbuttonMonat.IsEnabled = True
+
+    End Sub
+    Private Sub ValidateMonthRowsNormal(sender As Object, e As System.Windows.RoutedEventArgs)
+
+        If (isInteger(StartDateBox.Text, NumberStyles.Integer)) Then
+            MainPage.NumZeilenPortraitMonatNormal = Integer.Parse(StartDateBox.Text)
+            If (MainPage.NumZeilenPortraitMonatNormal < 2) Then
+                MainPage.NumZeilenPortraitMonatNormal = 2
+                StartDateBox.Text = MainPage.NumZeilenPortraitMonatNormal.ToString
+            End If
+            ' The upper limit is MainPage.CurZeilenMonat instead of a fixed number. The minimum of
+            ' 2 is applied first, so if CurZeilenMonat is below 2, this cap decides the result.
+            If (MainPage.NumZeilenPortraitMonatNormal > MainPage.CurZeilenMonat) Then
+                MainPage.NumZeilenPortraitMonatNormal = MainPage.CurZeilenMonat
+                StartDateBox.Text = MainPage.NumZeilenPortraitMonatNormal.ToString
+            End If
+        Else
+            StartDateBox.Text = MainPage.NumZeilenPortraitMonatNormal.ToString
+        End If
+        Dim but = ApplicationBar.Buttons(0)
+        Dim CurbuttonMonat As ApplicationBarIconButton = CType(but, ApplicationBarIconButton)
+        CurbuttonMonat.IsEnabled = True
+
+    End Sub
+    Private Sub ValidateMonthRowsTall(sender As Object, e As System.Windows.RoutedEventArgs)
+
+        If (isInteger(MonthRowsTallBox.Text, NumberStyles.Integer)) Then
+            MainPage.NumZeilenPortraitMonatHoch = Integer.Parse(MonthRowsTallBox.Text)
+            If (MainPage.NumZeilenPortraitMonatHoch < 2) Then
+                MainPage.NumZeilenPortraitMonatHoch = 2
+                MonthRowsTallBox.Text = MainPage.NumZeilenPortraitMonatHoch.ToString
+            End If
+            ' Same order as the normal rows: the floor of 2 first, then the cap at
+            ' MainPage.CurZeilenMonat, which wins if the two conflict.
+            If (MainPage.NumZeilenPortraitMonatHoch > MainPage.CurZeilenMonat) Then
+                MainPage.NumZeilenPortraitMonatHoch = MainPage.CurZeilenMonat
+                MonthRowsTallBox.Text = MainPage.NumZeilenPortraitMonatHoch.ToString
+            End If
+        Else
+            MonthRowsTallBox.Text = MainPage.NumZeilenPortraitMonatHoch.ToString
+        End If
+        Dim but = ApplicationBar.Buttons(0)
+        Dim CurbuttonMonat As ApplicationBarIconButton = CType(but, ApplicationBarIconButton)
+        CurbuttonMonat.IsEnabled = True
+
+    End Sub
+
+    ''' <summary>
+    ''' Tapping turns the first application bar button off. It stays off until one of the month
+    ''' validators above runs again.
+    ''' </summary>
+    Private Sub DisableSaveButton(sender As Object, e As System.Windows.Input.GestureEventArgs)
+        Dim but = ApplicationBar.Buttons(0)
+        Dim CurbuttonWoche As ApplicationBarIconButton = CType(but, ApplicationBarIconButton)
+        CurbuttonWoche.IsEnabled = False
+
+    End Sub
+
+
+    Private Sub SelectStartView0(sender As Object, e As System.Windows.RoutedEventArgs)
+        ' The IsChecked guard means each handler stores only its own view number, 0 through 4.
+        ' DataChanged is set even when the radio is not checked.
+        If (WeeklyRadio.IsChecked = True) Then : MainPage.StartWithWeekView = 0 : End If
+        DataChanged = True
+
+    End Sub
+
+    Private Sub SelectStartView1(sender As Object, e As System.Windows.RoutedEventArgs)
+        If (StartWeekRadio.IsChecked = True) Then : MainPage.StartWithWeekView = 1 : End If
+        DataChanged = True
+
+    End Sub
+
+    Private Sub SelectStartView2(sender As Object, e As System.Windows.RoutedEventArgs)
+        If (StartMonthRadio.IsChecked = True) Then : MainPage.StartWithWeekView = 2 : End If
+        DataChanged = True
+
+    End Sub
+
+    Private Sub SelectStartView3(sender As Object, e As System.Windows.RoutedEventArgs)
+        If (StartWeekGraphRadio.IsChecked = True) Then : MainPage.StartWithWeekView = 3 : End If
+        DataChanged = True
+
+    End Sub
+
+    Private Sub SelectStartView4(sender As Object, e As System.Windows.RoutedEventArgs)
+        If (StartDayGraphRadio.IsChecked = True) Then : MainPage.StartWithWeekView = 4 : End If
+        DataChanged = True
+
+    End Sub
+
+    ''' <summary>
+    ''' CInt rounds a decimal entry instead of rejecting it. For example, "3.5" becomes 4 when the
+    ''' current culture uses a point as the decimal separator. The box is then rewritten with the
+    ''' rounded number. Negative numbers are accepted.
+    ''' </summary>
+    Private Sub ValidateHorizonBack(sender As Object, e As System.Windows.RoutedEventArgs) Handles HorizonBackBox.LostFocus
+        Try
+            Dim dummy As Integer
+            dummy = CInt(HorizonBackBox.Text)
+            HorizonBackBox.Text = dummy.ToString
+            MainPage.HorizonBack = dummy
+        Catch
+            ' Text that cannot be converted, or that overflows, resets only the box to "1".
+            ' MainPage.HorizonBack keeps its previous value.
+            HorizonBackBox.Text = "1"
+        End Try
+    End Sub
+
+#End Region
+
+#Region "Timeslot"
+
+    Private Sub OpenWeekStandardColor(sender As Object, e As System.Windows.Input.GestureEventArgs) Handles WeekStandardColorPanel.Tap
+        Navigation = "settings"
+        ' The colour to edit goes through the shared MainPage.SelectedColor, not the URI, so it is
+        ' assigned before Navigate.
+        MainPage.SelectedColor = MainPage.colorWeekStandard
+        Me.NavigationService.Navigate(New Uri("/ColorsChooserPage.xaml", UriKind.Relative))
+    End Sub
+
+    Private Sub OpenWeekFullDayColor(sender As Object, e As System.Windows.Input.GestureEventArgs)
+        Navigation = "settings"
+        MainPage.SelectedColor = MainPage.colorWeekFullday
+        Me.NavigationService.Navigate(New Uri("/ColorsChooserPage.xaml", UriKind.Relative))
+    End Sub
+
+    Private Sub OpenWeekContinuationColor(sender As Object, e As System.Windows.Input.GestureEventArgs)
+        Navigation = "settings"
+        MainPage.SelectedColor = MainPage.colorWeekFortsetzung
+        Me.NavigationService.Navigate(New Uri("/ColorsChooserPage.xaml", UriKind.Relative))
+    End Sub
+
+    Private Sub OpenTileColor(sender As Object, e As System.Windows.Input.GestureEventArgs)
+        Navigation = "settings"
+        MainPage.SelectedColor = MainPage.TileColor
+        Me.NavigationService.Navigate(New Uri("/ColorsChooserPage.xaml", UriKind.Relative))
+    End Sub
+
+    Private Sub ValidateDisplayStart(sender As Object, e As System.Windows.RoutedEventArgs)
+
+        Dim dummy As Double
+        ' Unlike the month validators, non-integer input here leaves both the box text and
+        ' MainPage.DisplayStart unchanged.
+        If (isNumeric(StartDisplayTextBox.Text, NumberStyles.Integer)) Then
+            dummy = Integer.Parse(StartDisplayTextBox.Text)
+            If (dummy < 0) Then : dummy = 0 : StartDisplayTextBox.Text = "0" : End If
+            ' If the start is not before the end, it is pulled back to four hours before the end.
+            ' For example, with an end of 20, typing 22 gives 16.
+            If (dummy >= MainPage.DisplayEnde) Then : dummy = MainPage.DisplayEnde - 4 : StartDisplayTextBox.Text = dummy.ToString : End If
+            MainPage.DisplayStart = dummy
+        End If
+    End Sub
+    Private Sub ValidateDisplayEnd(sender As Object, e As System.Windows.RoutedEventArgs)
+
+        Dim dummy As Double
+        If (isNumeric(EndDisplayTextBox.Text, NumberStyles.Integer)) Then
+            dummy = Integer.Parse(EndDisplayTextBox.Text)
+            If (dummy > 24) Then : dummy = 24 : EndDisplayTextBox.Text = dummy.ToString : End If
+            ' This minimum check runs after the cap at 24, so the four-hour span from DisplayStart
+            ' takes precedence. For example, with a start of 8, typing 10 gives 12.
+            If (dummy <= MainPage.DisplayStart + 4) Then : dummy = MainPage.DisplayStart + 4 : EndDisplayTextBox.Text = dummy.ToString : End If
+            MainPage.DisplayEnde = dummy
+        End If
+    End Sub
+
+    Private Sub ValidateDaysPerWeek(sender As Object, e As System.Windows.RoutedEventArgs)
+
+        Dim dummy As Integer
+        ' The value is held to 5 through 7 days. Non-integer input falls back to 7 instead of
+        ' keeping the previous value.
+        If (isNumeric(DisplayDaysPerWeekBox.Text, NumberStyles.Integer)) Then
+            dummy = Integer.Parse(DisplayDaysPerWeekBox.Text)
+            If (dummy > 7) Then : dummy = 7 : DisplayDaysPerWeekBox.Text = dummy.ToString : End If
+            If (dummy < 5) Then : dummy = 5 : DisplayDaysPerWeekBox.Text = dummy.ToString : End If
+            MainPage.DisplayDaysPerWeek = dummy
+        Else
+            MainPage.DisplayDaysPerWeek = 7
+            DisplayDaysPerWeekBox.Text = MainPage.DisplayDaysPerWeek.ToString
+        End If
+
+    End Sub
+#End Region
+
+#Region "Fontsize"
+    Private Sub ValidateMonthFontSize(sender As Object, e As System.Windows.RoutedEventArgs)
+        If isNumeric(MonthFontSizeBox.Text, NumberStyles.Integer) Then
+            MainPage.Monthfontsize = Integer.Parse(MonthFontSizeBox.Text)
+            ' In a single-line If, every statement after Then belongs to the condition, so the box
+            ' text is rewritten only when the value is clamped. Font sizes stay within 6 through
+            ' 36.
+            If (MainPage.Monthfontsize > 36) Then MainPage.Monthfontsize = 36 : MonthFontSizeBox.Text = MainPage.Monthfontsize.ToString()
+            If (MainPage.Monthfontsize < 6) Then MainPage.Monthfontsize = 6 : MonthFontSizeBox.Text = MainPage.Monthfontsize.ToString()
+            'als Konsequenz ebenfalls die Größe für die Week einsetzen
+            MainPage.Weekfontsize = MainPage.Monthfontsize
+        End If
+    End Sub
+    Private Sub ValidateDayFontSize(sender As Object, e As System.Windows.RoutedEventArgs)
+        If isNumeric(DayFontSizeBox.Text, NumberStyles.Integer) Then
+            MainPage.Dayfontsize = Integer.Parse(DayFontSizeBox.Text)
+            If (MainPage.Dayfontsize > 36) Then MainPage.Dayfontsize = 36 : DayFontSizeBox.Text = MainPage.Dayfontsize.ToString()
+            If (MainPage.Dayfontsize < 6) Then MainPage.Dayfontsize = 6 : DayFontSizeBox.Text = MainPage.Dayfontsize.ToString()
+        End If
+    End Sub
+#End Region
+
+#Region "Tiles"
+
+    Private Sub OpenNormalBackSettings(sender As Object, e As System.Windows.Input.GestureEventArgs)
+        ' Only turning the toggle off is stored here, as 0. Turning it on opens the back-settings
+        ' page instead of changing the stored value.
+        If (NormalTileToggle.IsChecked = True) Then
+            Navigation = Localization.ResourceVault.ReadEmbeddedString(46706)
+            Me.NavigationService.Navigate(New Uri(Localization.ResourceVault.ReadEmbeddedString(46734), UriKind.Relative))
+        Else
+            MainPage.ShowBackNormal = 0
+        End If
+    End Sub
+
+    Private Sub OpenAllDayBackSettings(sender As Object, e As System.Windows.Input.GestureEventArgs)
+        If (AllDayTileToggle.IsChecked = True) Then
+            Navigation = Localization.ResourceVault.ReadEmbeddedString(46792)
+            Me.NavigationService.Navigate(New Uri(Localization.ResourceVault.ReadEmbeddedString(46820), UriKind.Relative))
+        Else
+            MainPage.ShowBackAllday = 0
+        End If
+    End Sub
+
+    Private Sub OpenMonthBackSettings(sender As Object, e As System.Windows.Input.GestureEventArgs)
+        If (MonthTileToggle.IsChecked = True) Then
+            Navigation = Localization.ResourceVault.ReadEmbeddedString(46878)
+            Me.NavigationService.Navigate(New Uri(Localization.ResourceVault.ReadEmbeddedString(46906), UriKind.Relative))
+        Else
+            MainPage.ShowBackMonat = 0
+        End If
+    End Sub
+
+    Private Sub OpenWeekBackSettings(sender As Object, e As System.Windows.Input.GestureEventArgs)
+        If (WeekTileToggle.IsChecked = True) Then
+            Navigation = Localization.ResourceVault.ReadEmbeddedString(46964)
+            Me.NavigationService.Navigate(New Uri(Localization.ResourceVault.ReadEmbeddedString(46992), UriKind.Relative))
+        Else
+            MainPage.ShowBackWochen = 0
+        End If
+    End Sub
+#End Region
+
+End Class

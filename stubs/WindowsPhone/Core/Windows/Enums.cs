@@ -1,0 +1,14 @@
+// Stand-in for part of the Windows Phone 7.1 Silverlight runtime: enums of System.Windows.
+namespace System.Windows
+{
+    public enum Visibility { Visible, Collapsed }
+    public enum HorizontalAlignment { Left, Center, Right, Stretch }
+    public enum VerticalAlignment { Top, Center, Bottom, Stretch }
+    public enum TextAlignment { Center, Left, Right, Justify }
+    public enum TextTrimming { None, WordEllipsis }
+    public enum TextWrapping { NoWrap, Wrap }
+    public enum FlowDirection { LeftToRight, RightToLeft }
+    public enum LineStackingStrategy { MaxHeight, BlockLineHeight }
+    public enum MessageBoxButton { OK, OKCancel }
+    public enum MessageBoxResult { None, OK, Cancel, Yes, No }
+}

@@ -102,4 +102,19 @@ Partial Public Class Colors
     '''Um Änderungen vorzunehmen, verschieben Sie die Felddeklaration aus der Designerdatei in eine Code-Behind-Datei.
     '''</remarks>
     Friend WithEvents picker As Global.Coding4Fun.Phone.Controls.ColorPicker
+
+    Private _contentLoaded As Boolean
+
+    <Global.System.Diagnostics.DebuggerNonUserCodeAttribute()> _
+    Public Sub InitializeComponent()
+        If _contentLoaded Then
+            Return
+        End If
+        _contentLoaded = True
+        Global.System.Windows.Application.LoadComponent(Me, New Global.System.Uri("/MyNextDays;component/Colors.xaml", Global.System.UriKind.Relative))
+        Me.txtLabel = CType(Me.FindName("txtLabel"), Global.System.Windows.Controls.TextBlock)
+        Me.rctCurColor = CType(Me.FindName("rctCurColor"), Global.System.Windows.Shapes.Rectangle)
+        Me.radThemecolor = CType(Me.FindName("radThemecolor"), Global.System.Windows.Controls.RadioButton)
+        Me.picker = CType(Me.FindName("picker"), Global.Coding4Fun.Phone.Controls.ColorPicker)
+    End Sub
 End Class

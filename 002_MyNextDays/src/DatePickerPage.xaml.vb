@@ -14,7 +14,7 @@ Partial Public Class DatePickerPage
         InitializeComponent()
         AddHandler Me.mydatePicker.ValueChanged, AddressOf Me.mydatePicker_ValueChanged
 
-        Dim local_manager = New Resources.ResourceManager("MyNextDays.My.Resources.AppResources", Reflection.Assembly.GetExecutingAssembly())
+        Dim local_manager = New System.Resources.ResourceManager("MyNextDays.My.Resources.AppResources", Reflection.Assembly.GetExecutingAssembly())
         ' This overrides the default text set on the field.
         appReviewReminder = local_manager.GetString("appReviewReminder")
 
@@ -45,7 +45,7 @@ Partial Public Class DatePickerPage
 
     Private Sub AppBarSchedulesClick_Click(e As Object, o As EventArgs)
         If App.IsTrial Then
-            NavigationService.Navigate(New Uri("/UpgradePage.xaml", UriKind.Relative))
+            NavigationService.Navigate(New Uri("/BuyPage.xaml", UriKind.Relative))
         End If
         If (Me.NavigationService.CanGoBack) Then
             Me.NavigationService.GoBack()

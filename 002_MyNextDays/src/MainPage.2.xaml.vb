@@ -31,7 +31,7 @@ Partial Public Class MainPage
 
         Dim myTile As ShellTile
         ' Finding a pinned tile whose address contains this path sets LiveTileGenerated, which
-        ' decides at the end whether Tile_Click opens the saved start view.
+        ' decides at the end whether ApplyStartView opens the saved start view.
         myTile = ShellTile.ActiveTiles.FirstOrDefault(Function(t) t.NavigationUri.ToString.Contains("Path=/Tile=1"))
 
         If Not (myTile Is Nothing) Then
@@ -477,12 +477,12 @@ Partial Public Class MainPage
 
                 CType(ApplicationBar.Buttons(0), ApplicationBarIconButton).Text = ResourceVault.ReadEmbeddedString(9950)
 
-                StartupMenu.Header = ResourceVault.ReadEmbeddedString(9966)
+                SecondPivotItem.Header = ResourceVault.ReadEmbeddedString(9966)
 
                 ThirdPivotItem.Header = ResourceVault.ReadEmbeddedString(9980)
 
-                GetPrimaryPivotItem().Header = ResourceVault.ReadEmbeddedString(9996)
-                GetSecondaryPivotItem().Header = ResourceVault.ReadEmbeddedString(10022)
+                lblWeek.Header = ResourceVault.ReadEmbeddedString(9996)
+                lblNextWeek.Header = ResourceVault.ReadEmbeddedString(10022)
                 AboutButton.Text = ResourceVault.ReadEmbeddedString(10052)
                 CType(ApplicationBar.MenuItems(1), ApplicationBarMenuItem).Text = ResourceVault.ReadEmbeddedString(10066)
                 CType(ApplicationBar.MenuItems(2), ApplicationBarMenuItem).Text = ResourceVault.ReadEmbeddedString(10096)
@@ -512,10 +512,10 @@ Partial Public Class MainPage
 
                 CType(ApplicationBar.Buttons(0), ApplicationBarIconButton).Text = ResourceVault.ReadEmbeddedString(10380)
 
-                StartupMenu.Header = ResourceVault.ReadEmbeddedString(10396)
+                SecondPivotItem.Header = ResourceVault.ReadEmbeddedString(10396)
                 ThirdPivotItem.Header = ResourceVault.ReadEmbeddedString(10422)
-                GetPrimaryPivotItem().Header = ResourceVault.ReadEmbeddedString(10438)
-                GetSecondaryPivotItem().Header = ResourceVault.ReadEmbeddedString(10468)
+                lblWeek.Header = ResourceVault.ReadEmbeddedString(10438)
+                lblNextWeek.Header = ResourceVault.ReadEmbeddedString(10468)
                 AboutButton.Text = ResourceVault.ReadEmbeddedString(10506)
                 CType(ApplicationBar.MenuItems(1), ApplicationBarMenuItem).Text = ResourceVault.ReadEmbeddedString(10526)
                 CType(ApplicationBar.MenuItems(2), ApplicationBarMenuItem).Text = ResourceVault.ReadEmbeddedString(10546)
@@ -544,10 +544,10 @@ Partial Public Class MainPage
 
                 CType(ApplicationBar.Buttons(0), ApplicationBarIconButton).Text = ResourceVault.ReadEmbeddedString(11014)
 
-                StartupMenu.Header = ResourceVault.ReadEmbeddedString(11038)
+                SecondPivotItem.Header = ResourceVault.ReadEmbeddedString(11038)
                 ThirdPivotItem.Header = ResourceVault.ReadEmbeddedString(11050)
-                GetPrimaryPivotItem().Header = ResourceVault.ReadEmbeddedString(11066)
-                GetSecondaryPivotItem().Header = ResourceVault.ReadEmbeddedString(11102)
+                lblWeek.Header = ResourceVault.ReadEmbeddedString(11066)
+                lblNextWeek.Header = ResourceVault.ReadEmbeddedString(11102)
                 AboutButton.Text = ResourceVault.ReadEmbeddedString(11142)
                 CType(ApplicationBar.MenuItems(1), ApplicationBarMenuItem).Text = ResourceVault.ReadEmbeddedString(11160)
                 CType(ApplicationBar.MenuItems(2), ApplicationBarMenuItem).Text = ResourceVault.ReadEmbeddedString(11182)
@@ -581,10 +581,10 @@ Partial Public Class MainPage
                 CType(ApplicationBar.Buttons(0), ApplicationBarIconButton).Text = ResourceVault.ReadEmbeddedString(11442)
 
                 FirstPivotItem.Header = ResourceVault.ReadEmbeddedString(11450)
-                StartupMenu.Header = ResourceVault.ReadEmbeddedString(11458)
+                SecondPivotItem.Header = ResourceVault.ReadEmbeddedString(11458)
                 ThirdPivotItem.Header = ResourceVault.ReadEmbeddedString(11466)
-                GetPrimaryPivotItem().Header = ResourceVault.ReadEmbeddedString(11474)
-                GetSecondaryPivotItem().Header = ResourceVault.ReadEmbeddedString(11482)
+                lblWeek.Header = ResourceVault.ReadEmbeddedString(11474)
+                lblNextWeek.Header = ResourceVault.ReadEmbeddedString(11482)
                 AboutButton.Text = ResourceVault.ReadEmbeddedString(11490)
                 CType(ApplicationBar.MenuItems(0), ApplicationBarMenuItem).Text = ResourceVault.ReadEmbeddedString(11498)
                 CType(ApplicationBar.MenuItems(1), ApplicationBarMenuItem).Text = ResourceVault.ReadEmbeddedString(11506)
@@ -615,10 +615,10 @@ Partial Public Class MainPage
 
                 CType(ApplicationBar.Buttons(0), ApplicationBarIconButton).Text = ResourceVault.ReadEmbeddedString(11848)
 
-                StartupMenu.Header = ResourceVault.ReadEmbeddedString(11860)
+                SecondPivotItem.Header = ResourceVault.ReadEmbeddedString(11860)
                 ThirdPivotItem.Header = ResourceVault.ReadEmbeddedString(11874)
-                GetPrimaryPivotItem().Header = ResourceVault.ReadEmbeddedString(11894)
-                GetSecondaryPivotItem().Header = ResourceVault.ReadEmbeddedString(11916)
+                lblWeek.Header = ResourceVault.ReadEmbeddedString(11894)
+                lblNextWeek.Header = ResourceVault.ReadEmbeddedString(11916)
                 AboutButton.Text = ResourceVault.ReadEmbeddedString(11938)
                 CType(ApplicationBar.MenuItems(1), ApplicationBarMenuItem).Text = ResourceVault.ReadEmbeddedString(11954)
                 CType(ApplicationBar.MenuItems(2), ApplicationBarMenuItem).Text = ResourceVault.ReadEmbeddedString(11974)
@@ -659,15 +659,15 @@ Partial Public Class MainPage
             ' values show the list normally.
             If StartWithWeekView > 0 And StartWithWeekView < 5 Then
 
-                LVCanvas.Opacity = 0
+                MainPivot.Opacity = 0
                 TitleText.Opacity = 0
                 LogoImage.Visibility = Windows.Visibility.Visible
                 ApplicationBar.IsVisible = False
 
                 If LiveTileGenerated = True Then
-                    ' Tile_Click gets Nothing for both sender and arguments, so it must not rely
+                    ' ApplyStartView gets Nothing for both sender and arguments, so it must not rely
                     ' on either. It runs only when LiveTileGenerated is set.
-                    Tile_Click(Nothing, Nothing)
+                    ApplyStartView(Nothing, Nothing)
                 End If
             Else
                 LogoImage.Visibility = Windows.Visibility.Collapsed

@@ -37,7 +37,7 @@ Partial Public Class MainPage
     Private Sub About_click(sender As Object, e As EventArgs)
         ' Refresh the live tile first when one has been pinned.
         If LiveTileGenerated = True Then
-            Tile_Click(Nothing, Nothing)
+            ApplyStartView(Nothing, Nothing)
         End If
 
         Dim prompt As AboutPrompt = New AboutPrompt()
@@ -85,7 +85,7 @@ Partial Public Class MainPage
     Private Sub ReadAppointmentsFromCalendar(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
 
-        Me.get_FirstItemList().DataContext = Nothing
+        Me.FirstItemList.DataContext = Nothing
 
         Dim userData As Appointments = New Appointments()
         AddHandler userData.SearchCompleted, AddressOf OnAppointmentsSearchCompleted
@@ -142,16 +142,16 @@ Partial Public Class MainPage
         ' An empty result only marks this account as answered. The merge check further down is not
         ' reached from here.
         If (e.Results.Count() = 0) Then
-            Me.get_FirstItemLink().Text = e.StartTimeInclusive.ToString(ResourceVault.ReadEmbeddedString(12620))
-            Me.get_SecondItemLink().Text = e.EndTimeInclusive.ToString(ResourceVault.ReadEmbeddedString(12626))
-            Me.get_SecondItemHeader().Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12632))
-            Me.get_SecondItemValue().Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12638))
-            Me.get_ThirdItemHeader().Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12644))
-            Me.get_ThirdItemValue().Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12650))
-            Me.GetPrimaryTitleText().Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12656))
-            Me.GetPrimaryDetailText().Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12662))
-            Me.GetSecondaryTitleText().Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12668))
-            Me.GetSecondaryDetailText().Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12674))
+            Me.FirstItemLink.Text = e.StartTimeInclusive.ToString(ResourceVault.ReadEmbeddedString(12620))
+            Me.SecondItemLink.Text = e.EndTimeInclusive.ToString(ResourceVault.ReadEmbeddedString(12626))
+            Me.SecondItemHeader.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12632))
+            Me.SecondItemValue.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12638))
+            Me.ThirdItemHeader.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12644))
+            Me.ThirdItemValue.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12650))
+            Me.StartDateWeek.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12656))
+            Me.EndDateWeek.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12662))
+            Me.StartDateNextWeek.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12668))
+            Me.EndDateNextWeek.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12674))
 
             _accountSearchCounts(_currentAccountIndex) = _accountSearchCounts(_currentAccountIndex) + 1
         Else
@@ -175,10 +175,10 @@ Partial Public Class MainPage
             If (Kalender(_currentAccountIndex) = True) And (_accountSearchCounts(_currentAccountIndex) = 0) Then
 
                 _accountSearchCounts(_currentAccountIndex) = _accountSearchCounts(_currentAccountIndex) + 1
-                Me.get_FirstItemLink().Text = e.StartTimeInclusive.ToString(ResourceVault.ReadEmbeddedString(12680))
-                Me.get_SecondItemLink().Text = e.EndTimeInclusive.ToString(ResourceVault.ReadEmbeddedString(12686))
-                Me.get_SecondItemHeader().Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12692))
-                Me.get_SecondItemValue().Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12698))
+                Me.FirstItemLink.Text = e.StartTimeInclusive.ToString(ResourceVault.ReadEmbeddedString(12680))
+                Me.SecondItemLink.Text = e.EndTimeInclusive.ToString(ResourceVault.ReadEmbeddedString(12686))
+                Me.SecondItemHeader.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12692))
+                Me.SecondItemValue.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12698))
 
                 ' Prüfung: ist bereits ein Kalender gelesen worden?
                 _dayOffset = 0
@@ -235,7 +235,7 @@ Partial Public Class MainPage
                 RefreshAppointmentViews()
 
                 If LiveTileGenerated = True Then
-                    Tile_Click(Nothing, Nothing)
+                    ApplyStartView(Nothing, Nothing)
                 End If
             End If
         End If
@@ -246,7 +246,7 @@ Partial Public Class MainPage
     Private Sub RefreshAppointmentViews()
         LokaleStringsSetzen()
 
-        Me.get_FirstItemList().Items.Clear()
+        Me.FirstItemList.Items.Clear()
 
         Dim tmpDatumsTyp As String
 
@@ -256,7 +256,7 @@ Partial Public Class MainPage
         myList.Sort(AddressOf CompareByStart)
 
         Heute = Date.Today
-        Listefüllen(Me.get_FirstItemList(), myList)
+        Listefüllen(Me.FirstItemList, myList)
 
         If ErsterAufruf = True Then
 
@@ -264,11 +264,11 @@ Partial Public Class MainPage
             ' leave the pivot as it is.
             Select Case StartWithWeekView
                 Case 0
-                    Me.GetMainPivot().SelectedIndex = 1
+                    Me.MainPivot.SelectedIndex = 1
                 Case 5
-                    Me.GetMainPivot().SelectedIndex = 0
+                    Me.MainPivot.SelectedIndex = 0
                 Case 6
-                    Me.GetMainPivot().SelectedIndex = 3
+                    Me.MainPivot.SelectedIndex = 3
             End Select
             ErsterAufruf = False
         End If
@@ -276,9 +276,9 @@ Partial Public Class MainPage
         mytmpList.Clear()
 
         ' Setting -1 leaves no item shown as selected after the refill.
-        Me.get_FirstItemList().SelectedIndex = -1
+        Me.FirstItemList.SelectedIndex = -1
 
-        Me.get_SecondItemList().DataContext = Nothing
+        Me.SecondItemList.DataContext = Nothing
 
         Dim DayStart As Date
         Dim DayEnd As Date
@@ -298,18 +298,18 @@ Partial Public Class MainPage
             End Try
         Next
 
-        Me.get_SecondItemList().Items.Clear()
+        Me.SecondItemList.Items.Clear()
 
-        Listefüllen(Me.get_SecondItemList(), _listedAppointments)
+        Listefüllen(Me.SecondItemList, _listedAppointments)
 
-        Me.get_SecondItemList().SelectedIndex = -1
+        Me.SecondItemList.SelectedIndex = -1
 
-        Me.get_ThirdItemHeader().Text = DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12780))
-        Me.get_ThirdItemValue().Text = DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12786))
+        Me.ThirdItemHeader.Text = DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12780))
+        Me.ThirdItemValue.Text = DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12786))
 
 
         _dayAppointments.Clear()
-        Me.GetPrimaryListBox().DataContext = Nothing
+        Me.ListBox1Tomorrow.DataContext = Nothing
 
         Dim WeekStart1d As Date
         Dim WeekEnd1d As Date
@@ -327,18 +327,18 @@ Partial Public Class MainPage
             End Try
         Next
 
-        Me.GetPrimaryListBox().Items.Clear()
+        Me.ListBox1Tomorrow.Items.Clear()
 
-        Listefüllen(Me.GetPrimaryListBox(), _dayAppointments)
+        Listefüllen(Me.ListBox1Tomorrow, _dayAppointments)
 
-        Me.GetPrimaryListBox().SelectedIndex = -1
+        Me.ListBox1Tomorrow.SelectedIndex = -1
 
         Heute = Date.Today
-        Me.GetPrimaryTitleText().Text = DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12792))
-        Me.GetPrimaryDetailText().Text = DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12798))
+        Me.StartDateWeek.Text = DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12792))
+        Me.EndDateWeek.Text = DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12798))
 
 
-        Me.GetSecondaryListBox().DataContext = Nothing
+        Me.ListBox1Week.DataContext = Nothing
 
         Dim MonthStart As Date
         Dim MonthEnd As Date
@@ -358,17 +358,17 @@ Partial Public Class MainPage
             End Try
         Next
 
-        Me.GetSecondaryListBox().Items.Clear()
+        Me.ListBox1Week.Items.Clear()
 
-        Listefüllen(Me.GetSecondaryListBox(), _allDayAppointments)
+        Listefüllen(Me.ListBox1Week, _allDayAppointments)
 
-        Me.GetSecondaryListBox().SelectedIndex = -1
+        Me.ListBox1Week.SelectedIndex = -1
 
-        Me.GetSecondaryTitleText().Text = DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12804))
-        Me.GetSecondaryDetailText().Text = DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12810))
+        Me.StartDateNextWeek.Text = DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12804))
+        Me.EndDateNextWeek.Text = DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12810))
 
         _laterAppointments.Clear()
-        Me.GetTertiaryListBox().DataContext = Nothing
+        Me.ListBox1NextWeek.DataContext = Nothing
 
         Dim MonthEnd2 As Date
 
@@ -389,11 +389,11 @@ Partial Public Class MainPage
 
         Next
 
-        Me.GetTertiaryListBox().Items.Clear()
+        Me.ListBox1NextWeek.Items.Clear()
 
-        Listefüllen(Me.GetTertiaryListBox(), _laterAppointments)
+        Listefüllen(Me.ListBox1NextWeek, _laterAppointments)
 
-        Me.GetTertiaryListBox().SelectedIndex = -1
+        Me.ListBox1NextWeek.SelectedIndex = -1
 
 
     End Sub

@@ -385,16 +385,16 @@ Partial Public Class MainPage
         test = DateTime.Now.Minute
         If CDbl(test.Substring(test.Length - 1, 1)) = 0 Then
             If DateTime.Now.Second = 0 Then
-                ' The lists are cleared first, because ListeAnzeigen appends to them.
+                ' The lists are cleared first, because ReadAppointmentsFromCalendar appends to them.
                 ListenLoeschen()
-                ListeAnzeigen(Nothing, Nothing)
+                ReadAppointmentsFromCalendar(Nothing, Nothing)
             End If
         End If
 
         secondItemValue.Text = DateTime.Now.ToString("HH:mm", CultureInfo.CurrentCulture)
         thirdItemValue.Text = DateTime.Now.ToString("dd.MM.yy", CultureInfo.CurrentCulture)
-        GetPrimaryDetailText().Text = DateTime.Now.ToString("dd.MM.yy", CultureInfo.CurrentCulture)
-        GetSecondaryDetailText().Text = DateTime.Now.ToString("dd.MM.yy", CultureInfo.CurrentCulture)
+        EndDateWeek.Text = DateTime.Now.ToString("dd.MM.yy", CultureInfo.CurrentCulture)
+        EndDateNextWeek.Text = DateTime.Now.ToString("dd.MM.yy", CultureInfo.CurrentCulture)
 
     End Sub
     Private Sub ListSelectionChanged(sender As Object, e As SelectionChangedEventArgs)

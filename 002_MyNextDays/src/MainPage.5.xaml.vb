@@ -79,7 +79,7 @@ Partial Public Class MainPage
     Private Sub Time_Button_Click(ByVal sender As Object, ByVal e As EventArgs)
         ' Same tile removal as after first call or settings, done before leaving for another view.
         If LiveTileGenerated = True Then
-            Tile_Click(Nothing, Nothing)
+            ApplyStartView(Nothing, Nothing)
         End If
 
         Me.NavigationService.Navigate(New Uri("/MonthCal.xaml?op=none", UriKind.RelativeOrAbsolute))
@@ -92,7 +92,7 @@ Partial Public Class MainPage
 
         _currentAccountIndex = 0
 
-        Status(Nothing, Nothing)
+        ReadAppointmentsFromCalendar(Nothing, Nothing)
 
         Me.NavigationService.Navigate(New Uri("/AgendaWeek.xaml?op=none", UriKind.RelativeOrAbsolute))
 
@@ -102,7 +102,7 @@ Partial Public Class MainPage
     Private Sub menuWochenAnsicht(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         _currentAccountIndex = 0
-        Status(Nothing, Nothing)
+        ReadAppointmentsFromCalendar(Nothing, Nothing)
 
         Me.NavigationService.Navigate(New Uri("/PivotWeek.xaml?op=none", UriKind.RelativeOrAbsolute))
 
@@ -111,7 +111,7 @@ Partial Public Class MainPage
     'Auslösen, wenn auf Suche geklickt wird
     Private Sub BuildAppointmentList(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If LiveTileGenerated = True Then
-            Tile_Click(Nothing, Nothing)
+            ApplyStartView(Nothing, Nothing)
         End If
 
         'ich sammle hier die Kalendereinträge und ihre Datumsangaben ins Doppellistfeld
@@ -154,55 +154,55 @@ Partial Public Class MainPage
 
         Select Case Kultur
             Case "de-DE"
-                Me.get_FirstItemHeader().Text = "Passende Termine: "
-                Me.get_FirstItemValue().Text = "(findet keine passenden Vorschläge?" + Environment.NewLine + "Ja, aber machen Sie sich nichts daraus)"
+                Me.FirstItemHeader.Text = "Passende Termine: "
+                Me.FirstItemValue.Text = "(findet keine passenden Vorschläge?" + Environment.NewLine + "Ja, aber machen Sie sich nichts daraus)"
             Case "en-US"
-                Me.get_FirstItemHeader().Text = "Matching dates: "
-                Me.get_FirstItemValue().Text = "(doesn't find matching dates?" + Environment.NewLine + "Yes, but don't worry about it)"
+                Me.FirstItemHeader.Text = "Matching dates: "
+                Me.FirstItemValue.Text = "(doesn't find matching dates?" + Environment.NewLine + "Yes, but don't worry about it)"
             Case "fr-FR"
-                Me.get_FirstItemHeader().Text = "Dates correspondantes: "
-                Me.get_FirstItemValue().Text = "(vous ne trouvez pas rendez-vous correspondants?" + Environment.NewLine + "Oui, mais ne vous inquiétez pas)"
+                Me.FirstItemHeader.Text = "Dates correspondantes: "
+                Me.FirstItemValue.Text = "(vous ne trouvez pas rendez-vous correspondants?" + Environment.NewLine + "Oui, mais ne vous inquiétez pas)"
             Case "it-IT"
-                Me.get_FirstItemHeader().Text = "appuntamenti corrispondenti: "
-                Me.get_FirstItemValue().Text = "(non trovare gli appuntamenti corrispondenti?" + Environment.NewLine + "Sì, ma non ci si preoccupa)"
+                Me.FirstItemHeader.Text = "appuntamenti corrispondenti: "
+                Me.FirstItemValue.Text = "(non trovare gli appuntamenti corrispondenti?" + Environment.NewLine + "Sì, ma non ci si preoccupa)"
             ' Any other culture falls back to English text.
             Case Else
-                Me.get_FirstItemHeader().Text = "Matching dates: "
-                Me.get_FirstItemValue().Text = "(don't find a single entry?" + Environment.NewLine + "Yes, but don't worry about it)"
+                Me.FirstItemHeader.Text = "Matching dates: "
+                Me.FirstItemValue.Text = "(don't find a single entry?" + Environment.NewLine + "Yes, but don't worry about it)"
 
         End Select
 
-        Me.get_FirstItemLink().Text = UserDataStart.ToString("ddd. dd.MM.yyyy")
-        Me.get_SecondItemLink().Text = EndeDatum.ToString("ddd. dd.MM.yyyy")
+        Me.FirstItemLink.Text = UserDataStart.ToString("ddd. dd.MM.yyyy")
+        Me.SecondItemLink.Text = EndeDatum.ToString("ddd. dd.MM.yyyy")
 
 
         ' Sizes must match those in OnOrientationChanged: landscape 641/630, portrait 464/455.
         Select Case Orientation
 
             Case PageOrientation.Landscape, PageOrientation.LandscapeLeft, PageOrientation.LandscapeRight
-                get_FirstItemGrid().Height = 320
-                get_FirstItemGrid().Width = 641
-                get_FirstItemList().MinWidth = 630
-                get_FirstItemList().Width = 630
-                get_SecondItemList().MinWidth = 630
-                get_SecondItemList().Width = 630
-                GetSecondaryListBox().MinWidth = 630
-                GetSecondaryListBox().Width = 630
-                GetTertiaryListBox().MinWidth = 630
-                GetTertiaryListBox().Width = 630
+                FirstItemGrid.Height = 320
+                FirstItemGrid.Width = 641
+                FirstItemList.MinWidth = 630
+                FirstItemList.Width = 630
+                SecondItemList.MinWidth = 630
+                SecondItemList.Width = 630
+                ListBox1Week.MinWidth = 630
+                ListBox1Week.Width = 630
+                ListBox1NextWeek.MinWidth = 630
+                ListBox1NextWeek.Width = 630
 
             Case Else
 
-                get_FirstItemGrid().Height = 550
-                get_FirstItemGrid().Width = 464
-                get_FirstItemList().MinWidth = 455
-                get_FirstItemList().Width = 455
-                get_SecondItemList().MinWidth = 455
-                get_SecondItemList().Width = 455
-                GetSecondaryListBox().MinWidth = 455
-                GetSecondaryListBox().Width = 455
-                GetTertiaryListBox().MinWidth = 455
-                GetTertiaryListBox().Width = 455
+                FirstItemGrid.Height = 550
+                FirstItemGrid.Width = 464
+                FirstItemList.MinWidth = 455
+                FirstItemList.Width = 455
+                SecondItemList.MinWidth = 455
+                SecondItemList.Width = 455
+                ListBox1Week.MinWidth = 455
+                ListBox1Week.Width = 455
+                ListBox1NextWeek.MinWidth = 455
+                ListBox1NextWeek.Width = 455
         End Select
 
 
@@ -211,16 +211,17 @@ Partial Public Class MainPage
         If ErsterAufruf = True Or BackFromSettings = True Then
             'Write relevant entries from UserData into the Global Entries List
             _currentAccountIndex = 0
-            ' Clears everything first so nothing from the previous load is left when Status runs.
+            ' Clears everything first so nothing from the previous load is left when
+            ' ReadAppointmentsFromCalendar runs.
             ListenLoeschen()
-            Status(Nothing, Nothing)
+            ReadAppointmentsFromCalendar(Nothing, Nothing)
             BackFromSettings = False
 
 
             'Delete existing tiles: ' new in 1.4
             If LiveTileGenerated = True Then
                 'Delete every tile
-                Tile_Click(Nothing, Nothing)
+                ApplyStartView(Nothing, Nothing)
             End If
         End If
 
@@ -228,10 +229,10 @@ Partial Public Class MainPage
         ' then the logo stays visible.
         If ErsterAufruf = False Then
             'Enable screen elements
-            get_MainPivot().Opacity = 1
-            get_TitleText().Opacity = 1
+            MainPivot.Opacity = 1
+            TitleText.Opacity = 1
 
-            get_LogoImage().Visibility = Visibility.Collapsed
+            LogoImage.Visibility = Visibility.Collapsed
             ApplicationBar.IsVisible = True
         End If
 
@@ -244,11 +245,11 @@ Partial Public Class MainPage
     ''' rely on both matching by index.
     ''' </summary>
     Public Sub ListenLoeschen()
-        get_FirstItemList().Items.Clear()
-        get_SecondItemList().Items.Clear()
-        GetPrimaryListBox().Items.Clear()
-        GetSecondaryListBox().Items.Clear()
-        GetTertiaryListBox().Items.Clear()
+        FirstItemList.Items.Clear()
+        SecondItemList.Items.Clear()
+        ListBox1Tomorrow.Items.Clear()
+        ListBox1Week.Items.Clear()
+        ListBox1NextWeek.Items.Clear()
 
         _listedAppointments.Clear()
         _dayAppointments.Clear()
@@ -267,7 +268,7 @@ Partial Public Class MainPage
 
         ListenLoeschen()
 
-        Status(Nothing, Nothing)
+        ReadAppointmentsFromCalendar(Nothing, Nothing)
 
     End Sub
 
@@ -310,46 +311,46 @@ Partial Public Class MainPage
 
     Private Sub OnOrientationChanged(ByVal sender As Object, ByVal e As Microsoft.Phone.Controls.OrientationChangedEventArgs)
 
-        Dim VerticalRect As Rectangle = get_AccentBar()
+        Dim VerticalRect As Rectangle = AccentBar
         ' The accent bars follow the page width, so they must be resized whenever the orientation
         ' changes.
         VerticalRect.Width = Me.ActualWidth
         VerticalRect = Nothing
-        Dim VerticalRect1 As Rectangle = get_SecondAccentBar()
+        Dim VerticalRect1 As Rectangle = SecondAccentBar
         VerticalRect1.Width = Me.ActualWidth
         VerticalRect1 = Nothing
-        Dim VerticalRect2 As Rectangle = GetPrimaryRectangle()
+        Dim VerticalRect2 As Rectangle = Rectangle1Tomorrow
         VerticalRect2.Width = Me.ActualWidth
         VerticalRect2 = Nothing
-        Dim VerticalRect3 As Rectangle = GetSecondaryRectangle()
+        Dim VerticalRect3 As Rectangle = Rectangle1Week
         VerticalRect3.Width = Me.ActualWidth
         VerticalRect3 = Nothing
 
         Select Case Orientation
 
             Case PageOrientation.Landscape, PageOrientation.LandscapeLeft, PageOrientation.LandscapeRight
-                get_FirstItemGrid().Height = 320
-                get_FirstItemGrid().Width = 641
-                get_FirstItemList().MinWidth = 630
-                get_FirstItemList().Width = 630
-                get_SecondItemList().MinWidth = 630
-                get_SecondItemList().Width = 630
-                GetSecondaryListBox().MinWidth = 630
-                GetSecondaryListBox().Width = 630
-                GetTertiaryListBox().MinWidth = 630
-                GetTertiaryListBox().Width = 630
+                FirstItemGrid.Height = 320
+                FirstItemGrid.Width = 641
+                FirstItemList.MinWidth = 630
+                FirstItemList.Width = 630
+                SecondItemList.MinWidth = 630
+                SecondItemList.Width = 630
+                ListBox1Week.MinWidth = 630
+                ListBox1Week.Width = 630
+                ListBox1NextWeek.MinWidth = 630
+                ListBox1NextWeek.Width = 630
 
             Case Else
-                get_FirstItemGrid().Height = 550
-                get_FirstItemGrid().Width = 464
-                get_FirstItemList().MinWidth = 455
-                get_FirstItemList().Width = 455
-                get_SecondItemList().MinWidth = 455
-                get_SecondItemList().Width = 455
-                GetSecondaryListBox().MinWidth = 455
-                GetSecondaryListBox().Width = 455
-                GetTertiaryListBox().MinWidth = 455
-                GetTertiaryListBox().Width = 455
+                FirstItemGrid.Height = 550
+                FirstItemGrid.Width = 464
+                FirstItemList.MinWidth = 455
+                FirstItemList.Width = 455
+                SecondItemList.MinWidth = 455
+                SecondItemList.Width = 455
+                ListBox1Week.MinWidth = 455
+                ListBox1Week.Width = 455
+                ListBox1NextWeek.MinWidth = 455
+                ListBox1NextWeek.Width = 455
         End Select
 
     End Sub
@@ -358,10 +359,10 @@ Partial Public Class MainPage
         Try
 
             ' Without the count check an empty list would throw on Items(0).
-            If get_FirstItemList().Items.Count > 0 Then
-                Dim listElement As Object = get_FirstItemList().Items(0)
+            If FirstItemList.Items.Count > 0 Then
+                Dim listElement As Object = FirstItemList.Items(0)
 
-                get_FirstItemList().ScrollIntoView(listElement)
+                FirstItemList.ScrollIntoView(listElement)
             End If
         Catch ex As Exception
 
@@ -370,10 +371,10 @@ Partial Public Class MainPage
 
     Private Sub ScrollListToBottom(ByVal sender As System.Object, ByVal e As System.Windows.Input.GestureEventArgs)
         Try
-            If get_FirstItemList().Items.Count > 0 Then
-                Dim listElement As Object = get_FirstItemList().Items(get_FirstItemList().Items.Count - 1)
+            If FirstItemList.Items.Count > 0 Then
+                Dim listElement As Object = FirstItemList.Items(FirstItemList.Items.Count - 1)
 
-                get_FirstItemList().ScrollIntoView(listElement)
+                FirstItemList.ScrollIntoView(listElement)
             End If
         Catch ex As Exception
 
@@ -383,9 +384,9 @@ Partial Public Class MainPage
     Private Sub OnUpcomingSelectionChanged(sender As System.Object, e As System.Windows.Controls.SelectionChangedEventArgs)
         Try
 
-            If get_SecondItemList().SelectedIndex > -1 Then
+            If SecondItemList.SelectedIndex > -1 Then
 
-                Dim SelectedIndex As Integer = get_SecondItemList().SelectedIndex
+                Dim SelectedIndex As Integer = SecondItemList.SelectedIndex
                 ' _listedAppointments must hold the same appointments in the same order as the
                 ' list box, because the selected index is used directly.
                 Dim selectedapp As Appointment = _listedAppointments(SelectedIndex)
@@ -422,9 +423,9 @@ Partial Public Class MainPage
     Private Sub OnWeekSelectionChanged(sender As System.Object, e As System.Windows.Controls.SelectionChangedEventArgs)
         Try
 
-            If GetPrimaryListBox().SelectedIndex > -1 Then
+            If ListBox1Tomorrow.SelectedIndex > -1 Then
 
-                Dim SelectedIndex As Integer = GetPrimaryListBox().SelectedIndex
+                Dim SelectedIndex As Integer = ListBox1Tomorrow.SelectedIndex
 
 
                 ' Same order rule as for the upcoming list: _dayAppointments must line up with the
@@ -459,10 +460,10 @@ Partial Public Class MainPage
     Private Sub OnOverviewSelectionChanged(sender As System.Object, e As System.Windows.Controls.SelectionChangedEventArgs)
 
         Try
-            If GetSecondaryListBox().SelectedIndex > -1 Then
+            If ListBox1Week.SelectedIndex > -1 Then
 
                 Dim NewApp As ListBoxItem
-                NewApp = GetSecondaryListBox().SelectedItem
+                NewApp = ListBox1Week.SelectedItem
 
                 ' Only items whose Tag carries an Appointment open the details page. Others are
                 ' ignored. A selected item that is not a ListBoxItem throws and is swallowed.
@@ -484,10 +485,10 @@ Partial Public Class MainPage
     Private Sub OnReminderSelectionChanged(sender As System.Object, e As System.Windows.Controls.SelectionChangedEventArgs)
 
         Try
-            If GetTertiaryListBox().SelectedIndex > -1 Then
+            If ListBox1NextWeek.SelectedIndex > -1 Then
 
                 Dim newapp As ListBoxItem
-                newapp = GetTertiaryListBox().SelectedItem
+                newapp = ListBox1NextWeek.SelectedItem
 
                 ' Same Tag rule as for the overview list.
                 If TypeOf newapp.Tag Is Appointment Then

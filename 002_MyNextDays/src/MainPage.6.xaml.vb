@@ -251,21 +251,21 @@ Partial Public Class MainPage
         ' The contrast colour depends on the phone accent colour, not on TileColor. The cases
         ' compare against Color.ToString, which has the form "#AARRGGBB".
         Select Case titel
-            Case Colors.Yellow.ToString
+            Case System.Windows.Media.Colors.Yellow.ToString
                 colorTileContrast = yellow
             Case "#FFFFD700"
                 colorTileContrast = yellow
-            Case Colors.Orange.ToString
+            Case System.Windows.Media.Colors.Orange.ToString
                 colorTileContrast = yellow
-            Case Colors.Brown.ToString
+            Case System.Windows.Media.Colors.Brown.ToString
                 colorTileContrast = yellow
             Case "#FFD2691E"
                 colorTileContrast = yellow
             Case "#FFFFC0CB"
                 colorTileContrast = yellow
-            Case Colors.Purple.ToString
+            Case System.Windows.Media.Colors.Purple.ToString
                 colorTileContrast = yellow
-            Case Colors.Blue.ToString
+            Case System.Windows.Media.Colors.Blue.ToString
                 colorTileContrast = yellow
             Case "#FF000080", "#FF191970"
                 colorTileContrast = yellow

@@ -624,7 +624,7 @@ Partial Public Class Page4
         ' SelectionChanged once more with nothing selected, which the check above ends early.
         source.SelectedIndex = -1 'Hat was in sich, wird auf Null gesetzt, wenn zurück
 
-        Me.NavigationService.Navigate(New Uri("/appvorführen.xaml", UriKind.Relative))
+        Me.NavigationService.Navigate(New Uri("/AppointmentDetails.xaml", UriKind.Relative))
     End Sub
 
     Private Sub ContentPanel_Loaded(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles ContentPanel.Loaded
@@ -679,7 +679,7 @@ Partial Public Class Page4
 
     Private Sub Weiter_Click(ByVal sender As Object, ByVal e As EventArgs)
         If App.IsTrial = True Then
-            Me.NavigationService.Navigate(New Uri("/TrialPage.xaml", UriKind.Relative))
+            Me.NavigationService.Navigate(New Uri("/BuyPage.xaml", UriKind.Relative))
         End If
 
         ' Clear also removes the seven header blocks declared in the page markup. They are put
@@ -735,7 +735,7 @@ Partial Public Class Page4
 
     Private Sub Zurueck_Click(ByVal sender As Object, ByVal e As EventArgs)
         If App.IsTrial = True Then
-            Me.NavigationService.Navigate(New Uri("/TrialPage.xaml", UriKind.Relative))
+            Me.NavigationService.Navigate(New Uri("/BuyPage.xaml", UriKind.Relative))
         End If
         ContentPanel.Children.Clear()
         TextBlock1.Text = curSelect.ToString("ddd,d.M.yy", CultureInfo.CurrentCulture)
@@ -839,7 +839,7 @@ Partial Public Class Page4
     Private Sub TermindatumAendern_Click(ByVal sender As Object, ByVal e As EventArgs)
         ' Tells OnNavigatedTo to rebuild when the date page returns.
         innav = True
-        Me.NavigationService.Navigate(New Uri("/GrTermindatumPage.xaml", UriKind.Relative))
+        Me.NavigationService.Navigate(New Uri("/DatePickerPage.xaml", UriKind.Relative))
     End Sub
 
 

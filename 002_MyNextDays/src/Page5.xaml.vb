@@ -1194,7 +1194,7 @@ Partial Public Class Page5
 
         ' The details page reads the appointment from MainPage.ListApp, so that must be set before
         ' navigating.
-        Me.NavigationService.Navigate(New Uri("/Termin.xaml", UriKind.Relative))
+        Me.NavigationService.Navigate(New Uri("/AppointmentDetails.xaml", UriKind.Relative))
 
     End Sub
 
@@ -1221,7 +1221,7 @@ Partial Public Class Page5
         ' The list item's Tag is the appointment, set when the all-day list is built.
         MainPage.ListApp = z
 
-        Me.NavigationService.Navigate(New Uri("/Termin1t.xaml", UriKind.Relative))
+        Me.NavigationService.Navigate(New Uri("/AppointmentDetails.xaml", UriKind.Relative))
 
     End Sub
     '*********************************************************************************************************************
@@ -1493,7 +1493,7 @@ Partial Public Class Page5
     Private Sub Vor_Click(ByVal sender As Object, ByVal e As EventArgs)
 
         If App.IsTrial Then
-            Me.NavigationService.Navigate(New Uri("/info2.xaml", UriKind.Relative))
+            Me.NavigationService.Navigate(New Uri("/BuyPage.xaml", UriKind.Relative))
 
         End If
 
@@ -1517,7 +1517,7 @@ Partial Public Class Page5
 
     Private Sub SelectDate_Click(ByVal sender As Object, ByVal e As EventArgs)
         If App.IsTrial Then
-            Me.NavigationService.Navigate(New Uri("/info1.xaml", UriKind.Relative))
+            Me.NavigationService.Navigate(New Uri("/BuyPage.xaml", UriKind.Relative))
 
         End If
 
@@ -1526,7 +1526,7 @@ Partial Public Class Page5
         MainPage.curDate = Date.Now()
 
 
-        Me.NavigationService.Navigate(New Uri("/SelectDate.xaml", UriKind.Relative))
+        Me.NavigationService.Navigate(New Uri("/DatePickerPage.xaml", UriKind.Relative))
 
     End Sub
     '*********************************************************************************************************************
@@ -1722,13 +1722,13 @@ Partial Public Class Page5
 
     Public Sub AnzeigeAktuellenTag(sender As Object, e As Microsoft.Phone.Controls.GestureEventArgs)
         If App.IsTrial Then
-            Me.NavigationService.Navigate(New Uri("/info2.xaml", UriKind.Relative))
+            Me.NavigationService.Navigate(New Uri("/BuyPage.xaml", UriKind.Relative))
 
         End If
 
         numWeekTapped = 0
         MainPage.curDate = Date.Today
-        Me.NavigationService.Navigate(New Uri("/Page0.xaml", UriKind.Relative))
+        Me.NavigationService.Navigate(New Uri("/Page1.xaml", UriKind.Relative))
     End Sub
 
     '*********************************************************************************************************************

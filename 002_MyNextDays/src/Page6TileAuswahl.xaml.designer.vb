@@ -94,4 +94,20 @@ Partial Public Class Page6TileAuswahl
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
     Friend WithEvents radBackWochen As Global.System.Windows.Controls.RadioButton
+
+    Private _contentLoaded As Boolean
+
+    <Global.System.Diagnostics.DebuggerNonUserCodeAttribute()> _
+    Public Sub InitializeComponent()
+        If _contentLoaded Then
+            Return
+        End If
+        _contentLoaded = True
+        Global.System.Windows.Application.LoadComponent(Me, New Global.System.Uri("/MyNextDays;component/Page6TileAuswahl.xaml", Global.System.UriKind.Relative))
+        Me.radBackNormalKachel = CType(Me.FindName("radBackNormalKachel"), Global.Microsoft.Phone.Controls.ToggleSwitch)
+        Me.radBackNormal = CType(Me.FindName("radBackNormal"), Global.System.Windows.Controls.RadioButton)
+        Me.radBackAllday = CType(Me.FindName("radBackAllday"), Global.System.Windows.Controls.RadioButton)
+        Me.radBackMonat = CType(Me.FindName("radBackMonat"), Global.System.Windows.Controls.RadioButton)
+        Me.radBackWochen = CType(Me.FindName("radBackWochen"), Global.System.Windows.Controls.RadioButton)
+    End Sub
 End Class

@@ -8,8 +8,8 @@ Partial Public Class PivotWeek
     Inherits Microsoft.Phone.Controls.PhoneApplicationPage
 
     ''' <summary>
-    ''' The four items form a ring in the order GetMyPivotItem1, DayPivot, GetFirstPivotItem,
-    ''' PMinus1. The selected item shows curWeek, the next two show curWeek + 1 and + 2, and the one
+    ''' The four items form a ring in the order myPivotItem1, DayPivot, _weekThreeItem,
+    ''' _weekFourItem. The selected item shows curWeek, the next two show curWeek + 1 and + 2, and the one
     ''' before shows curWeek - 1, so a swipe either way reaches an item that already has its header.
     ''' Items with other names change nothing.
     ''' </summary>
@@ -25,58 +25,58 @@ Partial Public Class PivotWeek
                 Dim NeueWoNu As Integer = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
                 ' NeueWoNu must have at least six digits, year first, then a two-digit week:
                 ' 201423 becomes "23, 2014". A shorter value throws ArgumentOutOfRangeException.
-                GetMyPivotItem1().Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
+                myPivotItem1.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
                 DateAdSt = (MainPage.curWeek + 1) * 7 - 1
                 NeueWoNu = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
-                DayPivot().Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
+                DayPivot.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
                 DateAdSt = (MainPage.curWeek + 2) * 7 - 1
                 NeueWoNu = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
-                GetFirstPivotItem().Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
+                _weekThreeItem.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
                 ' With curWeek 0 the offset is -8, the seventh day of the week starting 14 days
                 ' before FirstDayOfWeek(StartDatum).
                 DateAdSt = (MainPage.curWeek - 1) * 7 - 1
                 NeueWoNu = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
-                PMinus1().Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
+                _weekFourItem.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
             ' Same ring as P1Woche, turned by one so DayPivot shows curWeek.
             Case "Ppluss1"
                 Dim DateAdSt As Integer = MainPage.curWeek * 7 - 1
                 Dim NeueWoNu As Integer = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
-                DayPivot().Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
+                DayPivot.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
                 DateAdSt = (MainPage.curWeek + 1) * 7 - 1
                 NeueWoNu = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
-                GetFirstPivotItem().Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
+                _weekThreeItem.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
                 DateAdSt = (MainPage.curWeek + 2) * 7 - 1
                 NeueWoNu = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
-                PMinus1().Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
+                _weekFourItem.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
                 DateAdSt = (MainPage.curWeek - 1) * 7 - 1
                 NeueWoNu = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
-                GetMyPivotItem1().Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
+                myPivotItem1.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
             Case "Ppluss2"
                 Dim DateAdSt As Integer = MainPage.curWeek * 7 - 1
                 Dim NeueWoNu As Integer = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
-                GetFirstPivotItem().Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
+                _weekThreeItem.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
                 DateAdSt = (MainPage.curWeek + 1) * 7 - 1
                 NeueWoNu = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
-                PMinus1().Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
+                _weekFourItem.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
                 DateAdSt = (MainPage.curWeek + 2) * 7 - 1
                 NeueWoNu = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
-                GetMyPivotItem1().Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
+                myPivotItem1.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
                 DateAdSt = (MainPage.curWeek - 1) * 7 - 1
                 NeueWoNu = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
-                DayPivot().Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
+                DayPivot.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
             Case "PMinus1"
                 Dim DateAdSt As Integer = MainPage.curWeek * 7 - 1
                 Dim NeueWoNu As Integer = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
-                PMinus1().Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
+                _weekFourItem.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
                 DateAdSt = (MainPage.curWeek + 1) * 7 - 1
                 NeueWoNu = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
-                GetMyPivotItem1().Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
+                myPivotItem1.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
                 DateAdSt = (MainPage.curWeek + 2) * 7 - 1
                 NeueWoNu = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
-                DayPivot().Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
+                DayPivot.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
                 DateAdSt = (MainPage.curWeek - 1) * 7 - 1
                 NeueWoNu = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
-                GetFirstPivotItem().Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
+                _weekThreeItem.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
         End Select
     End Sub
 End Class

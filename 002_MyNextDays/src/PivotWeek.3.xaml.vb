@@ -35,7 +35,7 @@ Partial Public Class PivotWeek
         Dim jj, i0, jjj As Integer
         Dim i, i1, i2, i3 As Integer
 
-        Dim current As String = CStr(GetWeekPivot().SelectedIndex)
+        Dim current As String = CStr(WeekPivot.SelectedIndex)
         ' The pivot's four pages form a ring, and the new index is compared with
         ' MainPage.lastItem to find the direction. This is True only when the new page sits
         ' just before the old one: 3 after 0, 0 after 1, 1 after 2, 2 after 3. Every other
@@ -71,22 +71,22 @@ Partial Public Class PivotWeek
             ' element is cast to ListBox, so the filter must yield list boxes only.
             Select Case current
                 Case 0
-                    For Each component In GetContentPanel1().Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
+                    For Each component In ContentPanel1.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
                         Dim lb As ListBox = CType(component, ListBox)
                         lb.Items.Clear()
                     Next
                 Case 1
-                    For Each component In ContentGrid().Children.Where(AddressOf IsListBoxFilter).Select(AddressOf AsUIElementFilter)
+                    For Each component In ContentGrid.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
                         Dim lb As ListBox = CType(component, ListBox)
                         lb.Items.Clear()
                     Next
                 Case 2
-                    For Each component In GetHeaderGrid().Children.Where(AddressOf IsListBoxFirst).Select(AddressOf PassFirstElement)
+                    For Each component In _weekThreeContent.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
                         Dim lb As ListBox = CType(component, ListBox)
                         lb.Items.Clear()
                     Next
                 Case 3
-                    For Each component In GetFooterGrid().Children.Where(AddressOf IsListBoxSecond).Select(AddressOf PassSecondElement)
+                    For Each component In _weekFourContent.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
                         Dim lb As ListBox = CType(component, ListBox)
                         lb.Items.Clear()
                     Next
@@ -106,22 +106,22 @@ Partial Public Class PivotWeek
                 End If
                 Select Case current
                     Case 0
-                        For Each component In GetContentPanel1().Children.Where(AddressOf IsListBoxThird).Select(AddressOf PassThirdElement)
+                        For Each component In ContentPanel1.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
                             Dim lb As ListBox = CType(component, ListBox)
                             lb.Items.Clear()
                         Next
                     Case 1
-                        For Each component In ContentGrid().Children.Where(AddressOf IsListBoxFourth).Select(AddressOf PassFourthElement)
+                        For Each component In ContentGrid.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
                             Dim lb As ListBox = CType(component, ListBox)
                             lb.Items.Clear()
                         Next
                     Case 2
-                        For Each component In GetHeaderGrid().Children.Where(AddressOf IsListBoxFifth).Select(AddressOf PassFifthElement)
+                        For Each component In _weekThreeContent.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
                             Dim lb As ListBox = CType(component, ListBox)
                             lb.Items.Clear()
                         Next
                     Case 3
-                        For Each component In GetFooterGrid().Children.Where(AddressOf IsListBoxSixth).Select(AddressOf PassSixthElement)
+                        For Each component In _weekFourContent.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
                             Dim lb As ListBox = CType(component, ListBox)
                             lb.Items.Clear()
                         Next
@@ -133,22 +133,22 @@ Partial Public Class PivotWeek
 
                 Select Case current
                     Case 0
-                        For Each component In GetContentPanel1().Children.Where(AddressOf IsListBoxSeventh).Select(AddressOf PassSeventhElement)
+                        For Each component In ContentPanel1.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
                             Dim lb As ListBox = CType(component, ListBox)
                             lb.Items.Clear()
                         Next
                     Case 1
-                        For Each component In ContentGrid().Children.Where(AddressOf IsListBoxEighth).Select(AddressOf PassEighthElement)
+                        For Each component In ContentGrid.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
                             Dim lb As ListBox = CType(component, ListBox)
                             lb.Items.Clear()
                         Next
                     Case 2
-                        For Each component In GetHeaderGrid().Children.Where(AddressOf IsListBoxNinth).Select(AddressOf PassNinthElement)
+                        For Each component In _weekThreeContent.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
                             Dim lb As ListBox = CType(component, ListBox)
                             lb.Items.Clear()
                         Next
                     Case 3
-                        For Each component In GetFooterGrid().Children.Where(AddressOf IsListBoxTenth).Select(AddressOf PassTenthElement)
+                        For Each component In _weekFourContent.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
                             Dim lb As ListBox = CType(component, ListBox)
                             lb.Items.Clear()
                         Next
@@ -175,7 +175,7 @@ Partial Public Class PivotWeek
                 ' gets the heading that spans the week. i counts the blocks and is then
                 ' reused: the heading branch sets it to the week's first-day offset, which the
                 ' today check below reads.
-                For Each component In GetContentPanel1().Children.Where(AddressOf IsTextBlockEleventh).Select(AddressOf PassEleventhElement)
+                For Each component In ContentPanel1.Children.Where(AddressOf IsTextBlock).Select(AddressOf AsUIElement)
                     i = i + 1
                     Dim lblTag As TextBlock = CType(component, TextBlock)
                     If i <= 7 Then
@@ -211,13 +211,13 @@ Partial Public Class PivotWeek
                 Next
 
                 'Farben der Tage einstellen
-                GetTagesTitel01().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34760)), Brush) '1
-                GetTagesTitel02().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34796)), Brush) '2
-                HeaderLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34832)), Brush) '3
-                TitleLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34868)), Brush) '4
-                DateLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34904)), Brush) '5
-                SummaryLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34940)), Brush) '6
-                CountLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34976)), Brush) '7
+                TagesTitel01.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34760)), Brush) '1
+                TagesTitel02.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34796)), Brush) '2
+                HeaderLabel.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34832)), Brush) '3
+                TitleLabel.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34868)), Brush) '4
+                DateLabel.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34904)), Brush) '5
+                SummaryLabel.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34940)), Brush) '6
+                CountLabel.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34976)), Brush) '7
 
                 ' All seven titles were just reset to their theme brushes, which clears any
                 ' highlight left from an earlier week before today is marked again. The lower
@@ -237,19 +237,19 @@ Partial Public Class PivotWeek
                 If istHeute Then
                     Select Case day
                         Case DayOfWeek.Monday
-                            GetTagesTitel01().Foreground = MainPage.colormagenta
+                            TagesTitel01.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Tuesday
-                            GetTagesTitel02().Foreground = MainPage.colormagenta
+                            TagesTitel02.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Wednesday
-                            HeaderLabel().Foreground = MainPage.colormagenta
+                            HeaderLabel.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Thursday
-                            TitleLabel().Foreground = MainPage.colormagenta
+                            TitleLabel.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Friday
-                            DateLabel().Foreground = MainPage.colormagenta
+                            DateLabel.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Saturday
-                            SummaryLabel().Foreground = MainPage.colormagenta
+                            SummaryLabel.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Sunday
-                            CountLabel().Foreground = MainPage.colormagenta
+                            CountLabel.Foreground = MainPage.colormagenta
                     End Select
                 End If
 
@@ -403,7 +403,7 @@ Partial Public Class PivotWeek
                                 ' Each list box's Tag must be numeric text giving its column,
                                 ' or Integer.Parse throws. On this page the tag indexes days
                                 ' directly, so the tags must lie in 1..7.
-                                For Each dayListBox As ListBox In GetContentPanel1().Children.Where(AddressOf IsListBoxTwelfth).Select(AddressOf PassTwelfthElement)
+                                For Each dayListBox As ListBox In ContentPanel1.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
                                     i0 = Integer.Parse(CStr(dayListBox.Tag))
 
                                     ' An appointment that spans several days gets its own
@@ -666,7 +666,7 @@ Partial Public Class PivotWeek
                 Dim myStart As Double
                 Dim istHeute As Boolean
 
-                For Each component In ContentGrid().Children.Where(AddressOf IsTextBlockThirteenth).Select(AddressOf PassThirteenthElement)
+                For Each component In ContentGrid.Children.Where(AddressOf IsTextBlock).Select(AddressOf AsUIElement)
                     i1 = i1 + 1
                     Dim lblTag As TextBlock = CType(component, TextBlock)
                     If i1 <= 7 Then
@@ -692,13 +692,13 @@ Partial Public Class PivotWeek
                     End If
                 Next
                 'Farben der Tage einstellen
-                HintLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35210)), Brush) '1
-                NoteLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35246)), Brush) '2
-                RangeLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35282)), Brush) '3
-                StatusLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35318)), Brush) '4
-                FooterLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35354)), Brush) '5
-                ErrorLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35390)), Brush) '6
-                ReminderLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35426)), Brush) '7
+                HintLabel.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35210)), Brush) '1
+                NoteLabel.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35246)), Brush) '2
+                RangeLabel.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35282)), Brush) '3
+                StatusLabel.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35318)), Brush) '4
+                FooterLabel.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35354)), Brush) '5
+                ErrorLabel.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35390)), Brush) '6
+                ReminderLabel.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35426)), Brush) '7
 
                 i0 = MainPage.curWeek * 7
                 ' As on page 0, i1 holds the week's first-day offset only because the heading
@@ -713,19 +713,19 @@ Partial Public Class PivotWeek
                 If istHeute Then
                     Select Case day
                         Case DayOfWeek.Monday
-                            HintLabel().Foreground = MainPage.colormagenta
+                            HintLabel.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Tuesday
-                            NoteLabel().Foreground = MainPage.colormagenta
+                            NoteLabel.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Wednesday
-                            RangeLabel().Foreground = MainPage.colormagenta
+                            RangeLabel.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Thursday
-                            StatusLabel().Foreground = MainPage.colormagenta
+                            StatusLabel.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Friday
-                            FooterLabel().Foreground = MainPage.colormagenta
+                            FooterLabel.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Saturday
-                            ErrorLabel().Foreground = MainPage.colormagenta
+                            ErrorLabel.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Sunday
-                            ReminderLabel().Foreground = MainPage.colormagenta
+                            ReminderLabel.Foreground = MainPage.colormagenta
                     End Select
                 End If
 
@@ -821,7 +821,7 @@ Partial Public Class PivotWeek
                                     dum_varItem = dum_varItem & ResourceVault.ReadEmbeddedString(35542) & _monthLabel
                                 End If
 
-                                For Each dayListBox As ListBox In ContentGrid().Children.Where(AddressOf IsListBoxFourteenth).Select(AddressOf PassFourteenthElement)
+                                For Each dayListBox As ListBox In ContentGrid.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
                                     ' Subtracting 7 maps this page's tags onto columns 1..7,
                                     ' so its list boxes must carry tags 8 to 14.
                                     i0 = Integer.Parse(CStr(dayListBox.Tag)) - 7
@@ -1040,7 +1040,7 @@ Partial Public Class PivotWeek
                     End If
                 Next
 
-            ' Page 2 repeats the steps of page 0 against GetHeaderGrid, with i2 as its counter
+            ' Page 2 repeats the steps of page 0 against _weekThreeContent, with i2 as its counter
             ' and list box tags offset by 14.
             Case 2
                 Dim days() As Boolean
@@ -1048,7 +1048,7 @@ Partial Public Class PivotWeek
                 Dim myStart As Double
                 Dim istHeute As Boolean
 
-                For Each component In GetHeaderGrid().Children.Where(AddressOf IsTextBlockFifteenth).Select(AddressOf PassFifteenthElement)
+                For Each component In _weekThreeContent.Children.Where(AddressOf IsTextBlock).Select(AddressOf AsUIElement)
                     i2 = i2 + 1
                     Dim lblTag As TextBlock = CType(component, TextBlock)
                     If i2 <= 7 Then
@@ -1074,13 +1074,13 @@ Partial Public Class PivotWeek
                     End If
                 Next
                 'Farben der Tage einstellen
-                GetTitleText().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35660)), Brush) '1
-                GetFirstText().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35696)), Brush) '2
-                GetSecondText().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35732)), Brush) '3
-                GetThirdText().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35768)), Brush) '4
-                GetFourthText().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35804)), Brush) '5
-                GetFifthText().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35840)), Brush) '6
-                GetSixthText().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35876)), Brush) '7
+                _weekThreeDay1Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35660)), Brush) '1
+                _weekThreeDay2Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35696)), Brush) '2
+                _weekThreeDay3Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35732)), Brush) '3
+                _weekThreeDay4Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35768)), Brush) '4
+                _weekThreeDay5Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35804)), Brush) '5
+                _weekThreeDay6Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35840)), Brush) '6
+                _weekThreeDay7Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35876)), Brush) '7
                 i0 = MainPage.curWeek * 7
                 ' i2 holds the week's first-day offset only because the heading branch above
                 ' set it.
@@ -1094,19 +1094,19 @@ Partial Public Class PivotWeek
                 If istHeute Then
                     Select Case day
                         Case DayOfWeek.Monday
-                            GetTitleText().Foreground = MainPage.colormagenta
+                            _weekThreeDay1Title.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Tuesday
-                            GetFirstText().Foreground = MainPage.colormagenta
+                            _weekThreeDay2Title.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Wednesday
-                            GetSecondText().Foreground = MainPage.colormagenta
+                            _weekThreeDay3Title.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Thursday
-                            GetThirdText().Foreground = MainPage.colormagenta
+                            _weekThreeDay4Title.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Friday
-                            GetFourthText().Foreground = MainPage.colormagenta
+                            _weekThreeDay5Title.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Saturday
-                            GetFifthText().Foreground = MainPage.colormagenta
+                            _weekThreeDay6Title.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Sunday
-                            GetSixthText().Foreground = MainPage.colormagenta
+                            _weekThreeDay7Title.Foreground = MainPage.colormagenta
                     End Select
                 End If
 
@@ -1195,7 +1195,7 @@ Partial Public Class PivotWeek
                                     dum_varItem = dum_varItem & ResourceVault.ReadEmbeddedString(35992) & _monthLabel
                                 End If
 
-                                For Each dayListBox As ListBox In GetHeaderGrid().Children.Where(AddressOf IsListBoxSixteenth).Select(AddressOf PassSixteenthElement)
+                                For Each dayListBox As ListBox In _weekThreeContent.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
                                     ' Subtracting 14 maps this page's tags onto columns 1..7,
                                     ' so its list boxes must carry tags 15 to 21.
                                     i0 = Integer.Parse(CStr(dayListBox.Tag)) - 14
@@ -1412,7 +1412,7 @@ Partial Public Class PivotWeek
                         Exit For
                     End If
                 Next
-            ' Page 3 repeats the steps of page 0 against GetFooterGrid, with i3 as its counter
+            ' Page 3 repeats the steps of page 0 against _weekFourContent, with i3 as its counter
             ' and list box tags offset by 21.
             Case 3
                 Dim days() As Boolean
@@ -1420,7 +1420,7 @@ Partial Public Class PivotWeek
                 Dim myStart As Double
                 Dim istHeute As Boolean
 
-                For Each component In GetFooterGrid().Children.Where(AddressOf IsTextBlockSeventeenth).Select(AddressOf PassSeventeenthElement)
+                For Each component In _weekFourContent.Children.Where(AddressOf IsTextBlock).Select(AddressOf AsUIElement)
                     i3 = i3 + 1
                     Dim lblTag As TextBlock = CType(component, TextBlock)
                     If i3 <= 7 Then
@@ -1447,13 +1447,13 @@ Partial Public Class PivotWeek
                     End If
                 Next
                 'Farben der Tage einstellen
-                GetTwelfthText().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(36110)), Brush) '1
-                GetEighthText().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(36146)), Brush) '2
-                GetNinthText().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(36182)), Brush) '3
-                GetEleventhText().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(36218)), Brush) '4
-                GetTenthText().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(36254)), Brush) '5
-                get_TitleText().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(36290)), Brush) '6
-                get_WeekHeader().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(36326)), Brush) '7
+                _weekFourDay1Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(36110)), Brush) '1
+                _weekFourDay2Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(36146)), Brush) '2
+                _weekFourDay3Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(36182)), Brush) '3
+                _weekFourDay4Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(36218)), Brush) '4
+                _weekFourDay5Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(36254)), Brush) '5
+                weekFourDay6Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(36290)), Brush) '6
+                weekFourDay7Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(36326)), Brush) '7
                 i0 = MainPage.curWeek * 7
                 ' i3 holds the week's first-day offset only because the heading branch above
                 ' set it.
@@ -1467,19 +1467,19 @@ Partial Public Class PivotWeek
                 If istHeute Then
                     Select Case day
                         Case DayOfWeek.Monday
-                            GetTwelfthText().Foreground = MainPage.colormagenta
+                            _weekFourDay1Title.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Tuesday
-                            GetEighthText().Foreground = MainPage.colormagenta
+                            _weekFourDay2Title.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Wednesday
-                            GetNinthText().Foreground = MainPage.colormagenta
+                            _weekFourDay3Title.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Thursday
-                            GetEleventhText().Foreground = MainPage.colormagenta
+                            _weekFourDay4Title.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Friday
-                            GetTenthText().Foreground = MainPage.colormagenta
+                            _weekFourDay5Title.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Saturday
-                            get_TitleText().Foreground = MainPage.colormagenta
+                            weekFourDay6Title.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Sunday
-                            get_WeekHeader().Foreground = MainPage.colormagenta
+                            weekFourDay7Title.Foreground = MainPage.colormagenta
                     End Select
                 End If
 
@@ -1572,7 +1572,7 @@ Partial Public Class PivotWeek
                                     dum_varItem = dum_varItem & ResourceVault.ReadEmbeddedString(36442) & _monthLabel
                                 End If
 
-                                For Each dayListBox As ListBox In GetFooterGrid().Children.Where(AddressOf IsListBoxEighteenth).Select(AddressOf PassEighteenthElement)
+                                For Each dayListBox As ListBox In _weekFourContent.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
                                     ' Subtracting 21 maps this page's tags onto columns 1..7,
                                     ' so its list boxes must carry tags 22 to 28.
                                     i0 = Integer.Parse(CStr(dayListBox.Tag)) - 21
@@ -1791,5 +1791,17 @@ Partial Public Class PivotWeek
                 Next
         End Select
     End Sub
+
+    Private Shared Function IsListBox(ByVal x As UIElement) As Boolean
+        Return TypeOf x Is ListBox
+    End Function
+
+    Private Shared Function IsTextBlock(ByVal x As UIElement) As Boolean
+        Return TypeOf x Is TextBlock
+    End Function
+
+    Private Shared Function AsUIElement(ByVal x As UIElement) As UIElement
+        Return x
+    End Function
 
 End Class

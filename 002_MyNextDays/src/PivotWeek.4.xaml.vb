@@ -44,7 +44,7 @@ Partial Public Class PivotWeek
             Else
                 s -= 1
             End If
-            GetWeekPivot().SelectedIndex = s
+            WeekPivot.SelectedIndex = s
         End If
     End Sub
 End Class

@@ -27,46 +27,46 @@ Partial Public Class PivotWeek
             ' _collapsedHeight; when it is True, they take _initialHeight. The width is
             ' _contentWidth either way. The bar height is kept equal to its panel's height.
             If (Not _contentRowsToggled) Then
-                Me.GetContentPanel1().Height = _collapsedHeight
-                Me.GetContentPanel1().Width = _contentWidth
-                Me.HighlightBar().Height = _collapsedHeight
+                Me.ContentPanel1.Height = _collapsedHeight
+                Me.ContentPanel1.Width = _contentWidth
+                Me.HighlightBar.Height = _collapsedHeight
             Else
-                Me.GetContentPanel1().Height = _initialHeight
-                Me.GetContentPanel1().Width = _contentWidth
-                Me.HighlightBar().Height = _initialHeight
+                Me.ContentPanel1.Height = _initialHeight
+                Me.ContentPanel1.Width = _contentWidth
+                Me.HighlightBar.Height = _initialHeight
             End If
 
             ' Same rule for the second panel, whose bar is BackdropBar.
             If (Not _isRefreshing) Then
-                Me.ContentGrid().Height = _collapsedHeight
-                Me.ContentGrid().Width = _contentWidth
-                Me.BackdropBar().Height = _collapsedHeight
+                Me.ContentGrid.Height = _collapsedHeight
+                Me.ContentGrid.Width = _contentWidth
+                Me.BackdropBar.Height = _collapsedHeight
             Else
-                Me.ContentGrid().Height = _initialHeight
-                Me.ContentGrid().Width = _contentWidth
-                Me.BackdropBar().Height = _initialHeight
+                Me.ContentGrid.Height = _initialHeight
+                Me.ContentGrid.Width = _contentWidth
+                Me.BackdropBar.Height = _initialHeight
             End If
 
-            ' Same rule for the third panel, whose bar is GetSixthRectangle.
+            ' Same rule for the third panel, whose bar is _weekThreeBarVertPrimary.
             If (Not _isNavigating) Then
-                Me.GetHeaderGrid().Height = _collapsedHeight
-                Me.GetHeaderGrid().Width = _contentWidth
-                Me.GetSixthRectangle().Height = _collapsedHeight
+                Me._weekThreeContent.Height = _collapsedHeight
+                Me._weekThreeContent.Width = _contentWidth
+                Me._weekThreeBarVertPrimary.Height = _collapsedHeight
             Else
-                Me.GetHeaderGrid().Height = _initialHeight
-                Me.GetHeaderGrid().Width = _contentWidth
-                Me.GetSixthRectangle().Height = _initialHeight
+                Me._weekThreeContent.Height = _initialHeight
+                Me._weekThreeContent.Width = _contentWidth
+                Me._weekThreeBarVertPrimary.Height = _initialHeight
             End If
 
-            ' Same rule for the fourth panel, whose bar is get_MondayMarker.
+            ' Same rule for the fourth panel, whose bar is weekFourBarVertPrimary.
             If (Not _isDirty) Then
-                Me.GetFooterGrid().Height = _collapsedHeight
-                Me.GetFooterGrid().Width = _contentWidth
-                Me.get_MondayMarker().Height = _collapsedHeight
+                Me._weekFourContent.Height = _collapsedHeight
+                Me._weekFourContent.Width = _contentWidth
+                Me.weekFourBarVertPrimary.Height = _collapsedHeight
             Else
-                Me.GetFooterGrid().Height = _initialHeight
-                Me.GetFooterGrid().Width = _contentWidth
-                Me.get_MondayMarker().Height = _initialHeight
+                Me._weekFourContent.Height = _initialHeight
+                Me._weekFourContent.Width = _contentWidth
+                Me.weekFourBarVertPrimary.Height = _initialHeight
             End If
 
             '' On attribue sa position dans la grille à chaque élément
@@ -112,22 +112,22 @@ Partial Public Class PivotWeek
             ' is why each of the four panels gets its own new objects. Adding one that another
             ' grid already owns throws. Clear comes first so the panel ends with exactly two
             ' columns and four rows instead of appending to the old set.
-            Me.GetContentPanel1().ColumnDefinitions.Clear()
-            Me.GetContentPanel1().ColumnDefinitions.Add(cd1)
-            Me.GetContentPanel1().ColumnDefinitions.Add(cd2)
-            Me.GetContentPanel1().RowDefinitions.Clear()
-            Me.GetContentPanel1().RowDefinitions.Add(rd1)
-            Me.GetContentPanel1().RowDefinitions.Add(rd2)
-            Me.GetContentPanel1().RowDefinitions.Add(rd3)
-            Me.GetContentPanel1().RowDefinitions.Add(rd4)
+            Me.ContentPanel1.ColumnDefinitions.Clear()
+            Me.ContentPanel1.ColumnDefinitions.Add(cd1)
+            Me.ContentPanel1.ColumnDefinitions.Add(cd2)
+            Me.ContentPanel1.RowDefinitions.Clear()
+            Me.ContentPanel1.RowDefinitions.Add(rd1)
+            Me.ContentPanel1.RowDefinitions.Add(rd2)
+            Me.ContentPanel1.RowDefinitions.Add(rd3)
+            Me.ContentPanel1.RowDefinitions.Add(rd4)
             ' Cells fill row by row: item k goes to row k \ 2, column k Mod 2, so the sixth item
             ' (k = 5) lands in row 2, column 1. Each list below gets the same row and column as
             ' the label of the same index. There are eight labels but only seven lists, so the
             ' last cell (row 3, column 1) is given only a label.
-            Grid.SetRow(Me.GetTagesTitel01, 0)
-            Grid.SetColumn(Me.GetTagesTitel01, 0)
-            Grid.SetRow(Me.GetTagesTitel02, 0)
-            Grid.SetColumn(Me.GetTagesTitel02, 1)
+            Grid.SetRow(Me.TagesTitel01, 0)
+            Grid.SetColumn(Me.TagesTitel01, 0)
+            Grid.SetRow(Me.TagesTitel02, 0)
+            Grid.SetColumn(Me.TagesTitel02, 1)
             Grid.SetRow(Me.HeaderLabel, 1)
             Grid.SetColumn(Me.HeaderLabel, 0)
             Grid.SetRow(Me.TitleLabel, 1)
@@ -143,10 +143,10 @@ Partial Public Class PivotWeek
             ' Every element is placed again because its Grid.Row and Grid.Column keep the values
             ' from the previous orientation. A landscape column of 2 or 3 left unchanged would be
             ' clamped into the last of the two portrait columns instead of the intended cell.
-            Grid.SetRow(Me.GetListBox01, 0)
-            Grid.SetColumn(Me.GetListBox01, 0)
-            Grid.SetRow(Me.GetListBox02, 0)
-            Grid.SetColumn(Me.GetListBox02, 1)
+            Grid.SetRow(Me.ListBox01, 0)
+            Grid.SetColumn(Me.ListBox01, 0)
+            Grid.SetRow(Me.PrimaryList, 0)
+            Grid.SetColumn(Me.PrimaryList, 1)
             Grid.SetRow(Me.ContentList, 1)
             Grid.SetColumn(Me.ContentList, 0)
             Grid.SetRow(Me.DayList, 1)
@@ -159,14 +159,14 @@ Partial Public Class PivotWeek
             Grid.SetColumn(Me.YearList, 0)
             ' The second panel gets the same two-by-four shape with its own new definitions, and
             ' its items follow the same k \ 2, k Mod 2 placement.
-            Me.ContentGrid().ColumnDefinitions.Clear()
-            Me.ContentGrid().ColumnDefinitions.Add(cd3)
-            Me.ContentGrid().ColumnDefinitions.Add(cd4)
-            Me.ContentGrid().RowDefinitions.Clear()
-            Me.ContentGrid().RowDefinitions.Add(rd5)
-            Me.ContentGrid().RowDefinitions.Add(rd6)
-            Me.ContentGrid().RowDefinitions.Add(rd7)
-            Me.ContentGrid().RowDefinitions.Add(rd8)
+            Me.ContentGrid.ColumnDefinitions.Clear()
+            Me.ContentGrid.ColumnDefinitions.Add(cd3)
+            Me.ContentGrid.ColumnDefinitions.Add(cd4)
+            Me.ContentGrid.RowDefinitions.Clear()
+            Me.ContentGrid.RowDefinitions.Add(rd5)
+            Me.ContentGrid.RowDefinitions.Add(rd6)
+            Me.ContentGrid.RowDefinitions.Add(rd7)
+            Me.ContentGrid.RowDefinitions.Add(rd8)
             Grid.SetRow(Me.HintLabel, 0)
             Grid.SetColumn(Me.HintLabel, 0)
             Grid.SetRow(Me.NoteLabel, 0)
@@ -197,128 +197,128 @@ Partial Public Class PivotWeek
             Grid.SetColumn(Me.ViewList, 1)
             Grid.SetRow(Me.ChoiceList, 3)
             Grid.SetColumn(Me.ChoiceList, 0)
-            Me.GetHeaderGrid().ColumnDefinitions.Clear()
-            Me.GetHeaderGrid().ColumnDefinitions.Add(cd5)
-            Me.GetHeaderGrid().ColumnDefinitions.Add(cd6)
-            Me.GetHeaderGrid().RowDefinitions.Clear()
-            Me.GetHeaderGrid().RowDefinitions.Add(rd9)
-            Me.GetHeaderGrid().RowDefinitions.Add(rd10)
-            Me.GetHeaderGrid().RowDefinitions.Add(rd11)
-            Me.GetHeaderGrid().RowDefinitions.Add(rd12)
-            Grid.SetRow(Me.GetTitleText, 0)
-            Grid.SetColumn(Me.GetTitleText, 0)
-            Grid.SetRow(Me.GetFirstText, 0)
-            Grid.SetColumn(Me.GetFirstText, 1)
-            Grid.SetRow(Me.GetSecondText, 1)
-            Grid.SetColumn(Me.GetSecondText, 0)
-            Grid.SetRow(Me.GetThirdText, 1)
-            Grid.SetColumn(Me.GetThirdText, 1)
-            Grid.SetRow(Me.GetFourthText, 2)
-            Grid.SetColumn(Me.GetFourthText, 0)
-            Grid.SetRow(Me.GetFifthText, 2)
-            Grid.SetColumn(Me.GetFifthText, 1)
-            Grid.SetRow(Me.GetSixthText, 3)
-            Grid.SetColumn(Me.GetSixthText, 0)
-            Grid.SetRow(Me.GetSeventhText, 3)
-            Grid.SetColumn(Me.GetSeventhText, 1)
-            Grid.SetRow(Me.GetFirstList, 0)
-            Grid.SetColumn(Me.GetFirstList, 0)
-            Grid.SetRow(Me.GetSecondList, 0)
-            Grid.SetColumn(Me.GetSecondList, 1)
-            Grid.SetRow(Me.GetThirdList, 1)
-            Grid.SetColumn(Me.GetThirdList, 0)
-            Grid.SetRow(Me.GetFourthList, 1)
-            Grid.SetColumn(Me.GetFourthList, 1)
-            Grid.SetRow(Me.GetFifthList, 2)
-            Grid.SetColumn(Me.GetFifthList, 0)
-            Grid.SetRow(Me.GetSixthList, 2)
-            Grid.SetColumn(Me.GetSixthList, 1)
-            Grid.SetRow(Me.GetSeventhList, 3)
-            Grid.SetColumn(Me.GetSeventhList, 0)
-            Me.GetFooterGrid().ColumnDefinitions.Clear()
-            Me.GetFooterGrid().ColumnDefinitions.Add(cd7)
-            Me.GetFooterGrid().ColumnDefinitions.Add(cd8)
-            Me.GetFooterGrid().RowDefinitions.Clear()
-            Me.GetFooterGrid().RowDefinitions.Add(rd13)
-            Me.GetFooterGrid().RowDefinitions.Add(rd14)
-            Me.GetFooterGrid().RowDefinitions.Add(rd15)
-            Me.GetFooterGrid().RowDefinitions.Add(rd16)
-            Grid.SetRow(Me.GetTwelfthText, 0)
-            Grid.SetColumn(Me.GetTwelfthText, 0)
-            Grid.SetRow(Me.GetEighthText, 0)
-            Grid.SetColumn(Me.GetEighthText, 1)
-            Grid.SetRow(Me.GetNinthText, 1)
-            Grid.SetColumn(Me.GetNinthText, 0)
-            Grid.SetRow(Me.GetEleventhText, 1)
-            Grid.SetColumn(Me.GetEleventhText, 1)
-            Grid.SetRow(Me.GetTenthText, 2)
-            Grid.SetColumn(Me.GetTenthText, 0)
-            Grid.SetRow(Me.get_TitleText, 2)
-            Grid.SetColumn(Me.get_TitleText, 1)
-            Grid.SetRow(Me.get_WeekHeader, 3)
-            Grid.SetColumn(Me.get_WeekHeader, 0)
-            Grid.SetRow(Me.get_EmptyStateText, 3)
-            Grid.SetColumn(Me.get_EmptyStateText, 1)
+            Me._weekThreeContent.ColumnDefinitions.Clear()
+            Me._weekThreeContent.ColumnDefinitions.Add(cd5)
+            Me._weekThreeContent.ColumnDefinitions.Add(cd6)
+            Me._weekThreeContent.RowDefinitions.Clear()
+            Me._weekThreeContent.RowDefinitions.Add(rd9)
+            Me._weekThreeContent.RowDefinitions.Add(rd10)
+            Me._weekThreeContent.RowDefinitions.Add(rd11)
+            Me._weekThreeContent.RowDefinitions.Add(rd12)
+            Grid.SetRow(Me._weekThreeDay1Title, 0)
+            Grid.SetColumn(Me._weekThreeDay1Title, 0)
+            Grid.SetRow(Me._weekThreeDay2Title, 0)
+            Grid.SetColumn(Me._weekThreeDay2Title, 1)
+            Grid.SetRow(Me._weekThreeDay3Title, 1)
+            Grid.SetColumn(Me._weekThreeDay3Title, 0)
+            Grid.SetRow(Me._weekThreeDay4Title, 1)
+            Grid.SetColumn(Me._weekThreeDay4Title, 1)
+            Grid.SetRow(Me._weekThreeDay5Title, 2)
+            Grid.SetColumn(Me._weekThreeDay5Title, 0)
+            Grid.SetRow(Me._weekThreeDay6Title, 2)
+            Grid.SetColumn(Me._weekThreeDay6Title, 1)
+            Grid.SetRow(Me._weekThreeDay7Title, 3)
+            Grid.SetColumn(Me._weekThreeDay7Title, 0)
+            Grid.SetRow(Me._weekThreeHeader, 3)
+            Grid.SetColumn(Me._weekThreeHeader, 1)
+            Grid.SetRow(Me._weekThreeDay1List, 0)
+            Grid.SetColumn(Me._weekThreeDay1List, 0)
+            Grid.SetRow(Me._weekThreeDay2List, 0)
+            Grid.SetColumn(Me._weekThreeDay2List, 1)
+            Grid.SetRow(Me._weekThreeDay3List, 1)
+            Grid.SetColumn(Me._weekThreeDay3List, 0)
+            Grid.SetRow(Me._weekThreeDay4List, 1)
+            Grid.SetColumn(Me._weekThreeDay4List, 1)
+            Grid.SetRow(Me._weekThreeDay5List, 2)
+            Grid.SetColumn(Me._weekThreeDay5List, 0)
+            Grid.SetRow(Me._weekThreeDay6List, 2)
+            Grid.SetColumn(Me._weekThreeDay6List, 1)
+            Grid.SetRow(Me._weekThreeDay7List, 3)
+            Grid.SetColumn(Me._weekThreeDay7List, 0)
+            Me._weekFourContent.ColumnDefinitions.Clear()
+            Me._weekFourContent.ColumnDefinitions.Add(cd7)
+            Me._weekFourContent.ColumnDefinitions.Add(cd8)
+            Me._weekFourContent.RowDefinitions.Clear()
+            Me._weekFourContent.RowDefinitions.Add(rd13)
+            Me._weekFourContent.RowDefinitions.Add(rd14)
+            Me._weekFourContent.RowDefinitions.Add(rd15)
+            Me._weekFourContent.RowDefinitions.Add(rd16)
+            Grid.SetRow(Me._weekFourDay1Title, 0)
+            Grid.SetColumn(Me._weekFourDay1Title, 0)
+            Grid.SetRow(Me._weekFourDay2Title, 0)
+            Grid.SetColumn(Me._weekFourDay2Title, 1)
+            Grid.SetRow(Me._weekFourDay3Title, 1)
+            Grid.SetColumn(Me._weekFourDay3Title, 0)
+            Grid.SetRow(Me._weekFourDay4Title, 1)
+            Grid.SetColumn(Me._weekFourDay4Title, 1)
+            Grid.SetRow(Me._weekFourDay5Title, 2)
+            Grid.SetColumn(Me._weekFourDay5Title, 0)
+            Grid.SetRow(Me.weekFourDay6Title, 2)
+            Grid.SetColumn(Me.weekFourDay6Title, 1)
+            Grid.SetRow(Me.weekFourDay7Title, 3)
+            Grid.SetColumn(Me.weekFourDay7Title, 0)
+            Grid.SetRow(Me.weekFourHeader, 3)
+            Grid.SetColumn(Me.weekFourHeader, 1)
 
-            Grid.SetRow(Me.GetEighthList, 0)
-            Grid.SetColumn(Me.GetEighthList, 0)
-            Grid.SetRow(Me.GetNinthList, 0)
-            Grid.SetColumn(Me.GetNinthList, 1)
-            Grid.SetRow(Me.GetTenthList, 1)
-            Grid.SetColumn(Me.GetTenthList, 0)
-            Grid.SetRow(Me.GetEleventhList, 1)
-            Grid.SetColumn(Me.GetEleventhList, 1)
-            Grid.SetRow(Me.GetTwelfthList, 2)
-            Grid.SetColumn(Me.GetTwelfthList, 0)
-            Grid.SetRow(Me.get_DayList, 2)
-            Grid.SetColumn(Me.get_DayList, 1)
-            Grid.SetRow(Me.get_TaskList, 3)
-            Grid.SetColumn(Me.get_TaskList, 0)
+            Grid.SetRow(Me._weekFourDay1List, 0)
+            Grid.SetColumn(Me._weekFourDay1List, 0)
+            Grid.SetRow(Me._weekFourDay2List, 0)
+            Grid.SetColumn(Me._weekFourDay2List, 1)
+            Grid.SetRow(Me._weekFourDay3List, 1)
+            Grid.SetColumn(Me._weekFourDay3List, 0)
+            Grid.SetRow(Me._weekFourDay4List, 1)
+            Grid.SetColumn(Me._weekFourDay4List, 1)
+            Grid.SetRow(Me._weekFourDay5List, 2)
+            Grid.SetColumn(Me._weekFourDay5List, 0)
+            Grid.SetRow(Me.weekFourDay6List, 2)
+            Grid.SetColumn(Me.weekFourDay6List, 1)
+            Grid.SetRow(Me.weekFourDay7List, 3)
+            Grid.SetColumn(Me.weekFourDay7List, 0)
 
 
             ' The label in the eighth cell of each panel is the one whose text depends on
             ' orientation. It shows the Monday to Thursday texts in portrait and the Friday,
             ' Saturday, Sunday and week title texts in landscape.
-            Me.TodayLabel().Text = _mondayText
-            Me.ActionLabel().Text = _tuesdayText
-            Me.GetSeventhText().Text = _wednesdayText
-            Me.get_EmptyStateText().Text = _thursdayText
+            Me.TodayLabel.Text = _mondayText
+            Me.ActionLabel.Text = _tuesdayText
+            Me._weekThreeHeader.Text = _wednesdayText
+            Me.weekFourHeader.Text = _thursdayText
 
             ' Portrait and landscape show complementary sets. Each of these 32 elements is set in
             ' both branches, 16 visible and 16 collapsed each time, so none keeps a visibility
             ' left over from the other orientation.
-            Me.HighlightBar().Visibility = Windows.Visibility.Visible
-            Me.AccentBar().Visibility = Windows.Visibility.Visible
-            Me.DividerBar().Visibility = Windows.Visibility.Visible
-            Me.FrameBar().Visibility = Windows.Visibility.Visible
-            Me.SeparatorBar().Visibility = Windows.Visibility.Collapsed
-            Me.ShadeBar().Visibility = Windows.Visibility.Collapsed
-            Me.BorderBar().Visibility = Windows.Visibility.Collapsed
-            Me.EdgeBar().Visibility = Windows.Visibility.Collapsed
-            Me.BackdropBar().Visibility = Windows.Visibility.Visible
-            Me.ProgressBar().Visibility = Windows.Visibility.Visible
-            Me.LegendBar().Visibility = Windows.Visibility.Visible
-            Me.GetFirstRectangle().Visibility = Windows.Visibility.Visible
-            Me.GetSecondRectangle().Visibility = Windows.Visibility.Collapsed
-            Me.GetThirdRectangle().Visibility = Windows.Visibility.Collapsed
-            Me.GetFourthRectangle().Visibility = Windows.Visibility.Collapsed
-            Me.GetFifthRectangle().Visibility = Windows.Visibility.Collapsed
-            Me.GetSixthRectangle().Visibility = Windows.Visibility.Visible
-            Me.GetSeventhRectangle().Visibility = Windows.Visibility.Visible
-            Me.GetEighthRectangle().Visibility = Windows.Visibility.Visible
-            Me.GetNinthRectangle().Visibility = Windows.Visibility.Visible
-            Me.GetTenthRectangle().Visibility = Windows.Visibility.Collapsed
-            Me.GetEleventhRectangle().Visibility = Windows.Visibility.Collapsed
-            Me.GetTwelfthRectangle().Visibility = Windows.Visibility.Collapsed
-            Me.GetThirteenthRectangle().Visibility = Windows.Visibility.Collapsed
-            Me.get_MondayMarker().Visibility = Windows.Visibility.Visible
-            Me.get_TuesdayMarker().Visibility = Windows.Visibility.Visible
-            Me.WednesdayMarker().Visibility = Windows.Visibility.Visible
-            Me.get_ThursdayMarker().Visibility = Windows.Visibility.Visible
-            Me.get_FridayMarker().Visibility = Windows.Visibility.Collapsed
-            Me.get_SaturdayMarker().Visibility = Windows.Visibility.Collapsed
-            Me.get_SundayMarker().Visibility = Windows.Visibility.Collapsed
-            Me.get_TodayMarker().Visibility = Windows.Visibility.Collapsed
+            Me.HighlightBar.Visibility = Windows.Visibility.Visible
+            Me.AccentBar.Visibility = Windows.Visibility.Visible
+            Me.DividerBar.Visibility = Windows.Visibility.Visible
+            Me.MarkerBar.Visibility = Windows.Visibility.Visible
+            Me.SeparatorBar.Visibility = Windows.Visibility.Collapsed
+            Me.ShadeBar.Visibility = Windows.Visibility.Collapsed
+            Me.BorderBar.Visibility = Windows.Visibility.Collapsed
+            Me.TrackBar.Visibility = Windows.Visibility.Collapsed
+            Me.BackdropBar.Visibility = Windows.Visibility.Visible
+            Me.ProgressBar.Visibility = Windows.Visibility.Visible
+            Me.LegendBar.Visibility = Windows.Visibility.Visible
+            Me._weekTwoBarHor3Primary.Visibility = Windows.Visibility.Visible
+            Me._weekTwoBarVertLight.Visibility = Windows.Visibility.Collapsed
+            Me._weekTwoBarHor1Light.Visibility = Windows.Visibility.Collapsed
+            Me._weekTwoBarHor2Light.Visibility = Windows.Visibility.Collapsed
+            Me._weekTwoBarHor3Light.Visibility = Windows.Visibility.Collapsed
+            Me._weekThreeBarVertPrimary.Visibility = Windows.Visibility.Visible
+            Me._weekThreeBarHor1Primary.Visibility = Windows.Visibility.Visible
+            Me._weekThreeBarHor2Primary.Visibility = Windows.Visibility.Visible
+            Me._weekThreeBarHor3Primary.Visibility = Windows.Visibility.Visible
+            Me._weekThreeBarVertLight.Visibility = Windows.Visibility.Collapsed
+            Me._weekThreeBarHor1Light.Visibility = Windows.Visibility.Collapsed
+            Me._weekThreeBarHor2Light.Visibility = Windows.Visibility.Collapsed
+            Me._weekThreeBarHor3Light.Visibility = Windows.Visibility.Collapsed
+            Me.weekFourBarVertPrimary.Visibility = Windows.Visibility.Visible
+            Me.weekFourBarHor1Primary.Visibility = Windows.Visibility.Visible
+            Me.weekFourBarHor2Primary.Visibility = Windows.Visibility.Visible
+            Me.ThursdayMarker.Visibility = Windows.Visibility.Visible
+            Me.weekFourBarVertLight.Visibility = Windows.Visibility.Collapsed
+            Me.weekFourBarHor1Light.Visibility = Windows.Visibility.Collapsed
+            Me.weekFourBarHor2Light.Visibility = Windows.Visibility.Collapsed
+            Me.weekFourBarHor3Light.Visibility = Windows.Visibility.Collapsed
 
         Else
             '' Paysage
@@ -330,71 +330,71 @@ Partial Public Class PivotWeek
             ' four bars sized in the portrait branch are all collapsed below, so their heights
             ' from portrait do not show.
             If (Not _contentAltRowsToggled) Then
-                Me.GetContentPanel1().Height = _compactHeight
-                Me.GetContentPanel1().Width = _altContentWidth
+                Me.ContentPanel1.Height = _compactHeight
+                Me.ContentPanel1.Width = _altContentWidth
             Else
-                Me.GetContentPanel1().Height = _expandedHeight
-                Me.GetContentPanel1().Width = _altContentWidth
+                Me.ContentPanel1.Height = _expandedHeight
+                Me.ContentPanel1.Width = _altContentWidth
             End If
 
             If (Not _isSelectionChanged) Then
-                Me.ContentGrid().Height = _compactHeight
-                Me.ContentGrid().Width = _altContentWidth
+                Me.ContentGrid.Height = _compactHeight
+                Me.ContentGrid.Width = _altContentWidth
             Else
-                Me.ContentGrid().Height = _expandedHeight
-                Me.ContentGrid().Width = _altContentWidth
+                Me.ContentGrid.Height = _expandedHeight
+                Me.ContentGrid.Width = _altContentWidth
             End If
 
             If (Not _isEditMode) Then
-                Me.GetHeaderGrid().Height = _compactHeight
-                Me.GetHeaderGrid().Width = _altContentWidth
+                Me._weekThreeContent.Height = _compactHeight
+                Me._weekThreeContent.Width = _altContentWidth
             Else
-                Me.GetHeaderGrid().Height = _expandedHeight
-                Me.GetHeaderGrid().Width = _altContentWidth
+                Me._weekThreeContent.Height = _expandedHeight
+                Me._weekThreeContent.Width = _altContentWidth
             End If
 
             If (Not _isFirstLoad) Then
-                Me.GetFooterGrid().Height = _compactHeight
-                Me.GetFooterGrid().Width = _altContentWidth
+                Me._weekFourContent.Height = _compactHeight
+                Me._weekFourContent.Width = _altContentWidth
             Else
-                Me.GetFooterGrid().Height = _expandedHeight
-                Me.GetFooterGrid().Width = _altContentWidth
+                Me._weekFourContent.Height = _expandedHeight
+                Me._weekFourContent.Width = _altContentWidth
             End If
 
             ' This branch sets visibility before rebuilding the grids, while the portrait branch
             ' does it after. Both branches finish in the same state.
-            Me.HighlightBar().Visibility = Windows.Visibility.Collapsed
-            Me.AccentBar().Visibility = Windows.Visibility.Collapsed
-            Me.DividerBar().Visibility = Windows.Visibility.Collapsed
-            Me.FrameBar().Visibility = Windows.Visibility.Collapsed
-            Me.SeparatorBar().Visibility = Windows.Visibility.Visible
-            Me.ShadeBar().Visibility = Windows.Visibility.Visible
-            Me.BorderBar().Visibility = Windows.Visibility.Visible
-            Me.EdgeBar().Visibility = Windows.Visibility.Visible
-            Me.BackdropBar().Visibility = Windows.Visibility.Collapsed
-            Me.ProgressBar().Visibility = Windows.Visibility.Collapsed
-            Me.LegendBar().Visibility = Windows.Visibility.Collapsed
-            Me.GetFirstRectangle().Visibility = Windows.Visibility.Collapsed
-            Me.GetSecondRectangle().Visibility = Windows.Visibility.Visible
-            Me.GetThirdRectangle().Visibility = Windows.Visibility.Visible
-            Me.GetFourthRectangle().Visibility = Windows.Visibility.Visible
-            Me.GetFifthRectangle().Visibility = Windows.Visibility.Visible
-            Me.GetSixthRectangle().Visibility = Windows.Visibility.Collapsed
-            Me.GetSeventhRectangle().Visibility = Windows.Visibility.Collapsed
-            Me.GetEighthRectangle().Visibility = Windows.Visibility.Collapsed
-            Me.GetNinthRectangle().Visibility = Windows.Visibility.Collapsed
-            Me.GetTenthRectangle().Visibility = Windows.Visibility.Visible
-            Me.GetEleventhRectangle().Visibility = Windows.Visibility.Visible
-            Me.GetTwelfthRectangle().Visibility = Windows.Visibility.Visible
-            Me.GetThirteenthRectangle().Visibility = Windows.Visibility.Visible
-            Me.get_MondayMarker().Visibility = Windows.Visibility.Collapsed
-            Me.get_TuesdayMarker().Visibility = Windows.Visibility.Collapsed
-            Me.WednesdayMarker().Visibility = Windows.Visibility.Collapsed
-            Me.get_ThursdayMarker().Visibility = Windows.Visibility.Collapsed
-            Me.get_FridayMarker().Visibility = Windows.Visibility.Visible
-            Me.get_SaturdayMarker().Visibility = Windows.Visibility.Visible
-            Me.get_SundayMarker().Visibility = Windows.Visibility.Visible
-            Me.get_TodayMarker().Visibility = Windows.Visibility.Visible
+            Me.HighlightBar.Visibility = Windows.Visibility.Collapsed
+            Me.AccentBar.Visibility = Windows.Visibility.Collapsed
+            Me.DividerBar.Visibility = Windows.Visibility.Collapsed
+            Me.MarkerBar.Visibility = Windows.Visibility.Collapsed
+            Me.SeparatorBar.Visibility = Windows.Visibility.Visible
+            Me.ShadeBar.Visibility = Windows.Visibility.Visible
+            Me.BorderBar.Visibility = Windows.Visibility.Visible
+            Me.TrackBar.Visibility = Windows.Visibility.Visible
+            Me.BackdropBar.Visibility = Windows.Visibility.Collapsed
+            Me.ProgressBar.Visibility = Windows.Visibility.Collapsed
+            Me.LegendBar.Visibility = Windows.Visibility.Collapsed
+            Me._weekTwoBarHor3Primary.Visibility = Windows.Visibility.Collapsed
+            Me._weekTwoBarVertLight.Visibility = Windows.Visibility.Visible
+            Me._weekTwoBarHor1Light.Visibility = Windows.Visibility.Visible
+            Me._weekTwoBarHor2Light.Visibility = Windows.Visibility.Visible
+            Me._weekTwoBarHor3Light.Visibility = Windows.Visibility.Visible
+            Me._weekThreeBarVertPrimary.Visibility = Windows.Visibility.Collapsed
+            Me._weekThreeBarHor1Primary.Visibility = Windows.Visibility.Collapsed
+            Me._weekThreeBarHor2Primary.Visibility = Windows.Visibility.Collapsed
+            Me._weekThreeBarHor3Primary.Visibility = Windows.Visibility.Collapsed
+            Me._weekThreeBarVertLight.Visibility = Windows.Visibility.Visible
+            Me._weekThreeBarHor1Light.Visibility = Windows.Visibility.Visible
+            Me._weekThreeBarHor2Light.Visibility = Windows.Visibility.Visible
+            Me._weekThreeBarHor3Light.Visibility = Windows.Visibility.Visible
+            Me.weekFourBarVertPrimary.Visibility = Windows.Visibility.Collapsed
+            Me.weekFourBarHor1Primary.Visibility = Windows.Visibility.Collapsed
+            Me.weekFourBarHor2Primary.Visibility = Windows.Visibility.Collapsed
+            Me.ThursdayMarker.Visibility = Windows.Visibility.Collapsed
+            Me.weekFourBarVertLight.Visibility = Windows.Visibility.Visible
+            Me.weekFourBarHor1Light.Visibility = Windows.Visibility.Visible
+            Me.weekFourBarHor2Light.Visibility = Windows.Visibility.Visible
+            Me.weekFourBarHor3Light.Visibility = Windows.Visibility.Visible
 
             '' On définit la grille à 4 colonnes et 2 lignes
 
@@ -428,21 +428,21 @@ Partial Public Class PivotWeek
 
             ''''' Definition de la grille '''''
 
-            Me.GetContentPanel1().ColumnDefinitions.Clear()
-            Me.GetContentPanel1().ColumnDefinitions.Add(cd1)
-            Me.GetContentPanel1().ColumnDefinitions.Add(cd2)
-            Me.GetContentPanel1().ColumnDefinitions.Add(cd3)
-            Me.GetContentPanel1().ColumnDefinitions.Add(cd4)
-            Me.GetContentPanel1().RowDefinitions.Clear()
-            Me.GetContentPanel1().RowDefinitions.Add(rd1)
-            Me.GetContentPanel1().RowDefinitions.Add(rd2)
+            Me.ContentPanel1.ColumnDefinitions.Clear()
+            Me.ContentPanel1.ColumnDefinitions.Add(cd1)
+            Me.ContentPanel1.ColumnDefinitions.Add(cd2)
+            Me.ContentPanel1.ColumnDefinitions.Add(cd3)
+            Me.ContentPanel1.ColumnDefinitions.Add(cd4)
+            Me.ContentPanel1.RowDefinitions.Clear()
+            Me.ContentPanel1.RowDefinitions.Add(rd1)
+            Me.ContentPanel1.RowDefinitions.Add(rd2)
             ' Items keep the same order as in portrait, now four to a row: item k goes to row k \
             ' 4, column k Mod 4. The sixth item (k = 5) therefore moves from row 2, column 1 to
             ' row 1, column 1. The last cell, row 1 column 3, again holds only a label.
-            Grid.SetRow(Me.GetTagesTitel01, 0)
-            Grid.SetColumn(Me.GetTagesTitel01, 0)
-            Grid.SetRow(Me.GetTagesTitel02, 0)
-            Grid.SetColumn(Me.GetTagesTitel02, 1)
+            Grid.SetRow(Me.TagesTitel01, 0)
+            Grid.SetColumn(Me.TagesTitel01, 0)
+            Grid.SetRow(Me.TagesTitel02, 0)
+            Grid.SetColumn(Me.TagesTitel02, 1)
             Grid.SetRow(Me.HeaderLabel, 0)
             Grid.SetColumn(Me.HeaderLabel, 2)
             Grid.SetRow(Me.TitleLabel, 0)
@@ -455,10 +455,10 @@ Partial Public Class PivotWeek
             Grid.SetColumn(Me.CountLabel, 2)
             Grid.SetRow(Me.TodayLabel, 1)
             Grid.SetColumn(Me.TodayLabel, 3)
-            Grid.SetRow(Me.GetListBox01, 0)
-            Grid.SetColumn(Me.GetListBox01, 0)
-            Grid.SetRow(Me.GetListBox02, 0)
-            Grid.SetColumn(Me.GetListBox02, 1)
+            Grid.SetRow(Me.ListBox01, 0)
+            Grid.SetColumn(Me.ListBox01, 0)
+            Grid.SetRow(Me.PrimaryList, 0)
+            Grid.SetColumn(Me.PrimaryList, 1)
             Grid.SetRow(Me.ContentList, 0)
             Grid.SetColumn(Me.ContentList, 2)
             Grid.SetRow(Me.DayList, 0)
@@ -471,14 +471,14 @@ Partial Public Class PivotWeek
             Grid.SetColumn(Me.YearList, 2)
             ' The second panel gets the same four-by-two shape with its own definitions, and its
             ' items follow the same k \ 4, k Mod 4 placement.
-            Me.ContentGrid().ColumnDefinitions.Clear()
-            Me.ContentGrid().ColumnDefinitions.Add(cd5)
-            Me.ContentGrid().ColumnDefinitions.Add(cd6)
-            Me.ContentGrid().ColumnDefinitions.Add(cd7)
-            Me.ContentGrid().ColumnDefinitions.Add(cd8)
-            Me.ContentGrid().RowDefinitions.Clear()
-            Me.ContentGrid().RowDefinitions.Add(rd3)
-            Me.ContentGrid().RowDefinitions.Add(rd4)
+            Me.ContentGrid.ColumnDefinitions.Clear()
+            Me.ContentGrid.ColumnDefinitions.Add(cd5)
+            Me.ContentGrid.ColumnDefinitions.Add(cd6)
+            Me.ContentGrid.ColumnDefinitions.Add(cd7)
+            Me.ContentGrid.ColumnDefinitions.Add(cd8)
+            Me.ContentGrid.RowDefinitions.Clear()
+            Me.ContentGrid.RowDefinitions.Add(rd3)
+            Me.ContentGrid.RowDefinitions.Add(rd4)
             Grid.SetRow(Me.HintLabel, 0)
             Grid.SetColumn(Me.HintLabel, 0)
             Grid.SetRow(Me.NoteLabel, 0)
@@ -509,90 +509,90 @@ Partial Public Class PivotWeek
             Grid.SetColumn(Me.ViewList, 1)
             Grid.SetRow(Me.ChoiceList, 1)
             Grid.SetColumn(Me.ChoiceList, 2)
-            Me.GetHeaderGrid().ColumnDefinitions.Clear()
-            Me.GetHeaderGrid().ColumnDefinitions.Add(cd9)
-            Me.GetHeaderGrid().ColumnDefinitions.Add(cd10)
-            Me.GetHeaderGrid().ColumnDefinitions.Add(cd11)
-            Me.GetHeaderGrid().ColumnDefinitions.Add(cd12)
-            Me.GetHeaderGrid().RowDefinitions.Clear()
-            Me.GetHeaderGrid().RowDefinitions.Add(rd5)
-            Me.GetHeaderGrid().RowDefinitions.Add(rd6)
-            Grid.SetRow(Me.GetTitleText, 0)
-            Grid.SetColumn(Me.GetTitleText, 0)
-            Grid.SetRow(Me.GetFirstText, 0)
-            Grid.SetColumn(Me.GetFirstText, 1)
-            Grid.SetRow(Me.GetSecondText, 0)
-            Grid.SetColumn(Me.GetSecondText, 2)
-            Grid.SetRow(Me.GetThirdText, 0)
-            Grid.SetColumn(Me.GetThirdText, 3)
-            Grid.SetRow(Me.GetFourthText, 1)
-            Grid.SetColumn(Me.GetFourthText, 0)
-            Grid.SetRow(Me.GetFifthText, 1)
-            Grid.SetColumn(Me.GetFifthText, 1)
-            Grid.SetRow(Me.GetSixthText, 1)
-            Grid.SetColumn(Me.GetSixthText, 2)
-            Grid.SetRow(Me.GetSeventhText, 1)
-            Grid.SetColumn(Me.GetSeventhText, 3)
-            Grid.SetRow(Me.GetFirstList, 0)
-            Grid.SetColumn(Me.GetFirstList, 0)
-            Grid.SetRow(Me.GetSecondList, 0)
-            Grid.SetColumn(Me.GetSecondList, 1)
-            Grid.SetRow(Me.GetThirdList, 0)
-            Grid.SetColumn(Me.GetThirdList, 2)
-            Grid.SetRow(Me.GetFourthList, 0)
-            Grid.SetColumn(Me.GetFourthList, 3)
-            Grid.SetRow(Me.GetFifthList, 1)
-            Grid.SetColumn(Me.GetFifthList, 0)
-            Grid.SetRow(Me.GetSixthList, 1)
-            Grid.SetColumn(Me.GetSixthList, 1)
-            Grid.SetRow(Me.GetSeventhList, 1)
-            Grid.SetColumn(Me.GetSeventhList, 2)
-            Me.GetFooterGrid().ColumnDefinitions.Clear()
-            Me.GetFooterGrid().ColumnDefinitions.Add(cd13)
-            Me.GetFooterGrid().ColumnDefinitions.Add(cd14)
-            Me.GetFooterGrid().ColumnDefinitions.Add(cd15)
-            Me.GetFooterGrid().ColumnDefinitions.Add(cd16)
-            Me.GetFooterGrid().RowDefinitions.Clear()
-            Me.GetFooterGrid().RowDefinitions.Add(rd7)
-            Me.GetFooterGrid().RowDefinitions.Add(rd8)
-            Grid.SetRow(Me.GetTwelfthText, 0)
-            Grid.SetColumn(Me.GetTwelfthText, 0)
-            Grid.SetRow(Me.GetEighthText, 0)
-            Grid.SetColumn(Me.GetEighthText, 1)
-            Grid.SetRow(Me.GetNinthText, 0)
-            Grid.SetColumn(Me.GetNinthText, 2)
-            Grid.SetRow(Me.GetEleventhText, 0)
-            Grid.SetColumn(Me.GetEleventhText, 3)
-            Grid.SetRow(Me.GetTenthText, 1)
-            Grid.SetColumn(Me.GetTenthText, 0)
-            Grid.SetRow(Me.get_TitleText, 1)
-            Grid.SetColumn(Me.get_TitleText, 1)
-            Grid.SetRow(Me.get_WeekHeader, 1)
-            Grid.SetColumn(Me.get_WeekHeader, 2)
-            Grid.SetRow(Me.get_EmptyStateText, 1)
-            Grid.SetColumn(Me.get_EmptyStateText, 3)
+            Me._weekThreeContent.ColumnDefinitions.Clear()
+            Me._weekThreeContent.ColumnDefinitions.Add(cd9)
+            Me._weekThreeContent.ColumnDefinitions.Add(cd10)
+            Me._weekThreeContent.ColumnDefinitions.Add(cd11)
+            Me._weekThreeContent.ColumnDefinitions.Add(cd12)
+            Me._weekThreeContent.RowDefinitions.Clear()
+            Me._weekThreeContent.RowDefinitions.Add(rd5)
+            Me._weekThreeContent.RowDefinitions.Add(rd6)
+            Grid.SetRow(Me._weekThreeDay1Title, 0)
+            Grid.SetColumn(Me._weekThreeDay1Title, 0)
+            Grid.SetRow(Me._weekThreeDay2Title, 0)
+            Grid.SetColumn(Me._weekThreeDay2Title, 1)
+            Grid.SetRow(Me._weekThreeDay3Title, 0)
+            Grid.SetColumn(Me._weekThreeDay3Title, 2)
+            Grid.SetRow(Me._weekThreeDay4Title, 0)
+            Grid.SetColumn(Me._weekThreeDay4Title, 3)
+            Grid.SetRow(Me._weekThreeDay5Title, 1)
+            Grid.SetColumn(Me._weekThreeDay5Title, 0)
+            Grid.SetRow(Me._weekThreeDay6Title, 1)
+            Grid.SetColumn(Me._weekThreeDay6Title, 1)
+            Grid.SetRow(Me._weekThreeDay7Title, 1)
+            Grid.SetColumn(Me._weekThreeDay7Title, 2)
+            Grid.SetRow(Me._weekThreeHeader, 1)
+            Grid.SetColumn(Me._weekThreeHeader, 3)
+            Grid.SetRow(Me._weekThreeDay1List, 0)
+            Grid.SetColumn(Me._weekThreeDay1List, 0)
+            Grid.SetRow(Me._weekThreeDay2List, 0)
+            Grid.SetColumn(Me._weekThreeDay2List, 1)
+            Grid.SetRow(Me._weekThreeDay3List, 0)
+            Grid.SetColumn(Me._weekThreeDay3List, 2)
+            Grid.SetRow(Me._weekThreeDay4List, 0)
+            Grid.SetColumn(Me._weekThreeDay4List, 3)
+            Grid.SetRow(Me._weekThreeDay5List, 1)
+            Grid.SetColumn(Me._weekThreeDay5List, 0)
+            Grid.SetRow(Me._weekThreeDay6List, 1)
+            Grid.SetColumn(Me._weekThreeDay6List, 1)
+            Grid.SetRow(Me._weekThreeDay7List, 1)
+            Grid.SetColumn(Me._weekThreeDay7List, 2)
+            Me._weekFourContent.ColumnDefinitions.Clear()
+            Me._weekFourContent.ColumnDefinitions.Add(cd13)
+            Me._weekFourContent.ColumnDefinitions.Add(cd14)
+            Me._weekFourContent.ColumnDefinitions.Add(cd15)
+            Me._weekFourContent.ColumnDefinitions.Add(cd16)
+            Me._weekFourContent.RowDefinitions.Clear()
+            Me._weekFourContent.RowDefinitions.Add(rd7)
+            Me._weekFourContent.RowDefinitions.Add(rd8)
+            Grid.SetRow(Me._weekFourDay1Title, 0)
+            Grid.SetColumn(Me._weekFourDay1Title, 0)
+            Grid.SetRow(Me._weekFourDay2Title, 0)
+            Grid.SetColumn(Me._weekFourDay2Title, 1)
+            Grid.SetRow(Me._weekFourDay3Title, 0)
+            Grid.SetColumn(Me._weekFourDay3Title, 2)
+            Grid.SetRow(Me._weekFourDay4Title, 0)
+            Grid.SetColumn(Me._weekFourDay4Title, 3)
+            Grid.SetRow(Me._weekFourDay5Title, 1)
+            Grid.SetColumn(Me._weekFourDay5Title, 0)
+            Grid.SetRow(Me.weekFourDay6Title, 1)
+            Grid.SetColumn(Me.weekFourDay6Title, 1)
+            Grid.SetRow(Me.weekFourDay7Title, 1)
+            Grid.SetColumn(Me.weekFourDay7Title, 2)
+            Grid.SetRow(Me.weekFourHeader, 1)
+            Grid.SetColumn(Me.weekFourHeader, 3)
 
-            Grid.SetRow(Me.GetEighthList, 0)
-            Grid.SetColumn(Me.GetEighthList, 0)
-            Grid.SetRow(Me.GetNinthList, 0)
-            Grid.SetColumn(Me.GetNinthList, 1)
-            Grid.SetRow(Me.GetTenthList, 0)
-            Grid.SetColumn(Me.GetTenthList, 2)
-            Grid.SetRow(Me.GetEleventhList, 0)
-            Grid.SetColumn(Me.GetEleventhList, 3)
-            Grid.SetRow(Me.GetTwelfthList, 1)
-            Grid.SetColumn(Me.GetTwelfthList, 0)
-            Grid.SetRow(Me.get_DayList, 1)
-            Grid.SetColumn(Me.get_DayList, 1)
-            Grid.SetRow(Me.get_TaskList, 1)
-            Grid.SetColumn(Me.get_TaskList, 2)
+            Grid.SetRow(Me._weekFourDay1List, 0)
+            Grid.SetColumn(Me._weekFourDay1List, 0)
+            Grid.SetRow(Me._weekFourDay2List, 0)
+            Grid.SetColumn(Me._weekFourDay2List, 1)
+            Grid.SetRow(Me._weekFourDay3List, 0)
+            Grid.SetColumn(Me._weekFourDay3List, 2)
+            Grid.SetRow(Me._weekFourDay4List, 0)
+            Grid.SetColumn(Me._weekFourDay4List, 3)
+            Grid.SetRow(Me._weekFourDay5List, 1)
+            Grid.SetColumn(Me._weekFourDay5List, 0)
+            Grid.SetRow(Me.weekFourDay6List, 1)
+            Grid.SetColumn(Me.weekFourDay6List, 1)
+            Grid.SetRow(Me.weekFourDay7List, 1)
+            Grid.SetColumn(Me.weekFourDay7List, 2)
 
             ' These are the same four labels as in portrait, now given the landscape texts.
             ' Without this step they would keep the texts set by the last portrait pass.
-            Me.TodayLabel().Text = _fridayText
-            Me.ActionLabel().Text = _saturdayText
-            Me.GetSeventhText().Text = _sundayText
-            Me.get_EmptyStateText().Text = _weekTitle
+            Me.TodayLabel.Text = _fridayText
+            Me.ActionLabel.Text = _saturdayText
+            Me._weekThreeHeader.Text = _sundayText
+            Me.weekFourHeader.Text = _weekTitle
         End If
     End Sub
 

@@ -79,7 +79,7 @@ Partial Public Class PivotWeek
 
     ''' <summary>
     ''' Same toggle as ToggleContentRowLayout, applied to ContentGrid. BackdropBar follows the first
-    ''' layout; ThirdRectangle, FourthRectangle and FifthRectangle follow the alternate one.
+    ''' layout; _weekTwoBarHor1Light, _weekTwoBarHor2Light and _weekTwoBarHor3Light follow the alternate one.
     ''' </summary>
     Private Sub ToggleMainRowLayout(ByVal e As Object, ByVal o As System.Windows.Input.GestureEventArgs)
         If _layoutPhase = 0 Then
@@ -118,9 +118,9 @@ Partial Public Class PivotWeek
             If _isSelectionChanged = False Then
                 ContentGrid.Height = _expandedHeight
                 ContentGrid.Width = _altContentWidth
-                ThirdRectangle.Height = _expandedHeight
-                FourthRectangle.Height = _expandedHeight
-                FifthRectangle.Height = _expandedHeight
+                _weekTwoBarHor1Light.Height = _expandedHeight
+                _weekTwoBarHor2Light.Height = _expandedHeight
+                _weekTwoBarHor3Light.Height = _expandedHeight
                 For Each rd As RowDefinition In ContentGrid.RowDefinitions
                     rd.Height = New GridLength(_middleRowHeight)
                 Next
@@ -128,9 +128,9 @@ Partial Public Class PivotWeek
             Else
                 ContentGrid.Height = _compactHeight
                 ContentGrid.Width = _altContentWidth
-                ThirdRectangle.Height = _compactHeight
-                FourthRectangle.Height = _compactHeight
-                FifthRectangle.Height = _compactHeight
+                _weekTwoBarHor1Light.Height = _compactHeight
+                _weekTwoBarHor2Light.Height = _compactHeight
+                _weekTwoBarHor3Light.Height = _compactHeight
                 For Each rd As RowDefinition In ContentGrid.RowDefinitions
                     rd.Height = New GridLength(_lastRowHeight)
                 Next
@@ -141,13 +141,13 @@ Partial Public Class PivotWeek
     End Sub
 
     ''' <summary>
-    ''' Same toggle as ToggleContentRowLayout, applied to HeaderGrid. SixthRectangle follows the
-    ''' first layout; EleventhRectangle, TwelfthRectangle and ThirteenthRectangle follow the
+    ''' Same toggle as ToggleContentRowLayout, applied to _weekThreeContent. _weekThreeBarVertPrimary follows the
+    ''' first layout; _weekThreeBarHor1Light, _weekThreeBarHor2Light and _weekThreeBarHor3Light follow the
     ''' alternate one.
     ''' </summary>
     Private Sub ToggleListRowLayout(ByVal e As Object, ByVal o As System.Windows.Input.GestureEventArgs)
         If _layoutPhase = 0 Then
-            HeaderGrid.RowDefinitions.Clear()
+            _weekThreeContent.RowDefinitions.Clear()
             Dim rowDef1 As RowDefinition
             Dim rowDef2 As RowDefinition
             Dim rowDef3 As RowDefinition
@@ -156,46 +156,46 @@ Partial Public Class PivotWeek
             rowDef2 = New RowDefinition()
             rowDef3 = New RowDefinition()
             rowDef4 = New RowDefinition()
-            HeaderGrid.RowDefinitions.Add(rowDef1)
-            HeaderGrid.RowDefinitions.Add(rowDef2)
-            HeaderGrid.RowDefinitions.Add(rowDef3)
-            HeaderGrid.RowDefinitions.Add(rowDef4)
+            _weekThreeContent.RowDefinitions.Add(rowDef1)
+            _weekThreeContent.RowDefinitions.Add(rowDef2)
+            _weekThreeContent.RowDefinitions.Add(rowDef3)
+            _weekThreeContent.RowDefinitions.Add(rowDef4)
 
             If _isNavigating = False Then
-                HeaderGrid.Height = _initialHeight
-                HeaderGrid.Width = _contentWidth
-                SixthRectangle.Height = _initialHeight
-                For Each rd As RowDefinition In HeaderGrid.RowDefinitions
+                _weekThreeContent.Height = _initialHeight
+                _weekThreeContent.Width = _contentWidth
+                _weekThreeBarVertPrimary.Height = _initialHeight
+                For Each rd As RowDefinition In _weekThreeContent.RowDefinitions
                     rd.Height = New GridLength(_initialRowHeight)
                 Next
                 _isNavigating = True
             Else
-                HeaderGrid.Height = _collapsedHeight
-                HeaderGrid.Width = _contentWidth
-                SixthRectangle.Height = _collapsedHeight
-                For Each rd As RowDefinition In HeaderGrid.RowDefinitions
+                _weekThreeContent.Height = _collapsedHeight
+                _weekThreeContent.Width = _contentWidth
+                _weekThreeBarVertPrimary.Height = _collapsedHeight
+                For Each rd As RowDefinition In _weekThreeContent.RowDefinitions
                     rd.Height = New GridLength(168)
                 Next
                 _isNavigating = False
             End If
         Else
             If _isEditMode = False Then
-                HeaderGrid.Height = _expandedHeight
-                HeaderGrid.Width = _altContentWidth
-                EleventhRectangle.Height = _expandedHeight
-                TwelfthRectangle.Height = _expandedHeight
-                ThirteenthRectangle.Height = _expandedHeight
-                For Each rd As RowDefinition In HeaderGrid.RowDefinitions
+                _weekThreeContent.Height = _expandedHeight
+                _weekThreeContent.Width = _altContentWidth
+                _weekThreeBarHor1Light.Height = _expandedHeight
+                _weekThreeBarHor2Light.Height = _expandedHeight
+                _weekThreeBarHor3Light.Height = _expandedHeight
+                For Each rd As RowDefinition In _weekThreeContent.RowDefinitions
                     rd.Height = New GridLength(_middleRowHeight)
                 Next
                 _isEditMode = True
             Else
-                HeaderGrid.Height = _compactHeight
-                HeaderGrid.Width = _altContentWidth
-                EleventhRectangle.Height = _compactHeight
-                TwelfthRectangle.Height = _compactHeight
-                ThirteenthRectangle.Height = _compactHeight
-                For Each rd As RowDefinition In HeaderGrid.RowDefinitions
+                _weekThreeContent.Height = _compactHeight
+                _weekThreeContent.Width = _altContentWidth
+                _weekThreeBarHor1Light.Height = _compactHeight
+                _weekThreeBarHor2Light.Height = _compactHeight
+                _weekThreeBarHor3Light.Height = _compactHeight
+                For Each rd As RowDefinition In _weekThreeContent.RowDefinitions
                     rd.Height = New GridLength(_lastRowHeight)
                 Next
                 _isEditMode = False
@@ -205,12 +205,12 @@ Partial Public Class PivotWeek
     End Sub
 
     ''' <summary>
-    ''' Same toggle as ToggleContentRowLayout, applied to FooterGrid. MondayMarker follows the first
-    ''' layout; SaturdayMarker, SundayMarker and TodayMarker follow the alternate one.
+    ''' Same toggle as ToggleContentRowLayout, applied to _weekFourContent. weekFourBarVertPrimary follows the first
+    ''' layout; weekFourBarHor1Light, weekFourBarHor2Light and weekFourBarHor3Light follow the alternate one.
     ''' </summary>
     Private Sub ToggleTitleRowLayout(ByVal e As Object, ByVal o As System.Windows.Input.GestureEventArgs)
         If _layoutPhase = 0 Then
-            FooterGrid.RowDefinitions.Clear()
+            _weekFourContent.RowDefinitions.Clear()
             Dim rowDef1 As RowDefinition
             Dim rowDef2 As RowDefinition
             Dim rowDef3 As RowDefinition
@@ -219,46 +219,46 @@ Partial Public Class PivotWeek
             rowDef2 = New RowDefinition()
             rowDef3 = New RowDefinition()
             rowDef4 = New RowDefinition()
-            FooterGrid.RowDefinitions.Add(rowDef1)
-            FooterGrid.RowDefinitions.Add(rowDef2)
-            FooterGrid.RowDefinitions.Add(rowDef3)
-            FooterGrid.RowDefinitions.Add(rowDef4)
+            _weekFourContent.RowDefinitions.Add(rowDef1)
+            _weekFourContent.RowDefinitions.Add(rowDef2)
+            _weekFourContent.RowDefinitions.Add(rowDef3)
+            _weekFourContent.RowDefinitions.Add(rowDef4)
 
             If _isDirty = False Then
-                FooterGrid.Height = _initialHeight
-                FooterGrid.Width = _contentWidth
-                MondayMarker.Height = _initialHeight
-                For Each rd As RowDefinition In FooterGrid.RowDefinitions
+                _weekFourContent.Height = _initialHeight
+                _weekFourContent.Width = _contentWidth
+                weekFourBarVertPrimary.Height = _initialHeight
+                For Each rd As RowDefinition In _weekFourContent.RowDefinitions
                     rd.Height = New GridLength(_initialRowHeight)
                 Next
                 _isDirty = True
             Else
-                FooterGrid.Height = _collapsedHeight
-                FooterGrid.Width = _contentWidth
-                MondayMarker.Height = _collapsedHeight
-                For Each rd As RowDefinition In FooterGrid.RowDefinitions
+                _weekFourContent.Height = _collapsedHeight
+                _weekFourContent.Width = _contentWidth
+                weekFourBarVertPrimary.Height = _collapsedHeight
+                For Each rd As RowDefinition In _weekFourContent.RowDefinitions
                     rd.Height = New GridLength(168)
                 Next
                 _isDirty = False
             End If
         Else
             If _isFirstLoad = False Then
-                FooterGrid.Height = _expandedHeight
-                FooterGrid.Width = _altContentWidth
-                SaturdayMarker.Height = _expandedHeight
-                SundayMarker.Height = _expandedHeight
-                TodayMarker.Height = _expandedHeight
-                For Each rd As RowDefinition In FooterGrid.RowDefinitions
+                _weekFourContent.Height = _expandedHeight
+                _weekFourContent.Width = _altContentWidth
+                weekFourBarHor1Light.Height = _expandedHeight
+                weekFourBarHor2Light.Height = _expandedHeight
+                weekFourBarHor3Light.Height = _expandedHeight
+                For Each rd As RowDefinition In _weekFourContent.RowDefinitions
                     rd.Height = New GridLength(_middleRowHeight)
                 Next
                 _isFirstLoad = True
             Else
-                FooterGrid.Height = _compactHeight
-                FooterGrid.Width = _altContentWidth
-                SaturdayMarker.Height = _compactHeight
-                SundayMarker.Height = _compactHeight
-                TodayMarker.Height = _compactHeight
-                For Each rd As RowDefinition In FooterGrid.RowDefinitions
+                _weekFourContent.Height = _compactHeight
+                _weekFourContent.Width = _altContentWidth
+                weekFourBarHor1Light.Height = _compactHeight
+                weekFourBarHor2Light.Height = _compactHeight
+                weekFourBarHor3Light.Height = _compactHeight
+                For Each rd As RowDefinition In _weekFourContent.RowDefinitions
                     rd.Height = New GridLength(_lastRowHeight)
                 Next
                 _isFirstLoad = False

@@ -208,8 +208,8 @@ Partial Public Class PivotWeek
         _expandedHeight = 360 * MainPage.ZoomFactorWeekView
         ' Tags 1 to 28 give each list a distinct number. Adding or reordering lists means keeping
         ' these numbers unique.
-        GetListBox01.Tag = 1
-        GetListBox02.Tag = 2
+        ListBox01.Tag = 1
+        PrimaryList.Tag = 2
         ContentList.Tag = 3
         DayList.Tag = 4
         WeekList.Tag = 5
@@ -222,20 +222,20 @@ Partial Public Class PivotWeek
         GroupList.Tag = 12
         ViewList.Tag = 13
         ChoiceList.Tag = 14
-        GetFirstList.Tag = 15
-        GetSecondList.Tag = 16
-        GetThirdList.Tag = 17
-        GetFourthList.Tag = 18
-        GetFifthList.Tag = 19
-        GetSixthList.Tag = 20
-        GetSeventhList.Tag = 21
-        GetEighthList.Tag = 22
-        GetNinthList.Tag = 23
-        GetTenthList.Tag = 24
-        GetEleventhList.Tag = 25
-        GetTwelfthList.Tag = 26
-        get_DayList.Tag = 27
-        get_TaskList.Tag = 28
+        _weekThreeDay1List.Tag = 15
+        _weekThreeDay2List.Tag = 16
+        _weekThreeDay3List.Tag = 17
+        _weekThreeDay4List.Tag = 18
+        _weekThreeDay5List.Tag = 19
+        _weekThreeDay6List.Tag = 20
+        _weekThreeDay7List.Tag = 21
+        _weekFourDay1List.Tag = 22
+        _weekFourDay2List.Tag = 23
+        _weekFourDay3List.Tag = 24
+        _weekFourDay4List.Tag = 25
+        _weekFourDay5List.Tag = 26
+        weekFourDay6List.Tag = 27
+        weekFourDay7List.Tag = 28
 
         MainPage.ErsterAufruf = False
 
@@ -257,7 +257,7 @@ Partial Public Class PivotWeek
         If appSettings.ContainsKey("CalendarData") Then
             appSettings.Remove("CalendarData")
         End If
-        appSettings.Add("CalendarData", Me.GetWeekPivot().SelectedIndex)
+        appSettings.Add("CalendarData", Me.WeekPivot.SelectedIndex)
     End Sub
 
     Public Shared Function FirstDayOfWeek(dtNow As DateTime) As DateTime

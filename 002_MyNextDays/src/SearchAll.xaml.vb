@@ -99,7 +99,7 @@ Partial Public Class Page3
                 ' outside myList throws here and is swallowed, so no navigation happens.
                 MainPage.mySelectedItemIndex = val - 1
                 MainPage.ListApp = MainPage.myList(val - 1) 'selection
-                NavigationService.Navigate(New Uri("/Termindetails.xaml", UriKind.Relative))
+                NavigationService.Navigate(New Uri("/AppointmentDetails.xaml", UriKind.Relative))
             Catch
             End Try
 
@@ -264,7 +264,7 @@ Partial Public Class Page3
 
         MainPage.ListApp = selectedApp
         MainPage.mySelectedItemIndex = -1
-        NavigationService.Navigate(New Uri("/Termindetails.xaml", UriKind.Relative))
+        NavigationService.Navigate(New Uri("/AppointmentDetails.xaml", UriKind.Relative))
 
     End Sub
 

@@ -12,7 +12,7 @@ Partial Public Class Settings
 
         MainPage.BackFromSettings = True
 
-        remove_marketplace(Nothing, Nothing)
+        OnNavigatedNoOp(Nothing, Nothing)
 
         ' A set word is added with the currently selected colour before the list is rebuilt, so it
         ' shows up immediately.
@@ -22,7 +22,7 @@ Partial Public Class Settings
 
         ' The list is cleared and rebuilt from WortListe each time, so it shows the current words
         ' only once.
-        TaskList().Items.Clear()
+        TaskList.Items.Clear()
         For Each wort As ColorItem In MainPage.WortListe
             Dim myListBoxItem As New ListBoxItem()
             Dim text As New TextBlock()
@@ -31,34 +31,34 @@ Partial Public Class Settings
 
             text.Foreground = wort.Color
             myListBoxItem.Content = text
-            TaskList().Items.Add(myListBoxItem)
+            TaskList.Items.Add(myListBoxItem)
         Next
 
 
-        GetColorPreview().Fill = MainPage.colorWeekStandard
-        ColorRectangle().Fill = MainPage.colorWeekFullday
-        AccentRectangle().Fill = MainPage.colorWeekFortsetzung
-        MarkerRectangle().Fill = MainPage.TileColor
-        ReminderToggle().IsChecked = MainPage.AccountsFarbe
+        HeaderRectangle.Fill = MainPage.colorWeekStandard
+        ColorRectangle.Fill = MainPage.colorWeekFullday
+        AccentRectangle.Fill = MainPage.colorWeekFortsetzung
+        MarkerRectangle.Fill = MainPage.TileColor
+        ReminderToggle.IsChecked = MainPage.AccountsFarbe
 
 
         ' Values outside 0 to 6 leave every start view button unchecked.
         Select Case MainPage.StartWithWeekView
 
             Case 0
-                WeeklyRadio().IsChecked = True
+                SetStartNormalRadio.IsChecked = True
             Case 1
-                GetStartWeekRadio().IsChecked = True
+                SetStartWeekRadio.IsChecked = True
             Case 2
-                GetStartMonthRadio().IsChecked = True
+                SetStartMonthRadio.IsChecked = True
             Case 3
-                GetStartWeekGraphRadio().IsChecked = True
+                SetStartWeekGraphRadio.IsChecked = True
             Case 4
-                GetStartDayGraphRadio().IsChecked = True
+                SetStartDayGraphRadio.IsChecked = True
             Case 5
-                DailyRadio().IsChecked = True
+                DailyRadio.IsChecked = True
             Case 6
-                GetStartThisWeekRadio().IsChecked = True
+                SetStartThisWeekRadio.IsChecked = True
         End Select
 
         MainPage.MainpageLoaded = True
@@ -66,16 +66,16 @@ Partial Public Class Settings
         ' Stored values below 2, including an unset 0, become 5, and that value is also written
         ' back to MainPage.
         If MainPage.DisplayDaysPerWeek < 2 Then MainPage.DisplayDaysPerWeek = 5
-        GetDisplayDaysPerWeekBox().Text = MainPage.DisplayDaysPerWeek.ToString
-        GetStartDisplayTextBox().Text = MainPage.DisplayStart.ToString
-        GetEndDisplayTextBox().Text = MainPage.DisplayEnde.ToString
+        SetDisplayDaysPerWeekBox.Text = MainPage.DisplayDaysPerWeek.ToString
+        SetStartDisplayTextBox.Text = MainPage.DisplayStart.ToString
+        SetEndDisplayTextBox.Text = MainPage.DisplayEnde.ToString
 
 
-        GetAppFrameFillToggle().IsChecked = MainPage.AppRahmenFill
-        GetNormalTileToggle().IsChecked = MainPage.ShowNormaltile
-        GetAllDayTileToggle().IsChecked = MainPage.ShowAlldaytile
-        GetMonthTileToggle().IsChecked = MainPage.ShowMonthtile
-        GetWeekTileToggle().IsChecked = MainPage.ShowWeektile
+        SetAppFrameFillToggle.IsChecked = MainPage.AppRahmenFill
+        SetNormalTileToggle.IsChecked = MainPage.ShowNormaltile
+        SetAllDayTileToggle.IsChecked = MainPage.ShowAlldaytile
+        SetMonthTileToggle.IsChecked = MainPage.ShowMonthtile
+        SetWeekTileToggle.IsChecked = MainPage.ShowWeektile
 
         generate_AccountRct()
 
@@ -83,7 +83,7 @@ Partial Public Class Settings
 
         ' The page runs this on every navigation to it, so the switches are cleared first to avoid
         ' duplicates.
-        GetDisplayPanel().Children.Clear()
+        SetDisplayPanel.Children.Clear()
         For Each acc In (New Appointments()).Accounts
 
             i += 1
@@ -99,23 +99,23 @@ Partial Public Class Settings
             End If
             Toggle.Name = i.ToString
             AddHandler Toggle.Click, AddressOf toggle_Button_Click
-            GetDisplayPanel().Children.Add(Toggle)
+            SetDisplayPanel.Children.Add(Toggle)
         Next
 
-        StartDateBox().Text = MainPage.NumZeilenPortraitMonatNormal.ToString
-        WochenzeilenPortraitMonatHoch().Text = MainPage.NumZeilenPortraitMonatHoch.ToString
+        StartDateBox.Text = MainPage.NumZeilenPortraitMonatNormal.ToString
+        EndDateBox.Text = MainPage.NumZeilenPortraitMonatHoch.ToString
 
-        AmountBox().Text = MainPage.NumSpaltenPortraitMonatNormal.ToString
-        NoteBox().Text = MainPage.NumSpaltenPortraitMonatHoch.ToString
+        AmountBox.Text = MainPage.NumSpaltenPortraitMonatNormal.ToString
+        NoteBox.Text = MainPage.NumSpaltenPortraitMonatHoch.ToString
 
-        TagBox().Text = MainPage.NumZeilenLandscapeMonatNormal.ToString
-        LocationBox().Text = MainPage.NumZeilenLandscapeMonatHoch.ToString
+        TagBox.Text = MainPage.NumZeilenLandscapeMonatNormal.ToString
+        LocationBox.Text = MainPage.NumZeilenLandscapeMonatHoch.ToString
 
-        LinkBox().Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString
-        SearchBox().Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString
+        LinkBox.Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString
+        SearchBox.Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString
 
-        GetMonthFontSizeBox().Text = MainPage.Monthfontsize.ToString
-        GetDayFontSizeBox().Text = MainPage.Dayfontsize.ToString
+        SetMonthFontSizeBox.Text = MainPage.Monthfontsize.ToString
+        SetDayFontSizeBox.Text = MainPage.Dayfontsize.ToString
 
 
     End Sub

@@ -21,10 +21,10 @@ Partial Public Class Settings
     ''' accounts 1 to 3 appear. Any account beyond the tenth is never shown.
     ''' </summary>
     Sub generate_AccountRct()
-        ' This call sits outside every Try, so if OptionsPanel() does not return a Panel, the
+        ' This call sits outside every Try, so if OptionsPanel does not return a Panel, the
         ' InvalidCastException leaves the method. The clear runs even when the colour option is
         ' off, so turning that option off empties the list.
-        DirectCast(OptionsPanel(), Panel).Children.Clear()
+        DirectCast(OptionsPanel, Panel).Children.Clear()
         ' Nothing is listed unless the account colour option is on. The panel has already been
         ' cleared above in either case.
         If (MainPage.AccountsFarbe = True) Then
@@ -37,7 +37,7 @@ Partial Public Class Settings
                 ' shows no entries.
                 If (MainPage.numAccounts > 0) Then
                     Dim stackPan As New StackPanel
-                    stackPan.Orientation = Orientation.Vertical
+                    stackPan.Orientation = System.Windows.Controls.Orientation.Vertical
                     stackPan.Name = Localization.ResourceVault.ReadEmbeddedString(44750)
                     Dim textBlockName As New TextBlock
                     With textBlockName
@@ -68,13 +68,13 @@ Partial Public Class Settings
                     ' the text.
                     stackPan.Children.Add(rect)
                     stackPan.Children.Add(textBlockName)
-                    DirectCast(OptionsPanel(), Panel).Children.Add(stackPan)
+                    DirectCast(OptionsPanel, Panel).Children.Add(stackPan)
                 End If
             Catch : End Try
             Try
                 If (MainPage.numAccounts > 1) Then
                     Dim stackPan As New StackPanel
-                    stackPan.Orientation = Orientation.Vertical
+                    stackPan.Orientation = System.Windows.Controls.Orientation.Vertical
                     stackPan.Name = Localization.ResourceVault.ReadEmbeddedString(44802)
                     Dim textBlockName As New TextBlock
                     With textBlockName
@@ -94,13 +94,13 @@ Partial Public Class Settings
                     AddHandler rect.Tap, AddressOf Me.OnSwatchTapped
                     stackPan.Children.Add(rect)
                     stackPan.Children.Add(textBlockName)
-                    DirectCast(OptionsPanel(), Panel).Children.Add(stackPan)
+                    DirectCast(OptionsPanel, Panel).Children.Add(stackPan)
                 End If
             Catch : End Try
             Try
                 If MainPage.numAccounts > 2 Then
                     Dim stackPan As New StackPanel
-                    stackPan.Orientation = Orientation.Vertical
+                    stackPan.Orientation = System.Windows.Controls.Orientation.Vertical
                     stackPan.Name = Localization.ResourceVault.ReadEmbeddedString(44838)
                     Dim textBlockName As New TextBlock
                     With textBlockName
@@ -120,13 +120,13 @@ Partial Public Class Settings
                     AddHandler rect.Tap, AddressOf Me.OnSwatchTapped
                     stackPan.Children.Add(rect)
                     stackPan.Children.Add(textBlockName)
-                    DirectCast(OptionsPanel(), Panel).Children.Add(stackPan)
+                    DirectCast(OptionsPanel, Panel).Children.Add(stackPan)
                 End If
             Catch : End Try
             Try
                 If (MainPage.numAccounts > 3) Then
                     Dim stackPan As New StackPanel
-                    stackPan.Orientation = Orientation.Vertical
+                    stackPan.Orientation = System.Windows.Controls.Orientation.Vertical
                     stackPan.Name = Localization.ResourceVault.ReadEmbeddedString(44874)
                     Dim textBlockName As New TextBlock
                     With textBlockName
@@ -146,13 +146,13 @@ Partial Public Class Settings
                     AddHandler rect.Tap, AddressOf Me.OnSwatchTapped
                     stackPan.Children.Add(rect)
                     stackPan.Children.Add(textBlockName)
-                    DirectCast(OptionsPanel(), Panel).Children.Add(stackPan)
+                    DirectCast(OptionsPanel, Panel).Children.Add(stackPan)
                 End If
             Catch : End Try
             Try
                 If (MainPage.numAccounts > 4) Then
                     Dim stackPan As New StackPanel
-                    stackPan.Orientation = Orientation.Vertical
+                    stackPan.Orientation = System.Windows.Controls.Orientation.Vertical
                     stackPan.Name = Localization.ResourceVault.ReadEmbeddedString(44910)
                     Dim textBlockName As New TextBlock
                     With textBlockName
@@ -172,13 +172,13 @@ Partial Public Class Settings
                     AddHandler rect.Tap, AddressOf Me.OnSwatchTapped
                     stackPan.Children.Add(rect)
                     stackPan.Children.Add(textBlockName)
-                    DirectCast(OptionsPanel(), Panel).Children.Add(stackPan)
+                    DirectCast(OptionsPanel, Panel).Children.Add(stackPan)
                 End If
             Catch : End Try
             Try
                 If (MainPage.numAccounts > 5) Then
                     Dim stackPan As New StackPanel
-                    stackPan.Orientation = Orientation.Vertical
+                    stackPan.Orientation = System.Windows.Controls.Orientation.Vertical
                     stackPan.Name = Localization.ResourceVault.ReadEmbeddedString(44946)
                     Dim textBlockName As New TextBlock
                     With textBlockName
@@ -198,13 +198,13 @@ Partial Public Class Settings
                     AddHandler rect.Tap, AddressOf Me.OnSwatchTapped
                     stackPan.Children.Add(rect)
                     stackPan.Children.Add(textBlockName)
-                    DirectCast(OptionsPanel(), Panel).Children.Add(stackPan)
+                    DirectCast(OptionsPanel, Panel).Children.Add(stackPan)
                 End If
             Catch : End Try
             Try
                 If (MainPage.numAccounts > 6) Then
                     Dim stackPan As New StackPanel
-                    stackPan.Orientation = Orientation.Vertical
+                    stackPan.Orientation = System.Windows.Controls.Orientation.Vertical
                     stackPan.Name = Localization.ResourceVault.ReadEmbeddedString(44982)
                     Dim textBlockName As New TextBlock
                     With textBlockName
@@ -224,13 +224,13 @@ Partial Public Class Settings
                     AddHandler rect.Tap, AddressOf Me.OnSwatchTapped
                     stackPan.Children.Add(rect)
                     stackPan.Children.Add(textBlockName)
-                    DirectCast(OptionsPanel(), Panel).Children.Add(stackPan)
+                    DirectCast(OptionsPanel, Panel).Children.Add(stackPan)
                 End If
             Catch : End Try
             Try
                 If (MainPage.numAccounts > 7) Then
                     Dim stackPan As New StackPanel
-                    stackPan.Orientation = Orientation.Vertical
+                    stackPan.Orientation = System.Windows.Controls.Orientation.Vertical
                     stackPan.Name = Localization.ResourceVault.ReadEmbeddedString(45018)
                     Dim textBlockName As New TextBlock
                     With textBlockName
@@ -250,13 +250,13 @@ Partial Public Class Settings
                     AddHandler rect.Tap, AddressOf Me.OnSwatchTapped
                     stackPan.Children.Add(rect)
                     stackPan.Children.Add(textBlockName)
-                    DirectCast(OptionsPanel(), Panel).Children.Add(stackPan)
+                    DirectCast(OptionsPanel, Panel).Children.Add(stackPan)
                 End If
             Catch : End Try
             Try
                 If (MainPage.numAccounts > 8) Then
                     Dim stackPan As New StackPanel
-                    stackPan.Orientation = Orientation.Vertical
+                    stackPan.Orientation = System.Windows.Controls.Orientation.Vertical
                     stackPan.Name = Localization.ResourceVault.ReadEmbeddedString(45054)
                     Dim textBlockName As New TextBlock
                     With textBlockName
@@ -276,14 +276,14 @@ Partial Public Class Settings
                     AddHandler rect.Tap, AddressOf Me.OnSwatchTapped
                     stackPan.Children.Add(rect)
                     stackPan.Children.Add(textBlockName)
-                    DirectCast(OptionsPanel(), Panel).Children.Add(stackPan)
+                    DirectCast(OptionsPanel, Panel).Children.Add(stackPan)
                 End If
             Catch : End Try
             Try
                 ' Account 10 is the last entry this method can show, whatever numAccounts holds.
                 If (MainPage.numAccounts > 9) Then
                     Dim stackPan As New StackPanel
-                    stackPan.Orientation = Orientation.Vertical
+                    stackPan.Orientation = System.Windows.Controls.Orientation.Vertical
                     stackPan.Name = Localization.ResourceVault.ReadEmbeddedString(45090)
                     Dim textBlockName As New TextBlock
                     With textBlockName
@@ -303,7 +303,7 @@ Partial Public Class Settings
                     AddHandler rect.Tap, AddressOf Me.OnSwatchTapped
                     stackPan.Children.Add(rect)
                     stackPan.Children.Add(textBlockName)
-                    DirectCast(OptionsPanel(), Panel).Children.Add(stackPan)
+                    DirectCast(OptionsPanel, Panel).Children.Add(stackPan)
                 End If
             Catch : End Try
         End If

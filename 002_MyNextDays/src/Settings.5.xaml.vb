@@ -12,13 +12,13 @@ Partial Public Class Settings
 
         'Die aktuell gesetzte Eingabe wieder prüfen - dazu die Textbox lesen
 
-        If isNumeric(GetColumnsInput().Text, Globalization.NumberStyles.Integer) Then
+        If isNumeric(SetColumnsInput.Text, Globalization.NumberStyles.Integer) Then
             'War Zahl - dann übertragen
-            MainPage.HorizonForward = GetColumnsInput().Text
+            MainPage.HorizonForward = SetColumnsInput.Text
             ' Zero is replaced with 90 and written back, so the box shows the value in use.
             If MainPage.HorizonForward = 0 Then
                 MainPage.HorizonForward = 90
-                GetColumnsInput().Text = MainPage.HorizonForward.ToString
+                SetColumnsInput.Text = MainPage.HorizonForward.ToString
 
             End If
             ' The end date follows from the horizon, e.g. StartDatum plus 90 days.
@@ -26,38 +26,38 @@ Partial Public Class Settings
         End If
 
         'Rückwärtstage prüfen
-        If isNumeric(GetHorizonBackBox().Text, Globalization.NumberStyles.Integer) Then
+        If isNumeric(SetHorizonBackBox.Text, Globalization.NumberStyles.Integer) Then
             'War Zahl - dann übertragen
-            MainPage.HorizonBack = GetHorizonBackBox().Text
+            MainPage.HorizonBack = SetHorizonBackBox.Text
 
         Else 'wenn es keine Zahl ist, 0 nehmen
             MainPage.HorizonBack = 0
 
         End If
 
-        MainPage.AccountsFarbe = ReminderToggle().IsChecked
+        MainPage.AccountsFarbe = ReminderToggle.IsChecked
 
         'Standardansicht handeln : 0 = Tagesansicht / 1 = ersten Tag in Wochenansicht / 2 = letzter Tag in Wochenansicht
-        If WeeklyRadio().IsChecked Then
+        If SetStartNormalRadio.IsChecked Then
             MainPage.StartWithWeekView = 0
-        ElseIf GetStartWeekRadio().IsChecked Then
+        ElseIf SetStartWeekRadio.IsChecked Then
             MainPage.StartWithWeekView = 1
-        ElseIf GetStartMonthRadio().IsChecked Then
+        ElseIf SetStartMonthRadio.IsChecked Then
             MainPage.StartWithWeekView = 2
-        ElseIf GetStartWeekGraphRadio().IsChecked Then
+        ElseIf SetStartWeekGraphRadio.IsChecked Then
             MainPage.StartWithWeekView = 3
-        ElseIf GetStartDayGraphRadio().IsChecked Then
+        ElseIf SetStartDayGraphRadio.IsChecked Then
             MainPage.StartWithWeekView = 3
         Else
             MainPage.StartWithWeekView = 0
         End If
 
-        MainPage.AppRahmenFill = GetAppFrameFillToggle().IsChecked
+        MainPage.AppRahmenFill = SetAppFrameFillToggle.IsChecked
 
-        MainPage.ShowNormaltile = GetNormalTileToggle().IsChecked
-        MainPage.ShowAlldaytile = GetAllDayTileToggle().IsChecked
-        MainPage.ShowMonthtile = GetMonthTileToggle().IsChecked
-        MainPage.ShowWeektile = GetWeekTileToggle().IsChecked
+        MainPage.ShowNormaltile = SetNormalTileToggle.IsChecked
+        MainPage.ShowAlldaytile = SetAllDayTileToggle.IsChecked
+        MainPage.ShowMonthtile = SetMonthTileToggle.IsChecked
+        MainPage.ShowWeektile = SetWeekTileToggle.IsChecked
 
 
     End Sub
@@ -99,7 +99,7 @@ Partial Public Class Settings
 
         'In DATEI schreiben : 
         'Zuerst die Kalender selektieren 
-        writer.WriteLine(GetColumnsInput().Text)
+        writer.WriteLine(SetColumnsInput.Text)
 
         ' Accounts are indexed from 1, so Kalender and AccountColor must hold entries 1 to Count.
         Dim anzahlKalender As Integer = (New Microsoft.Phone.UserData.Appointments()).Accounts.Count
@@ -115,7 +115,7 @@ Partial Public Class Settings
         End If
 
         ' A Boolean joined to a string gives "True" or "False".
-        writer.WriteLine("cbAccountscolor:" & ReminderToggle().IsChecked)
+        writer.WriteLine("cbAccountscolor:" & ReminderToggle.IsChecked)
 
         'Wochenfarben alle so in die Datei schreiben hintereinander weg
         Try
@@ -172,19 +172,19 @@ Partial Public Class Settings
         ' This mapping (0 to 6) overwrites the StartWithWeekView value set in OnNavigatedFrom, so
         ' whichever of the two runs last decides what is kept.
         writer.Write("v:sichtW:")
-        If WeeklyRadio().IsChecked Then
+        If SetStartNormalRadio.IsChecked Then
             MainPage.StartWithWeekView = 0
-        ElseIf GetStartWeekRadio().IsChecked Then
+        ElseIf SetStartWeekRadio.IsChecked Then
             MainPage.StartWithWeekView = 1
-        ElseIf GetStartMonthRadio().IsChecked Then
+        ElseIf SetStartMonthRadio.IsChecked Then
             MainPage.StartWithWeekView = 2
-        ElseIf GetStartWeekGraphRadio().IsChecked Then
+        ElseIf SetStartWeekGraphRadio.IsChecked Then
             MainPage.StartWithWeekView = 3
-        ElseIf GetStartDayGraphRadio().IsChecked Then
+        ElseIf SetStartDayGraphRadio.IsChecked Then
             MainPage.StartWithWeekView = 4
-        ElseIf DailyRadio().IsChecked Then
+        ElseIf DailyRadio.IsChecked Then
             MainPage.StartWithWeekView = 5
-        ElseIf GetStartThisWeekRadio().IsChecked Then
+        ElseIf SetStartThisWeekRadio.IsChecked Then
             MainPage.StartWithWeekView = 6
         Else
             MainPage.StartWithWeekView = 0
@@ -233,10 +233,10 @@ Partial Public Class Settings
         writer.Write(":i:tAnzeigeBack:")
         ' The raw box text is written, not the parsed HorizonBack, so non-numeric text is stored
         ' as typed.
-        writer.Write(GetHorizonBackBox().Text)
+        writer.Write(SetHorizonBackBox.Text)
 
         writer.Write(":n:ShowZusatzinfo:")
-        writer.Write(GetAppFrameFillToggle().IsChecked.ToString)
+        writer.Write(SetAppFrameFillToggle.IsChecked.ToString)
 
         writer.Write(":n:tagefontsize:")
         writer.Write(MainPage.Dayfontsize.ToString)
@@ -245,13 +245,13 @@ Partial Public Class Settings
         writer.Write(MainPage.TileColor.Color)
 
         writer.Write(":n:ShowNormaltile:")
-        writer.Write(GetNormalTileToggle().IsChecked.ToString)
+        writer.Write(SetNormalTileToggle.IsChecked.ToString)
         writer.Write(":n:ShowAlldaytile:")
-        writer.Write(GetAllDayTileToggle().IsChecked.ToString)
+        writer.Write(SetAllDayTileToggle.IsChecked.ToString)
         writer.Write(":n:ShowMonthtile:")
-        writer.Write(GetMonthTileToggle().IsChecked.ToString)
+        writer.Write(SetMonthTileToggle.IsChecked.ToString)
         writer.Write(":n:ShowWeektile:")
-        writer.Write(GetWeekTileToggle().IsChecked.ToString)
+        writer.Write(SetWeekTileToggle.IsChecked.ToString)
 
         writer.Write(":n:ShowBackNormal:")
         writer.Write(MainPage.ShowBackNormal.ToString)
@@ -317,13 +317,13 @@ Partial Public Class Settings
         Try
             ' CType rounds a decimal entry to the nearest whole number (banker's rounding, so
             ' "12.6" gives 13 and "2.5" gives 2) and the box is rewritten with that result.
-            Dim zwerg As Integer = CType(GetColumnsInput().Text, Integer)
-            GetColumnsInput().Text = zwerg.ToString
+            Dim zwerg As Integer = CType(SetColumnsInput.Text, Integer)
+            SetColumnsInput.Text = zwerg.ToString
             If zwerg = 0 Then
                 zwerg = 90
                 ' The box keeps this explanatory text, which is not numeric, so OnNavigatedFrom
                 ' later leaves HorizonForward and EndeDatum as they are.
-                GetColumnsInput().Text = "90 (because 0 is not allowed)"
+                SetColumnsInput.Text = "90 (because 0 is not allowed)"
 
             End If
             MainPage.EndeDatum = MainPage.StartDatum.AddDays(zwerg)
@@ -331,7 +331,7 @@ Partial Public Class Settings
         Catch
             ' Non-numeric or out-of-range input only changes the box text; EndeDatum keeps its
             ' earlier value.
-            GetColumnsInput().Text = "90 (because not numeric input)"
+            SetColumnsInput.Text = "90 (because not numeric input)"
         End Try
 
     End Sub

@@ -100,20 +100,20 @@ Partial Public Class Settings
     End Sub
     Private Sub ValidateMonthRowsTall(sender As Object, e As System.Windows.RoutedEventArgs)
 
-        If (isInteger(MonthRowsTallBox.Text, NumberStyles.Integer)) Then
-            MainPage.NumZeilenPortraitMonatHoch = Integer.Parse(MonthRowsTallBox.Text)
+        If (isInteger(EndDateBox.Text, NumberStyles.Integer)) Then
+            MainPage.NumZeilenPortraitMonatHoch = Integer.Parse(EndDateBox.Text)
             If (MainPage.NumZeilenPortraitMonatHoch < 2) Then
                 MainPage.NumZeilenPortraitMonatHoch = 2
-                MonthRowsTallBox.Text = MainPage.NumZeilenPortraitMonatHoch.ToString
+                EndDateBox.Text = MainPage.NumZeilenPortraitMonatHoch.ToString
             End If
             ' Same order as the normal rows: the floor of 2 first, then the cap at
             ' MainPage.CurZeilenMonat, which wins if the two conflict.
             If (MainPage.NumZeilenPortraitMonatHoch > MainPage.CurZeilenMonat) Then
                 MainPage.NumZeilenPortraitMonatHoch = MainPage.CurZeilenMonat
-                MonthRowsTallBox.Text = MainPage.NumZeilenPortraitMonatHoch.ToString
+                EndDateBox.Text = MainPage.NumZeilenPortraitMonatHoch.ToString
             End If
         Else
-            MonthRowsTallBox.Text = MainPage.NumZeilenPortraitMonatHoch.ToString
+            EndDateBox.Text = MainPage.NumZeilenPortraitMonatHoch.ToString
         End If
         Dim but = ApplicationBar.Buttons(0)
         Dim CurbuttonMonat As ApplicationBarIconButton = CType(but, ApplicationBarIconButton)
@@ -136,31 +136,31 @@ Partial Public Class Settings
     Private Sub SelectStartView0(sender As Object, e As System.Windows.RoutedEventArgs)
         ' The IsChecked guard means each handler stores only its own view number, 0 through 4.
         ' DataChanged is set even when the radio is not checked.
-        If (WeeklyRadio.IsChecked = True) Then : MainPage.StartWithWeekView = 0 : End If
+        If (SetStartNormalRadio.IsChecked = True) Then : MainPage.StartWithWeekView = 0 : End If
         DataChanged = True
 
     End Sub
 
     Private Sub SelectStartView1(sender As Object, e As System.Windows.RoutedEventArgs)
-        If (StartWeekRadio.IsChecked = True) Then : MainPage.StartWithWeekView = 1 : End If
+        If (SetStartWeekRadio.IsChecked = True) Then : MainPage.StartWithWeekView = 1 : End If
         DataChanged = True
 
     End Sub
 
     Private Sub SelectStartView2(sender As Object, e As System.Windows.RoutedEventArgs)
-        If (StartMonthRadio.IsChecked = True) Then : MainPage.StartWithWeekView = 2 : End If
+        If (SetStartMonthRadio.IsChecked = True) Then : MainPage.StartWithWeekView = 2 : End If
         DataChanged = True
 
     End Sub
 
     Private Sub SelectStartView3(sender As Object, e As System.Windows.RoutedEventArgs)
-        If (StartWeekGraphRadio.IsChecked = True) Then : MainPage.StartWithWeekView = 3 : End If
+        If (SetStartWeekGraphRadio.IsChecked = True) Then : MainPage.StartWithWeekView = 3 : End If
         DataChanged = True
 
     End Sub
 
     Private Sub SelectStartView4(sender As Object, e As System.Windows.RoutedEventArgs)
-        If (StartDayGraphRadio.IsChecked = True) Then : MainPage.StartWithWeekView = 4 : End If
+        If (SetStartDayGraphRadio.IsChecked = True) Then : MainPage.StartWithWeekView = 4 : End If
         DataChanged = True
 
     End Sub
@@ -170,16 +170,16 @@ Partial Public Class Settings
     ''' current culture uses a point as the decimal separator. The box is then rewritten with the
     ''' rounded number. Negative numbers are accepted.
     ''' </summary>
-    Private Sub ValidateHorizonBack(sender As Object, e As System.Windows.RoutedEventArgs) Handles HorizonBackBox.LostFocus
+    Private Sub ValidateHorizonBack(sender As Object, e As System.Windows.RoutedEventArgs) Handles SetHorizonBackBox.LostFocus
         Try
             Dim dummy As Integer
-            dummy = CInt(HorizonBackBox.Text)
-            HorizonBackBox.Text = dummy.ToString
+            dummy = CInt(SetHorizonBackBox.Text)
+            SetHorizonBackBox.Text = dummy.ToString
             MainPage.HorizonBack = dummy
         Catch
             ' Text that cannot be converted, or that overflows, resets only the box to "1".
             ' MainPage.HorizonBack keeps its previous value.
-            HorizonBackBox.Text = "1"
+            SetHorizonBackBox.Text = "1"
         End Try
     End Sub
 
@@ -187,8 +187,8 @@ Partial Public Class Settings
 
 #Region "Timeslot"
 
-    Private Sub OpenWeekStandardColor(sender As Object, e As System.Windows.Input.GestureEventArgs) Handles WeekStandardColorPanel.Tap
-        Navigation = "settings"
+    Private Sub OpenWeekStandardColor(sender As Object, e As System.Windows.Input.GestureEventArgs) Handles SetWeekStandardColorPanel.Tap
+        _colorTarget = "settings"
         ' The colour to edit goes through the shared MainPage.SelectedColor, not the URI, so it is
         ' assigned before Navigate.
         MainPage.SelectedColor = MainPage.colorWeekStandard
@@ -196,19 +196,19 @@ Partial Public Class Settings
     End Sub
 
     Private Sub OpenWeekFullDayColor(sender As Object, e As System.Windows.Input.GestureEventArgs)
-        Navigation = "settings"
+        _colorTarget = "settings"
         MainPage.SelectedColor = MainPage.colorWeekFullday
         Me.NavigationService.Navigate(New Uri("/ColorsChooserPage.xaml", UriKind.Relative))
     End Sub
 
     Private Sub OpenWeekContinuationColor(sender As Object, e As System.Windows.Input.GestureEventArgs)
-        Navigation = "settings"
+        _colorTarget = "settings"
         MainPage.SelectedColor = MainPage.colorWeekFortsetzung
         Me.NavigationService.Navigate(New Uri("/ColorsChooserPage.xaml", UriKind.Relative))
     End Sub
 
     Private Sub OpenTileColor(sender As Object, e As System.Windows.Input.GestureEventArgs)
-        Navigation = "settings"
+        _colorTarget = "settings"
         MainPage.SelectedColor = MainPage.TileColor
         Me.NavigationService.Navigate(New Uri("/ColorsChooserPage.xaml", UriKind.Relative))
     End Sub
@@ -218,24 +218,24 @@ Partial Public Class Settings
         Dim dummy As Double
         ' Unlike the month validators, non-integer input here leaves both the box text and
         ' MainPage.DisplayStart unchanged.
-        If (isNumeric(StartDisplayTextBox.Text, NumberStyles.Integer)) Then
-            dummy = Integer.Parse(StartDisplayTextBox.Text)
-            If (dummy < 0) Then : dummy = 0 : StartDisplayTextBox.Text = "0" : End If
+        If (isNumeric(SetStartDisplayTextBox.Text, NumberStyles.Integer)) Then
+            dummy = Integer.Parse(SetStartDisplayTextBox.Text)
+            If (dummy < 0) Then : dummy = 0 : SetStartDisplayTextBox.Text = "0" : End If
             ' If the start is not before the end, it is pulled back to four hours before the end.
             ' For example, with an end of 20, typing 22 gives 16.
-            If (dummy >= MainPage.DisplayEnde) Then : dummy = MainPage.DisplayEnde - 4 : StartDisplayTextBox.Text = dummy.ToString : End If
+            If (dummy >= MainPage.DisplayEnde) Then : dummy = MainPage.DisplayEnde - 4 : SetStartDisplayTextBox.Text = dummy.ToString : End If
             MainPage.DisplayStart = dummy
         End If
     End Sub
     Private Sub ValidateDisplayEnd(sender As Object, e As System.Windows.RoutedEventArgs)
 
         Dim dummy As Double
-        If (isNumeric(EndDisplayTextBox.Text, NumberStyles.Integer)) Then
-            dummy = Integer.Parse(EndDisplayTextBox.Text)
-            If (dummy > 24) Then : dummy = 24 : EndDisplayTextBox.Text = dummy.ToString : End If
+        If (isNumeric(SetEndDisplayTextBox.Text, NumberStyles.Integer)) Then
+            dummy = Integer.Parse(SetEndDisplayTextBox.Text)
+            If (dummy > 24) Then : dummy = 24 : SetEndDisplayTextBox.Text = dummy.ToString : End If
             ' This minimum check runs after the cap at 24, so the four-hour span from DisplayStart
             ' takes precedence. For example, with a start of 8, typing 10 gives 12.
-            If (dummy <= MainPage.DisplayStart + 4) Then : dummy = MainPage.DisplayStart + 4 : EndDisplayTextBox.Text = dummy.ToString : End If
+            If (dummy <= MainPage.DisplayStart + 4) Then : dummy = MainPage.DisplayStart + 4 : SetEndDisplayTextBox.Text = dummy.ToString : End If
             MainPage.DisplayEnde = dummy
         End If
     End Sub
@@ -245,14 +245,14 @@ Partial Public Class Settings
         Dim dummy As Integer
         ' The value is held to 5 through 7 days. Non-integer input falls back to 7 instead of
         ' keeping the previous value.
-        If (isNumeric(DisplayDaysPerWeekBox.Text, NumberStyles.Integer)) Then
-            dummy = Integer.Parse(DisplayDaysPerWeekBox.Text)
-            If (dummy > 7) Then : dummy = 7 : DisplayDaysPerWeekBox.Text = dummy.ToString : End If
-            If (dummy < 5) Then : dummy = 5 : DisplayDaysPerWeekBox.Text = dummy.ToString : End If
+        If (isNumeric(SetDisplayDaysPerWeekBox.Text, NumberStyles.Integer)) Then
+            dummy = Integer.Parse(SetDisplayDaysPerWeekBox.Text)
+            If (dummy > 7) Then : dummy = 7 : SetDisplayDaysPerWeekBox.Text = dummy.ToString : End If
+            If (dummy < 5) Then : dummy = 5 : SetDisplayDaysPerWeekBox.Text = dummy.ToString : End If
             MainPage.DisplayDaysPerWeek = dummy
         Else
             MainPage.DisplayDaysPerWeek = 7
-            DisplayDaysPerWeekBox.Text = MainPage.DisplayDaysPerWeek.ToString
+            SetDisplayDaysPerWeekBox.Text = MainPage.DisplayDaysPerWeek.ToString
         End If
 
     End Sub
@@ -260,22 +260,22 @@ Partial Public Class Settings
 
 #Region "Fontsize"
     Private Sub ValidateMonthFontSize(sender As Object, e As System.Windows.RoutedEventArgs)
-        If isNumeric(MonthFontSizeBox.Text, NumberStyles.Integer) Then
-            MainPage.Monthfontsize = Integer.Parse(MonthFontSizeBox.Text)
+        If isNumeric(SetMonthFontSizeBox.Text, NumberStyles.Integer) Then
+            MainPage.Monthfontsize = Integer.Parse(SetMonthFontSizeBox.Text)
             ' In a single-line If, every statement after Then belongs to the condition, so the box
             ' text is rewritten only when the value is clamped. Font sizes stay within 6 through
             ' 36.
-            If (MainPage.Monthfontsize > 36) Then MainPage.Monthfontsize = 36 : MonthFontSizeBox.Text = MainPage.Monthfontsize.ToString()
-            If (MainPage.Monthfontsize < 6) Then MainPage.Monthfontsize = 6 : MonthFontSizeBox.Text = MainPage.Monthfontsize.ToString()
+            If (MainPage.Monthfontsize > 36) Then MainPage.Monthfontsize = 36 : SetMonthFontSizeBox.Text = MainPage.Monthfontsize.ToString()
+            If (MainPage.Monthfontsize < 6) Then MainPage.Monthfontsize = 6 : SetMonthFontSizeBox.Text = MainPage.Monthfontsize.ToString()
             'als Konsequenz ebenfalls die Größe für die Week einsetzen
             MainPage.Weekfontsize = MainPage.Monthfontsize
         End If
     End Sub
     Private Sub ValidateDayFontSize(sender As Object, e As System.Windows.RoutedEventArgs)
-        If isNumeric(DayFontSizeBox.Text, NumberStyles.Integer) Then
-            MainPage.Dayfontsize = Integer.Parse(DayFontSizeBox.Text)
-            If (MainPage.Dayfontsize > 36) Then MainPage.Dayfontsize = 36 : DayFontSizeBox.Text = MainPage.Dayfontsize.ToString()
-            If (MainPage.Dayfontsize < 6) Then MainPage.Dayfontsize = 6 : DayFontSizeBox.Text = MainPage.Dayfontsize.ToString()
+        If isNumeric(SetDayFontSizeBox.Text, NumberStyles.Integer) Then
+            MainPage.Dayfontsize = Integer.Parse(SetDayFontSizeBox.Text)
+            If (MainPage.Dayfontsize > 36) Then MainPage.Dayfontsize = 36 : SetDayFontSizeBox.Text = MainPage.Dayfontsize.ToString()
+            If (MainPage.Dayfontsize < 6) Then MainPage.Dayfontsize = 6 : SetDayFontSizeBox.Text = MainPage.Dayfontsize.ToString()
         End If
     End Sub
 #End Region
@@ -285,8 +285,8 @@ Partial Public Class Settings
     Private Sub OpenNormalBackSettings(sender As Object, e As System.Windows.Input.GestureEventArgs)
         ' Only turning the toggle off is stored here, as 0. Turning it on opens the back-settings
         ' page instead of changing the stored value.
-        If (NormalTileToggle.IsChecked = True) Then
-            Navigation = Localization.ResourceVault.ReadEmbeddedString(46706)
+        If (SetNormalTileToggle.IsChecked = True) Then
+            _colorTarget = Localization.ResourceVault.ReadEmbeddedString(46706)
             Me.NavigationService.Navigate(New Uri(Localization.ResourceVault.ReadEmbeddedString(46734), UriKind.Relative))
         Else
             MainPage.ShowBackNormal = 0
@@ -294,8 +294,8 @@ Partial Public Class Settings
     End Sub
 
     Private Sub OpenAllDayBackSettings(sender As Object, e As System.Windows.Input.GestureEventArgs)
-        If (AllDayTileToggle.IsChecked = True) Then
-            Navigation = Localization.ResourceVault.ReadEmbeddedString(46792)
+        If (SetAllDayTileToggle.IsChecked = True) Then
+            _colorTarget = Localization.ResourceVault.ReadEmbeddedString(46792)
             Me.NavigationService.Navigate(New Uri(Localization.ResourceVault.ReadEmbeddedString(46820), UriKind.Relative))
         Else
             MainPage.ShowBackAllday = 0
@@ -303,8 +303,8 @@ Partial Public Class Settings
     End Sub
 
     Private Sub OpenMonthBackSettings(sender As Object, e As System.Windows.Input.GestureEventArgs)
-        If (MonthTileToggle.IsChecked = True) Then
-            Navigation = Localization.ResourceVault.ReadEmbeddedString(46878)
+        If (SetMonthTileToggle.IsChecked = True) Then
+            _colorTarget = Localization.ResourceVault.ReadEmbeddedString(46878)
             Me.NavigationService.Navigate(New Uri(Localization.ResourceVault.ReadEmbeddedString(46906), UriKind.Relative))
         Else
             MainPage.ShowBackMonat = 0
@@ -312,8 +312,8 @@ Partial Public Class Settings
     End Sub
 
     Private Sub OpenWeekBackSettings(sender As Object, e As System.Windows.Input.GestureEventArgs)
-        If (WeekTileToggle.IsChecked = True) Then
-            Navigation = Localization.ResourceVault.ReadEmbeddedString(46964)
+        If (SetWeekTileToggle.IsChecked = True) Then
+            _colorTarget = Localization.ResourceVault.ReadEmbeddedString(46964)
             Me.NavigationService.Navigate(New Uri(Localization.ResourceVault.ReadEmbeddedString(46992), UriKind.Relative))
         Else
             MainPage.ShowBackWochen = 0

@@ -45,7 +45,7 @@ Partial Public Class Settings
     Friend WithEvents AmountBox As System.Windows.Controls.TextBox
     Friend WithEvents NoteBox As System.Windows.Controls.TextBox
     Friend WithEvents ErrorText As System.Windows.Controls.TextBlock
-    Friend WithEvents CaptionText As System.Windows.Controls.TextBlock
+    Friend CaptionText As System.Windows.Controls.TextBlock
     Friend WithEvents FooterText As System.Windows.Controls.TextBlock
     Friend WithEvents HeadingText As System.Windows.Controls.TextBlock
     Friend WithEvents SummaryText As System.Windows.Controls.TextBlock

@@ -77,7 +77,7 @@ namespace C1.Phone.FlexGrid
                 while (range.Column > 0 &&
                     panel[r, range.Column] == null &&
                     panel[r, range.Column - 1] == null &&
-                    panel.Columns[range.Column - 1].GroupAggregate == GroupAggregate.None)
+                    panel.Columns[range.Column - 1].GroupAggregate == Aggregate.None)
                 {
                     // all leading columns between different frozen statuses are null... 
                     // must note span them
@@ -89,8 +89,8 @@ namespace C1.Phone.FlexGrid
                 }
                 while (range.Column2 < panel.Columns.Count - 1 &&
                     panel[r, range.Column2 + 1] == null &&
-                    panel.Columns[range.Column2].GroupAggregate == GroupAggregate.None &&
-                    panel.Columns[range.Column2 + 1].GroupAggregate == GroupAggregate.None &&
+                    panel.Columns[range.Column2].GroupAggregate == Aggregate.None &&
+                    panel.Columns[range.Column2 + 1].GroupAggregate == Aggregate.None &&
                     cols.IsFrozen(range.Column2 + 1) == frozenCol)
                 {
                     range.Column2++;

@@ -1,0 +1,9 @@
+// Stand-in for Microsoft.Phone.Shell.IdleDetectionMode.
+namespace Microsoft.Phone.Shell
+{
+    public enum IdleDetectionMode
+    {
+        Enabled,
+        Disabled
+    }
+}

@@ -1,0 +1,15 @@
+// Stand-in for Microsoft.Phone.Controls.OrientationChangedEventArgs.
+using System;
+
+namespace Microsoft.Phone.Controls
+{
+    public partial class OrientationChangedEventArgs : EventArgs
+    {
+        public OrientationChangedEventArgs(PageOrientation orientation)
+        {
+            Orientation = orientation;
+        }
+
+        public PageOrientation Orientation { get; private set; }
+    }
+}

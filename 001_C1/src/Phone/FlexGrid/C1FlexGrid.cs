@@ -1282,12 +1282,15 @@ namespace C1.Phone.FlexGrid
         class PanelHost : Panel
         {
             C1FlexGrid _grid;
+            static Brush _transparent = new SolidColorBrush(Colors.Transparent);
 
             internal PanelHost(C1FlexGrid grid)
             {
                 _grid = grid;
                 foreach (var panel in grid.Panels)
                 {
+                    // a background makes the whole panel hit-testable, empty cells included
+                    panel.Background = _transparent;
                     Children.Add(panel);
                 }
             }

@@ -258,6 +258,11 @@ namespace PhoneHost
             UIElement root = Application.Current.RootVisual;
             if (root != null)
                 Print(root, root, 1);
+            foreach (var popup in VisualTreeHelper.GetOpenPopups())
+            {
+                Console.WriteLine("popup (" + Number(popup.HorizontalOffset) + "," + Number(popup.VerticalOffset) + ")");
+                Print(popup.Child, popup.Child, 1);
+            }
             IApplicationBar bar = page == null ? null : page.ApplicationBar;
             if (bar != null && bar.IsVisible)
             {
@@ -290,9 +295,24 @@ namespace PhoneHost
             string value = text == null ? null : (string)text.GetValue(element);
             if (!string.IsNullOrEmpty(value))
                 line += " " + Quote(value);
+            line += Background(element);
+            var toggle = element as System.Windows.Controls.Primitives.ToggleButton;
+            if (toggle != null)
+                line += toggle.IsChecked == null ? " [-]" : toggle.IsChecked.Value ? " [x]" : " [ ]";
             Console.WriteLine(line);
             for (int i = 0; i < VisualTreeHelper.GetChildrenCount(element); i++)
                 Print(VisualTreeHelper.GetChild(element, i) as UIElement, root, depth + 1);
+        }
+
+        // " bg=#AARRGGBB" for a border, panel or control with a visible solid background
+        static string Background(UIElement element)
+        {
+            PropertyInfo property = element.GetType().GetProperty("Background", typeof(Brush));
+            var brush = property == null ? null : property.GetValue(element) as SolidColorBrush;
+            if (brush == null || brush.Color.A == 0)
+                return "";
+            Color c = brush.Color;
+            return " bg=#" + c.A.ToString("X2") + c.R.ToString("X2") + c.G.ToString("X2") + c.B.ToString("X2");
         }
 
         static Rect Bounds(UIElement element, UIElement root)

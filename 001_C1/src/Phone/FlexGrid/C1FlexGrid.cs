@@ -66,12 +66,15 @@ namespace C1.Phone.FlexGrid
         FontWeight? _headerFontWeight;
 
         Brush _rowBackground, _alternatingRowBackground, _groupRowBackground, _groupRowForeground;
-        Brush _cursorBackground, _cursorForeground, _selectionBackground, _selectionForeground;
+        Brush _cursorForeground, _selectionForeground;
+        Brush _cursorBackground = new SolidColorBrush(Color.FromArgb(0xff, 0x1b, 0xa1, 0xe2));
+        Brush _selectionBackground = new SolidColorBrush(Color.FromArgb(0x80, 0x1b, 0xa1, 0xe2));
         Brush _editorBackground, _editorForeground;
         Brush _gridLinesBrush = new SolidColorBrush(Color.FromArgb(0xff, 0x80, 0x80, 0x80));
         Brush _headerGridLinesBrush = new SolidColorBrush(Color.FromArgb(0xff, 0x80, 0x80, 0x80));
-        Brush _colHdrBackground, _colHdrForeground, _colHdrSelBackground;
-        Brush _rowHdrBackground, _rowHdrForeground, _rowHdrSelBackground;
+        Brush _colHdrBackground, _colHdrForeground, _rowHdrBackground, _rowHdrForeground;
+        Brush _colHdrSelBackground = new SolidColorBrush(Color.FromArgb(0x80, 0x1b, 0xa1, 0xe2));
+        Brush _rowHdrSelBackground = new SolidColorBrush(Color.FromArgb(0x80, 0x1b, 0xa1, 0xe2));
         Brush _topLeftBackground, _bottomRightBackground;
 
         #endregion
@@ -319,6 +322,9 @@ namespace C1.Phone.FlexGrid
                 }
             }
             UpdateAggregates();
+
+            // the headers show the view's sort
+            _colHdrs.Invalidate();
         }
         void AddGroupRows(CollectionViewGroup group, int level)
         {
@@ -1095,7 +1101,7 @@ namespace C1.Phone.FlexGrid
         /// </summary>
         public Brush GroupRowForeground { get { return _groupRowForeground; } set { SetBrush(ref _groupRowForeground, value); } }
         /// <summary>
-        /// Gets or sets the background of the cursor cell (null: no change).
+        /// Gets or sets the background of the cursor cell (blue by default; null: no change).
         /// </summary>
         public Brush CursorBackground { get { return _cursorBackground; } set { SetBrush(ref _cursorBackground, value); } }
         /// <summary>
@@ -1103,7 +1109,7 @@ namespace C1.Phone.FlexGrid
         /// </summary>
         public Brush CursorForeground { get { return _cursorForeground; } set { SetBrush(ref _cursorForeground, value); } }
         /// <summary>
-        /// Gets or sets the background of selected cells (null: no change).
+        /// Gets or sets the background of selected cells (half-transparent blue by default; null: no change).
         /// </summary>
         public Brush SelectionBackground { get { return _selectionBackground; } set { SetBrush(ref _selectionBackground, value); } }
         /// <summary>
@@ -1135,7 +1141,7 @@ namespace C1.Phone.FlexGrid
         /// </summary>
         public Brush ColumnHeaderForeground { get { return _colHdrForeground; } set { SetBrush(ref _colHdrForeground, value); } }
         /// <summary>
-        /// Gets or sets the background of the headers of columns with selected cells (null: no change).
+        /// Gets or sets the background of the headers of columns with selected cells (half-transparent blue by default; null: no change).
         /// </summary>
         public Brush ColumnHeaderSelectedBackground { get { return _colHdrSelBackground; } set { SetBrush(ref _colHdrSelBackground, value); } }
         /// <summary>
@@ -1147,7 +1153,7 @@ namespace C1.Phone.FlexGrid
         /// </summary>
         public Brush RowHeaderForeground { get { return _rowHdrForeground; } set { SetBrush(ref _rowHdrForeground, value); } }
         /// <summary>
-        /// Gets or sets the background of the headers of rows with selected cells (null: no change).
+        /// Gets or sets the background of the headers of rows with selected cells (half-transparent blue by default; null: no change).
         /// </summary>
         public Brush RowHeaderSelectedBackground { get { return _rowHdrSelBackground; } set { SetBrush(ref _rowHdrSelBackground, value); } }
         /// <summary>

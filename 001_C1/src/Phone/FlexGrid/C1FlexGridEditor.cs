@@ -214,6 +214,10 @@ namespace C1.Phone.FlexGrid
 				_popup.IsOpen = true;
 				// Taps cannot reach the grid while the popup covers it.
 				_flexGrid.IsHitTestVisible = false;
+
+				// typing replaces the value
+				_textBox.Focus();
+				_textBox.SelectAll();
 			}
 		}
 		/// <summary>
@@ -222,8 +226,9 @@ namespace C1.Phone.FlexGrid
 		/// <param name="cancel">Whether to cancel the changes.</param>
 		public void ClosePopup(bool cancel)
 		{
-			// Before the template is applied, nothing was opened, so nothing is undone.
-			if (_isLoaded)
+			// Before the template is applied, nothing was opened, so nothing is undone; nor after
+			// the popup closed (the grid's FinishEditing calls back here).
+			if (_isLoaded && _popup.IsOpen)
 			{
 				if (!DesignerProperties.IsInDesignTool)
 				{

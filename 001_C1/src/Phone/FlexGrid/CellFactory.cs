@@ -883,7 +883,7 @@ namespace C1.Phone.FlexGrid
             }
             
             // start out as the TextBox...
-            var tb = new C1FlexGridEditor(grid) { VerticalAlignment = VerticalAlignment.Center };
+            var tb = new C1FlexGridEditor(grid) { VerticalAlignment = VerticalAlignment.Center, IsEditable = true };
 
             // ...but turn into a ComboBox for columns with ValueConvertes that support
             // a list of items...
@@ -899,7 +899,6 @@ namespace C1.Phone.FlexGrid
                 // The editor takes the border's data item so the edit binding resolves against the
                 // row.
                 tb.DataContext = bdr.DataContext;
-                tb.IsEditable = true;
             }
             else
             {
@@ -916,7 +915,7 @@ namespace C1.Phone.FlexGrid
             {
                 tb.ItemsSource = ivc.Values;
                 // An exclusive value list makes the editor pick-only. This overrides IsEditable
-                // set in the binding branch.
+                // set when the editor was created.
                 tb.IsEditable = !ivc.Exclusive;
             }
 

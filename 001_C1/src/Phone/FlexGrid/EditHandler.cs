@@ -38,6 +38,7 @@ namespace C1.Phone.FlexGrid
 			_grid.DoubleTap += _grid_DoubleTap;
 			_grid.LostFocus += _grid_LostFocus;
 			_grid.SelectionChanging += _grid_SelectionChanging;
+			_grid.KeyDown += _grid_KeyDown;
 		}
 
 		/// <summary>
@@ -219,10 +220,20 @@ namespace C1.Phone.FlexGrid
 			}
 
 			// dispose of editor and invalidate the affected cells
+			var editor = _editor;
 			_editor = null;
+			// an edit ended here (not by the editor's popup) closes that popup too
+			var popupEditor = Util.GetFirstChildOfType<C1FlexGridEditor>(editor);
+			if (popupEditor != null)
+			{
+				popupEditor.ClosePopup(cancel);
+			}
 			_grid.Cells.Invalidate(_editRange);
-			// Aggregates are recalculated only for the range's top-left column.
-			_grid.UpdateFooterAggregates(_grid.Columns[e.Column]);
+			// Aggregates are recalculated only for the range's top-left column, if it is still there.
+			if (_grid.IsRangeValid(_editRange))
+			{
+				_grid.UpdateFooterAggregates(_grid.Columns[e.Column]);
+			}
 
 			// clear edit data
 			_editingCellOriginalValue = null;

@@ -147,8 +147,8 @@ namespace C1.Phone.FlexGrid
 						}
 					}
 				}
+				rows.Grid.OnGroupCollapsedChanged(e);
 			}
-			rows.Grid.OnGroupCollapsedChanged(e);
 		}
 		/// <summary>
 		/// Gets the range of cells that make up data section of the outline owned by this row.

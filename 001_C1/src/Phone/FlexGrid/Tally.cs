@@ -62,8 +62,8 @@ namespace C1.Phone.FlexGrid
 							sum2 += d * d;
 							if (d < min) min = d;
 							if (d > max) max = d;
+							count++;
 						}
-						count++;
 					}
 				}
 			}

@@ -101,7 +101,15 @@ namespace System.Windows.Controls
         public string TargetName { get; set; }
     }
 
-    public partial class CheckBox : ToggleButton { }
+    public partial class CheckBox : ToggleButton
+    {
+        /// <summary>At least the size of the phone's check box square (32x32), with or without content.</summary>
+        protected override Size MeasureOverride(Size availableSize)
+        {
+            var s = base.MeasureOverride(availableSize);
+            return new Size(Math.Max(s.Width, 32), Math.Max(s.Height, 32));
+        }
+    }
 
     public partial class RadioButton : ToggleButton
     {

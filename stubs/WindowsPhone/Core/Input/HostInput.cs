@@ -86,6 +86,7 @@ namespace System.Windows.Input
             Up(e, p);
         }
 
+        /// <summary>A finger's drag: four moves over 0.4 s of the clock (timers run in between).</summary>
         public static void Drag(UIElement root, double x, double y, double dx, double dy)
         {
             Manipulate(root, x, y, dx, dy, 4, null);
@@ -105,7 +106,15 @@ namespace System.Windows.Input
             var origin = e.RootOffset();
             Func<Point, Point> local = q => new Point(q.X - origin.X, q.Y - origin.Y);
             Down(e, p);
-            e.RaiseRouted(new ManipulationStartedEventArgs { ManipulationContainer = e, ManipulationOrigin = local(p) }, UIElement.RaiseManipulationStarted);
+            // the manipulation keeps the route it had at touch down, even if e leaves the tree meanwhile
+            var route = new List<UIElement>();
+            for (var u = e; u != null; u = u.VisualParent ?? u.PopupHost) route.Add(u);
+            Action<RoutedEventArgs, Action<UIElement, RoutedEventArgs>> raise = (a, r) =>
+            {
+                a.OriginalSource = e;
+                foreach (var u in route) { r(u, a); if (a.HandledCore) break; }
+            };
+            raise(new ManipulationStartedEventArgs { ManipulationContainer = e, ManipulationOrigin = local(p) }, UIElement.RaiseManipulationStarted);
             double cx = 0, cy = 0;
             for (int i = 1; i <= steps; i++)
             {
@@ -113,7 +122,7 @@ namespace System.Windows.Input
                 cx += sx; cy += sy;
                 var at = new Point(x + cx, y + cy);
                 e.RaiseRouted(new MouseEventArgs(at), UIElement.RaiseMouseMove);
-                e.RaiseRouted(new ManipulationDeltaEventArgs
+                raise(new ManipulationDeltaEventArgs
                 {
                     ManipulationContainer = e,
                     ManipulationOrigin = local(at),
@@ -121,9 +130,10 @@ namespace System.Windows.Input
                     CumulativeManipulation = new ManipulationDelta { Translation = new Point(cx, cy), Scale = new Point(1, 1) },
                     Velocities = new ManipulationVelocities { LinearVelocity = velocity ?? new Point() }
                 }, UIElement.RaiseManipulationDelta);
+                if (velocity == null) Threading.HostClock.Advance(TimeSpan.FromMilliseconds(100));
             }
             var end = new Point(x + dx, y + dy);
-            e.RaiseRouted(new ManipulationCompletedEventArgs
+            raise(new ManipulationCompletedEventArgs
             {
                 ManipulationContainer = e,
                 ManipulationOrigin = local(end),

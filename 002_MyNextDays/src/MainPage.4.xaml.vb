@@ -410,9 +410,9 @@ Partial Public Class MainPage
                 ' Appointment.
                 If TypeOf selectedItem.Tag Is Appointment Then
                     ' ListApp is set before navigating, so it is already in place when
-                    ' AppointmentPage loads.
+                    ' AppointmentDetails loads.
                     ListApp = selectedItem.Tag
-                    NavigationService.Navigate(New System.Uri("/AppointmentPage.xaml", UriKind.Relative))
+                    NavigationService.Navigate(New System.Uri("/AppointmentDetails.xaml", UriKind.Relative))
                 End If
 
             End If

@@ -82,7 +82,7 @@ Partial Public Class MainPage
             ApplyStartView(Nothing, Nothing)
         End If
 
-        Me.NavigationService.Navigate(New Uri("/MonthCal.xaml?op=none", UriKind.RelativeOrAbsolute))
+        Me.NavigationService.Navigate(New Uri("/Page4.xaml?op=none", UriKind.RelativeOrAbsolute))
     End Sub
 
     Private Sub menuTagesAnsicht(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -94,7 +94,7 @@ Partial Public Class MainPage
 
         ReadAppointmentsFromCalendar(Nothing, Nothing)
 
-        Me.NavigationService.Navigate(New Uri("/AgendaWeek.xaml?op=none", UriKind.RelativeOrAbsolute))
+        Me.NavigationService.Navigate(New Uri("/Page1.xaml?op=none", UriKind.RelativeOrAbsolute))
 
 
     End Sub
@@ -141,7 +141,7 @@ Partial Public Class MainPage
 
 
     Private Sub Suchen(ByVal sender As Object, ByVal e As EventArgs)
-        Me.NavigationService.Navigate(New Uri("/Searcher.xaml?op=new", UriKind.RelativeOrAbsolute))
+        Me.NavigationService.Navigate(New Uri("/SearchAll.xaml?op=new", UriKind.RelativeOrAbsolute))
     End Sub
 
     Protected Overrides Sub OnNavigatedTo(ByVal e As System.Windows.Navigation.NavigationEventArgs)
@@ -261,7 +261,7 @@ Partial Public Class MainPage
 
     Public Sub refresh_click(ByVal sender As System.Object, ByVal e As EventArgs)
         If App.IsTrial Then
-            Me.NavigationService.Navigate(New Uri("/AppointmentShowNTFY.xaml?op=new", UriKind.RelativeOrAbsolute))
+            Me.NavigationService.Navigate(New Uri("/AppointmentDetails.xaml?op=new", UriKind.RelativeOrAbsolute))
         End If
         ' Navigate does not stop this method, so the reload below also runs in trial mode.
         _currentAccountIndex = 0
@@ -403,7 +403,7 @@ Partial Public Class MainPage
                 ListApp = myList(mySelectedItemIndex)
                 ' Reset after use so a stale index is not mistaken for a fresh match.
                 mySelectedItemIndex = -1
-                Me.NavigationService.Navigate(New Uri("/AppointmentShowNTFY.xaml?op=jump", UriKind.RelativeOrAbsolute))
+                Me.NavigationService.Navigate(New Uri("/AppointmentDetails.xaml?op=jump", UriKind.RelativeOrAbsolute))
             End If
 
         Catch ex As Exception
@@ -443,7 +443,7 @@ Partial Public Class MainPage
 
                 ListApp = myList(mySelectedItemIndex)
                 mySelectedItemIndex = -1
-                Me.NavigationService.Navigate(New Uri("/AppointmentShowNTFY.xaml?op=jump", UriKind.RelativeOrAbsolute))
+                Me.NavigationService.Navigate(New Uri("/AppointmentDetails.xaml?op=jump", UriKind.RelativeOrAbsolute))
             End If
 
         Catch ex As Exception
@@ -470,7 +470,7 @@ Partial Public Class MainPage
                 If TypeOf NewApp.Tag Is Appointment Then
                     ListApp = NewApp.Tag
 
-                    Me.NavigationService.Navigate(New Uri("/ZYXWV.xaml?op=jump", UriKind.RelativeOrAbsolute))
+                    Me.NavigationService.Navigate(New Uri("/AppointmentDetails.xaml?op=jump", UriKind.RelativeOrAbsolute))
                 End If
             End If
 
@@ -494,7 +494,7 @@ Partial Public Class MainPage
                 If TypeOf newapp.Tag Is Appointment Then
                     ListApp = newapp.Tag
 
-                    Me.NavigationService.Navigate(New Uri("/ZYXWV.xaml?op=jump", UriKind.RelativeOrAbsolute))
+                    Me.NavigationService.Navigate(New Uri("/AppointmentDetails.xaml?op=jump", UriKind.RelativeOrAbsolute))
                 End If
             End If
 

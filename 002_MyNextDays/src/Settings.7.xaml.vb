@@ -192,25 +192,25 @@ Partial Public Class Settings
         ' The colour to edit goes through the shared MainPage.SelectedColor, not the URI, so it is
         ' assigned before Navigate.
         MainPage.SelectedColor = MainPage.colorWeekStandard
-        Me.NavigationService.Navigate(New Uri("/ColorsChooserPage.xaml", UriKind.Relative))
+        Me.NavigationService.Navigate(New Uri("/Colors.xaml", UriKind.Relative))
     End Sub
 
     Private Sub OpenWeekFullDayColor(sender As Object, e As System.Windows.Input.GestureEventArgs)
         _colorTarget = "settings"
         MainPage.SelectedColor = MainPage.colorWeekFullday
-        Me.NavigationService.Navigate(New Uri("/ColorsChooserPage.xaml", UriKind.Relative))
+        Me.NavigationService.Navigate(New Uri("/Colors.xaml", UriKind.Relative))
     End Sub
 
     Private Sub OpenWeekContinuationColor(sender As Object, e As System.Windows.Input.GestureEventArgs)
         _colorTarget = "settings"
         MainPage.SelectedColor = MainPage.colorWeekFortsetzung
-        Me.NavigationService.Navigate(New Uri("/ColorsChooserPage.xaml", UriKind.Relative))
+        Me.NavigationService.Navigate(New Uri("/Colors.xaml", UriKind.Relative))
     End Sub
 
     Private Sub OpenTileColor(sender As Object, e As System.Windows.Input.GestureEventArgs)
         _colorTarget = "settings"
         MainPage.SelectedColor = MainPage.TileColor
-        Me.NavigationService.Navigate(New Uri("/ColorsChooserPage.xaml", UriKind.Relative))
+        Me.NavigationService.Navigate(New Uri("/Colors.xaml", UriKind.Relative))
     End Sub
 
     Private Sub ValidateDisplayStart(sender As Object, e As System.Windows.RoutedEventArgs)

@@ -1,21 +1,13 @@
-// Stand-in for part of the Windows Phone 7.1 Silverlight runtime: ButtonBase, Button, HyperlinkButton, ToggleButton, CheckBox, RadioButton.
+// Stand-in for part of the Windows Phone 7.1 Silverlight runtime: ButtonBase, Button, ToggleButton, CheckBox, RadioButton.
 using System.Collections.Generic;
 using System.Windows.Input;
 
 namespace System.Windows.Controls.Primitives
 {
-    public enum ClickMode { Release, Press, Hover }
-
     public abstract partial class ButtonBase : ContentControl
     {
-        public static readonly DependencyProperty ClickModeProperty = DependencyProperty.Register("ClickMode", typeof(ClickMode), typeof(ButtonBase), null);
-        public static readonly DependencyProperty CommandProperty = DependencyProperty.Register("Command", typeof(ICommand), typeof(ButtonBase), null);
-        public static readonly DependencyProperty CommandParameterProperty = DependencyProperty.Register("CommandParameter", typeof(object), typeof(ButtonBase), null);
         public static readonly DependencyProperty IsPressedProperty = DependencyProperty.Register("IsPressed", typeof(bool), typeof(ButtonBase), null);
 
-        public ClickMode ClickMode { get { return (ClickMode)GetValue(ClickModeProperty); } set { SetValue(ClickModeProperty, value); } }
-        public ICommand Command { get { return (ICommand)GetValue(CommandProperty); } set { SetValue(CommandProperty, value); } }
-        public object CommandParameter { get { return GetValue(CommandParameterProperty); } set { SetValue(CommandParameterProperty, value); } }
         public bool IsPressed { get { return (bool)GetValue(IsPressedProperty); } protected internal set { SetValue(IsPressedProperty, value); } }
 
         public event RoutedEventHandler Click;
@@ -27,7 +19,6 @@ namespace System.Windows.Controls.Primitives
             e.Handled = true;
             IsPressed = true;
             Focus();
-            if (ClickMode == ClickMode.Press) OnClick();
         }
 
         /// <summary>A release over the button after a press on it is a click.</summary>
@@ -39,15 +30,13 @@ namespace System.Windows.Controls.Primitives
             if (!wasPressed || !IsEnabled) return;
             e.Handled = true;
             var p = e.GetPosition(this);
-            if (ClickMode == ClickMode.Release && p.X >= 0 && p.Y >= 0 && p.X <= RenderSize.Width && p.Y <= RenderSize.Height) OnClick();
+            if (p.X >= 0 && p.Y >= 0 && p.X <= RenderSize.Width && p.Y <= RenderSize.Height) OnClick();
         }
 
         protected virtual void OnClick()
         {
             var h = Click;
             if (h != null) h(this, new RoutedEventArgs { OriginalSource = this });
-            var c = Command;
-            if (c != null && c.CanExecute(CommandParameter)) c.Execute(CommandParameter);
         }
     }
 
@@ -94,12 +83,6 @@ namespace System.Windows.Controls
     using System.Windows.Controls.Primitives;
 
     public partial class Button : ButtonBase { }
-
-    public partial class HyperlinkButton : ButtonBase
-    {
-        public Uri NavigateUri { get; set; }
-        public string TargetName { get; set; }
-    }
 
     public partial class CheckBox : ToggleButton
     {

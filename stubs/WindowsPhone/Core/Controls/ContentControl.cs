@@ -28,10 +28,7 @@ namespace System.Windows.Controls
             var nu = newContent as UIElement;
             if (nu != null) AddLogicalChild(nu, false);
             Present();
-            OnContentChanged(oldContent, newContent);
         }
-
-        protected virtual void OnContentChanged(object oldContent, object newContent) { }
 
         void Present()
         {

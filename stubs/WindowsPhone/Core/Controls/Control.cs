@@ -16,17 +16,14 @@ namespace System.Windows.Controls
         public static readonly DependencyProperty FontSizeProperty = DependencyProperty.Inherited("FontSize", typeof(double), typeof(Control), 20.0);
         public static readonly DependencyProperty FontWeightProperty = DependencyProperty.Inherited("FontWeight", typeof(FontWeight), typeof(Control), FontWeights.Normal);
         public static readonly DependencyProperty FontStyleProperty = DependencyProperty.Inherited("FontStyle", typeof(FontStyle), typeof(Control), FontStyles.Normal);
-        public static readonly DependencyProperty FontStretchProperty = DependencyProperty.Inherited("FontStretch", typeof(FontStretch), typeof(Control), FontStretches.Normal);
         public static readonly DependencyProperty HorizontalContentAlignmentProperty = DependencyProperty.Register("HorizontalContentAlignment", typeof(HorizontalAlignment), typeof(Control), new PropertyMetadata(HorizontalAlignment.Left));
         public static readonly DependencyProperty VerticalContentAlignmentProperty = DependencyProperty.Register("VerticalContentAlignment", typeof(VerticalAlignment), typeof(Control), new PropertyMetadata(VerticalAlignment.Top));
-        public static readonly DependencyProperty IsEnabledProperty = DependencyProperty.Register("IsEnabled", typeof(bool), typeof(Control), new PropertyMetadata(true, (d, e) => ((Control)d).RaiseIsEnabledChanged(e)));
+        public static readonly DependencyProperty IsEnabledProperty = DependencyProperty.Register("IsEnabled", typeof(bool), typeof(Control), new PropertyMetadata(true));
         public static readonly DependencyProperty IsTabStopProperty = DependencyProperty.Register("IsTabStop", typeof(bool), typeof(Control), new PropertyMetadata(true));
-        public static readonly DependencyProperty TabIndexProperty = DependencyProperty.Register("TabIndex", typeof(int), typeof(Control), new PropertyMetadata(int.MaxValue));
-        public static readonly DependencyProperty TabNavigationProperty = DependencyProperty.Register("TabNavigation", typeof(KeyboardNavigationMode), typeof(Control), null);
 
         static Control()
         {
-            foreach (var dp in new[] { BackgroundProperty, ForegroundProperty, BorderBrushProperty, IsEnabledProperty, IsTabStopProperty, TabIndexProperty })
+            foreach (var dp in new[] { BackgroundProperty, ForegroundProperty, BorderBrushProperty, IsEnabledProperty, IsTabStopProperty })
                 dp.AffectsMeasure = false;
         }
 
@@ -40,21 +37,10 @@ namespace System.Windows.Controls
         public double FontSize { get { return (double)GetValue(FontSizeProperty); } set { SetValue(FontSizeProperty, value); } }
         public FontWeight FontWeight { get { return (FontWeight)GetValue(FontWeightProperty); } set { SetValue(FontWeightProperty, value); } }
         public FontStyle FontStyle { get { return (FontStyle)GetValue(FontStyleProperty); } set { SetValue(FontStyleProperty, value); } }
-        public FontStretch FontStretch { get { return (FontStretch)GetValue(FontStretchProperty); } set { SetValue(FontStretchProperty, value); } }
         public HorizontalAlignment HorizontalContentAlignment { get { return (HorizontalAlignment)GetValue(HorizontalContentAlignmentProperty); } set { SetValue(HorizontalContentAlignmentProperty, value); } }
         public VerticalAlignment VerticalContentAlignment { get { return (VerticalAlignment)GetValue(VerticalContentAlignmentProperty); } set { SetValue(VerticalContentAlignmentProperty, value); } }
         public bool IsEnabled { get { return (bool)GetValue(IsEnabledProperty); } set { SetValue(IsEnabledProperty, value); } }
         public bool IsTabStop { get { return (bool)GetValue(IsTabStopProperty); } set { SetValue(IsTabStopProperty, value); } }
-        public int TabIndex { get { return (int)GetValue(TabIndexProperty); } set { SetValue(TabIndexProperty, value); } }
-        public KeyboardNavigationMode TabNavigation { get { return (KeyboardNavigationMode)GetValue(TabNavigationProperty); } set { SetValue(TabNavigationProperty, value); } }
-
-        public event DependencyPropertyChangedEventHandler IsEnabledChanged;
-
-        void RaiseIsEnabledChanged(DependencyPropertyChangedEventArgs e)
-        {
-            var h = IsEnabledChanged;
-            if (h != null) h(this, e);
-        }
 
         /// <summary>The key of the default style (the control's type); the host looks it up in the type's Themes/generic.xaml.</summary>
         protected object DefaultStyleKey { get; set; }
@@ -147,29 +133,15 @@ namespace System.Windows.Controls
 
         internal override void OnMouseLeftButtonDownCore(MouseButtonEventArgs e) { OnMouseLeftButtonDown(e); }
         internal override void OnMouseLeftButtonUpCore(MouseButtonEventArgs e) { OnMouseLeftButtonUp(e); }
-        internal override void OnMouseEnterCore(MouseEventArgs e) { OnMouseEnter(e); }
-        internal override void OnMouseLeaveCore(MouseEventArgs e) { OnMouseLeave(e); }
         internal override void OnKeyDownCore(KeyEventArgs e) { OnKeyDown(e); }
-        internal override void OnKeyUpCore(KeyEventArgs e) { OnKeyUp(e); }
-        internal override void OnGotFocusCore(RoutedEventArgs e) { OnGotFocus(e); }
-        internal override void OnLostFocusCore(RoutedEventArgs e) { OnLostFocus(e); }
         internal override void OnTapCore(GestureEventArgs e) { OnTap(e); }
-        internal override void OnManipulationStartedCore(ManipulationStartedEventArgs e) { OnManipulationStarted(e); }
         internal override void OnManipulationDeltaCore(ManipulationDeltaEventArgs e) { OnManipulationDelta(e); }
-        internal override void OnManipulationCompletedCore(ManipulationCompletedEventArgs e) { OnManipulationCompleted(e); }
 
         protected virtual void OnMouseLeftButtonDown(MouseButtonEventArgs e) { }
         protected virtual void OnMouseLeftButtonUp(MouseButtonEventArgs e) { }
-        protected virtual void OnMouseEnter(MouseEventArgs e) { }
-        protected virtual void OnMouseLeave(MouseEventArgs e) { }
         protected virtual void OnKeyDown(KeyEventArgs e) { }
-        protected virtual void OnKeyUp(KeyEventArgs e) { }
-        protected virtual void OnGotFocus(RoutedEventArgs e) { }
-        protected virtual void OnLostFocus(RoutedEventArgs e) { }
         protected virtual void OnTap(GestureEventArgs e) { }
-        protected virtual void OnManipulationStarted(ManipulationStartedEventArgs e) { }
         protected virtual void OnManipulationDelta(ManipulationDeltaEventArgs e) { }
-        protected virtual void OnManipulationCompleted(ManipulationCompletedEventArgs e) { }
 
         #endregion
     }

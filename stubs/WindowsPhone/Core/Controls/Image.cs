@@ -12,9 +12,6 @@ namespace System.Windows.Controls
         public ImageSource Source { get { return (ImageSource)GetValue(SourceProperty); } set { SetValue(SourceProperty, value); } }
         public Stretch Stretch { get { return (Stretch)GetValue(StretchProperty); } set { SetValue(StretchProperty, value); } }
 
-        public event EventHandler<ExceptionRoutedEventArgs> ImageFailed;
-        public event EventHandler<RoutedEventArgs> ImageOpened;
-
         protected override Size MeasureOverride(Size availableSize)
         {
             var b = Source as BitmapSource;

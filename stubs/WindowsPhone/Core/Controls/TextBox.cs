@@ -8,40 +8,21 @@ namespace System.Windows.Controls
 
     public delegate void TextChangedEventHandler(object sender, TextChangedEventArgs e);
 
-    public partial class ValidationErrorEventArgs : RoutedEventArgs
-    {
-        public ValidationErrorEventAction Action { get; internal set; }
-        public ValidationError Error { get; internal set; }
-        public bool Handled { get { return HandledCore; } set { HandledCore = value; } }
-    }
-
-    public enum ValidationErrorEventAction { Added, Removed }
-
-    public partial class ValidationError
-    {
-        public object ErrorContent { get; internal set; }
-        public Exception Exception { get; internal set; }
-    }
+    public partial class ValidationErrorEventArgs : RoutedEventArgs { }
 
     public partial class TextBox : Control
     {
         public static readonly DependencyProperty TextProperty = DependencyProperty.Register("Text", typeof(string), typeof(TextBox), new PropertyMetadata("", (d, e) => ((TextBox)d).TextChangedCore()));
         public static readonly DependencyProperty TextWrappingProperty = DependencyProperty.Register("TextWrapping", typeof(TextWrapping), typeof(TextBox), null);
         public static readonly DependencyProperty TextAlignmentProperty = DependencyProperty.Register("TextAlignment", typeof(TextAlignment), typeof(TextBox), new PropertyMetadata(TextAlignment.Left));
-        public static readonly DependencyProperty AcceptsReturnProperty = DependencyProperty.Register("AcceptsReturn", typeof(bool), typeof(TextBox), null);
         public static readonly DependencyProperty IsReadOnlyProperty = DependencyProperty.Register("IsReadOnly", typeof(bool), typeof(TextBox), null);
-        public static readonly DependencyProperty MaxLengthProperty = DependencyProperty.Register("MaxLength", typeof(int), typeof(TextBox), null);
-        public static readonly DependencyProperty InputScopeProperty = DependencyProperty.Register("InputScope", typeof(InputScope), typeof(TextBox), null);
         public static readonly DependencyProperty SelectionForegroundProperty = DependencyProperty.Register("SelectionForeground", typeof(Brush), typeof(TextBox), null);
         public static readonly DependencyProperty SelectionBackgroundProperty = DependencyProperty.Register("SelectionBackground", typeof(Brush), typeof(TextBox), null);
 
         public string Text { get { return (string)GetValue(TextProperty) ?? ""; } set { SetValue(TextProperty, value ?? ""); } }
         public TextWrapping TextWrapping { get { return (TextWrapping)GetValue(TextWrappingProperty); } set { SetValue(TextWrappingProperty, value); } }
         public TextAlignment TextAlignment { get { return (TextAlignment)GetValue(TextAlignmentProperty); } set { SetValue(TextAlignmentProperty, value); } }
-        public bool AcceptsReturn { get { return (bool)GetValue(AcceptsReturnProperty); } set { SetValue(AcceptsReturnProperty, value); } }
         public bool IsReadOnly { get { return (bool)GetValue(IsReadOnlyProperty); } set { SetValue(IsReadOnlyProperty, value); } }
-        public int MaxLength { get { return (int)GetValue(MaxLengthProperty); } set { SetValue(MaxLengthProperty, value); } }
-        public InputScope InputScope { get { return (InputScope)GetValue(InputScopeProperty); } set { SetValue(InputScopeProperty, value); } }
         public Brush SelectionForeground { get { return (Brush)GetValue(SelectionForegroundProperty); } set { SetValue(SelectionForegroundProperty, value); } }
         public Brush SelectionBackground { get { return (Brush)GetValue(SelectionBackgroundProperty); } set { SetValue(SelectionBackgroundProperty, value); } }
 
@@ -57,12 +38,6 @@ namespace System.Windows.Controls
         {
             get { return _length; }
             set { _length = Math.Max(0, Math.Min(value, Text.Length - _start)); }
-        }
-
-        public string SelectedText
-        {
-            get { return Text.Substring(_start, _length); }
-            set { Replace(value ?? ""); }
         }
 
         public event TextChangedEventHandler TextChanged;
@@ -83,7 +58,6 @@ namespace System.Windows.Controls
         {
             var t = Text;
             int s = Math.Min(_start, t.Length), l = Math.Min(_length, t.Length - s);
-            if (MaxLength > 0 && t.Length - l + text.Length > MaxLength) text = text.Substring(0, Math.Max(0, MaxLength - (t.Length - l)));
             Text = t.Substring(0, s) + text + t.Substring(s + l);
             _start = s + text.Length;
             _length = 0;
@@ -108,14 +82,5 @@ namespace System.Windows.Controls
         }
 
         protected override Size ArrangeOverride(Size finalSize) { return finalSize; }
-    }
-
-    public sealed partial class PasswordBox : Control
-    {
-        public static readonly DependencyProperty PasswordProperty = DependencyProperty.Register("Password", typeof(string), typeof(PasswordBox), new PropertyMetadata("", (d, e) => { var h = ((PasswordBox)d).PasswordChanged; if (h != null) h(d, new RoutedEventArgs { OriginalSource = d }); }));
-        public string Password { get { return (string)GetValue(PasswordProperty); } set { SetValue(PasswordProperty, value ?? ""); } }
-        public event RoutedEventHandler PasswordChanged;
-        internal override bool UsesTemplate { get { return false; } }
-        public void SelectAll() { }
     }
 }

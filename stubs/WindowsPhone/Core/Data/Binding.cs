@@ -41,10 +41,6 @@ namespace System.Windows.Data
         public object ConverterParameter { get; set; }
         public CultureInfo ConverterCulture { get; set; }
         public UpdateSourceTrigger UpdateSourceTrigger { get; set; }
-        public bool NotifyOnValidationError { get; set; }
-        public bool ValidatesOnExceptions { get; set; }
-        public bool ValidatesOnDataErrors { get; set; }
-        public bool ValidatesOnNotifyDataErrors { get; set; }
     }
 
     public static partial class BindingOperations

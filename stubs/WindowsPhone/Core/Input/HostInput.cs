@@ -121,7 +121,6 @@ namespace System.Windows.Input
                 double sx = dx / steps, sy = dy / steps;
                 cx += sx; cy += sy;
                 var at = new Point(x + cx, y + cy);
-                e.RaiseRouted(new MouseEventArgs(at), UIElement.RaiseMouseMove);
                 raise(new ManipulationDeltaEventArgs
                 {
                     ManipulationContainer = e,
@@ -182,7 +181,7 @@ namespace System.Windows.Input
                 var down = new KeyEventArgs(k, c);
                 t.RaiseRouted(down, UIElement.RaiseKeyDown);
                 var tb = FocusManager.GetFocusedElement() as TextBox;
-                if (!down.Handled && tb != null && !tb.IsReadOnly && (c != '\n' || tb.AcceptsReturn)) tb.Replace(c.ToString());
+                if (!down.Handled && tb != null && !tb.IsReadOnly && c != '\n') tb.Replace(c.ToString());
                 t.RaiseRouted(new KeyEventArgs(k, c), UIElement.RaiseKeyUp);
             }
         }

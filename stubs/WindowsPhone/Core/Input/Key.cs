@@ -13,8 +13,6 @@ namespace System.Windows.Input
         Unknown = 255
     }
 
-    public enum KeyboardNavigationMode { Local, Cycle, Once }
-
     [Flags]
     public enum ModifierKeys { None = 0, Alt = 1, Control = 2, Shift = 4, Windows = 8, Apple = 8 }
 

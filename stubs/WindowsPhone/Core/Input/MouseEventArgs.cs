@@ -14,13 +14,6 @@ namespace System.Windows.Input
             var o = relativeTo.RootOffset();
             return new Point(RootPoint.X - o.X, RootPoint.Y - o.Y);
         }
-
-        public StylusDevice StylusDevice { get { return new StylusDevice(); } }
-    }
-
-    public partial class StylusDevice
-    {
-        public bool Inverted { get { return false; } }
     }
 
     public partial class MouseButtonEventArgs : MouseEventArgs
@@ -28,7 +21,6 @@ namespace System.Windows.Input
         public MouseButtonEventArgs() { }
         internal MouseButtonEventArgs(Point rootPoint) : base(rootPoint) { }
         public bool Handled { get { return HandledCore; } set { HandledCore = value; } }
-        public int ClickCount { get { return 1; } }
     }
 
     public delegate void MouseEventHandler(object sender, MouseEventArgs e);
@@ -53,15 +45,5 @@ namespace System.Windows.Input
     public sealed partial class Cursor
     {
         internal Cursor() { }
-    }
-
-    public static partial class Cursors
-    {
-        public static Cursor Arrow { get { return new Cursor(); } }
-        public static Cursor Hand { get { return new Cursor(); } }
-        public static Cursor IBeam { get { return new Cursor(); } }
-        public static Cursor SizeWE { get { return new Cursor(); } }
-        public static Cursor SizeNS { get { return new Cursor(); } }
-        public static Cursor None { get { return new Cursor(); } }
     }
 }

@@ -3,9 +3,6 @@ using System.IO;
 
 namespace System.Windows.Media.Imaging
 {
-    [Flags]
-    public enum BitmapCreateOptions { None = 0, DelayCreation = 2, IgnoreImageCache = 8, BackgroundCreation = 16 }
-
     public abstract partial class BitmapSource : ImageSource
     {
         public int PixelWidth { get; protected set; }
@@ -16,11 +13,7 @@ namespace System.Windows.Media.Imaging
     public sealed partial class BitmapImage : BitmapSource
     {
         public BitmapImage() { }
-        public BitmapImage(Uri uriSource) { UriSource = uriSource; }
-        public Uri UriSource { get; set; }
-        public BitmapCreateOptions CreateOptions { get; set; }
-        public event EventHandler<RoutedEventArgs> ImageOpened;
-        public event EventHandler<ExceptionRoutedEventArgs> ImageFailed;
+        public BitmapImage(Uri uriSource) { }
     }
 
     public sealed partial class WriteableBitmap : BitmapSource

@@ -9,7 +9,6 @@ namespace System.Windows.Shapes
         public static readonly DependencyProperty StrokeProperty = DependencyProperty.Register("Stroke", typeof(Brush), typeof(Shape), null);
         public static readonly DependencyProperty StrokeThicknessProperty = DependencyProperty.Register("StrokeThickness", typeof(double), typeof(Shape), new PropertyMetadata(1.0));
         public static readonly DependencyProperty StretchProperty = DependencyProperty.Register("Stretch", typeof(Stretch), typeof(Shape), null);
-        public static readonly DependencyProperty StrokeDashArrayProperty = DependencyProperty.Register("StrokeDashArray", typeof(DoubleCollection), typeof(Shape), null);
 
         static Shape() { FillProperty.AffectsMeasure = false; StrokeProperty.AffectsMeasure = false; }
 
@@ -17,7 +16,6 @@ namespace System.Windows.Shapes
         public Brush Stroke { get { return (Brush)GetValue(StrokeProperty); } set { SetValue(StrokeProperty, value); } }
         public double StrokeThickness { get { return (double)GetValue(StrokeThicknessProperty); } set { SetValue(StrokeThicknessProperty, value); } }
         public Stretch Stretch { get { return (Stretch)GetValue(StretchProperty); } set { SetValue(StretchProperty, value); } }
-        public DoubleCollection StrokeDashArray { get { return (DoubleCollection)GetValue(StrokeDashArrayProperty); } set { SetValue(StrokeDashArrayProperty, value); } }
 
         internal override bool HitsSelf { get { return Fill != null || Stroke != null; } }
 
@@ -25,11 +23,7 @@ namespace System.Windows.Shapes
         protected override Size ArrangeOverride(Size finalSize) { return finalSize; }
     }
 
-    public sealed partial class Rectangle : Shape
-    {
-        public double RadiusX { get; set; }
-        public double RadiusY { get; set; }
-    }
+    public sealed partial class Rectangle : Shape { }
 
     public sealed partial class Ellipse : Shape { }
 
@@ -49,12 +43,6 @@ namespace System.Windows.Shapes
     public sealed partial class Polygon : Shape
     {
         public Polygon() { Points = new PointCollection(); }
-        public PointCollection Points { get; set; }
-    }
-
-    public sealed partial class Polyline : Shape
-    {
-        public Polyline() { Points = new PointCollection(); }
         public PointCollection Points { get; set; }
     }
 

@@ -4,11 +4,9 @@ namespace System.Windows
     public enum Visibility { Visible, Collapsed }
     public enum HorizontalAlignment { Left, Center, Right, Stretch }
     public enum VerticalAlignment { Top, Center, Bottom, Stretch }
-    public enum TextAlignment { Center, Left, Right, Justify }
+    public enum TextAlignment { Center, Left, Right }
     public enum TextTrimming { None, WordEllipsis }
     public enum TextWrapping { NoWrap, Wrap }
-    public enum FlowDirection { LeftToRight, RightToLeft }
-    public enum LineStackingStrategy { MaxHeight, BlockLineHeight }
     public enum MessageBoxButton { OK, OKCancel }
     public enum MessageBoxResult { None, OK, Cancel, Yes, No }
 }

@@ -1,4 +1,4 @@
-// Stand-in for part of the Windows Phone 7.1 Silverlight runtime: FontWeight(s), FontStyle(s), FontStretch(es).
+// Stand-in for part of the Windows Phone 7.1 Silverlight runtime: FontWeight(s), FontStyle(s).
 namespace System.Windows
 {
     public partial struct FontWeight
@@ -15,16 +15,11 @@ namespace System.Windows
 
     public static partial class FontWeights
     {
-        public static FontWeight Thin { get { return new FontWeight(100, "Thin"); } }
-        public static FontWeight ExtraLight { get { return new FontWeight(200, "ExtraLight"); } }
         public static FontWeight Light { get { return new FontWeight(300, "Light"); } }
         public static FontWeight Normal { get { return new FontWeight(400, "Normal"); } }
-        public static FontWeight Medium { get { return new FontWeight(500, "Medium"); } }
         public static FontWeight SemiBold { get { return new FontWeight(600, "SemiBold"); } }
         public static FontWeight Bold { get { return new FontWeight(700, "Bold"); } }
-        public static FontWeight ExtraBold { get { return new FontWeight(800, "ExtraBold"); } }
         public static FontWeight Black { get { return new FontWeight(900, "Black"); } }
-        public static FontWeight ExtraBlack { get { return new FontWeight(950, "ExtraBlack"); } }
     }
 
     public partial struct FontStyle
@@ -41,17 +36,5 @@ namespace System.Windows
     public static partial class FontStyles
     {
         public static FontStyle Normal { get { return new FontStyle(0); } }
-        public static FontStyle Italic { get { return new FontStyle(1); } }
-    }
-
-    public partial struct FontStretch
-    {
-        internal int Value;
-        public override string ToString() { return "Normal"; }
-    }
-
-    public static partial class FontStretches
-    {
-        public static FontStretch Normal { get { return new FontStretch { Value = 5 }; } }
     }
 }

@@ -24,14 +24,12 @@ namespace System.Windows
         public static readonly DependencyProperty VerticalAlignmentProperty = DependencyProperty.Register("VerticalAlignment", typeof(VerticalAlignment), typeof(FrameworkElement), new PropertyMetadata(VerticalAlignment.Stretch));
         public static readonly DependencyProperty StyleProperty = DependencyProperty.Register("Style", typeof(Style), typeof(FrameworkElement), new PropertyMetadata((d, e) => ((FrameworkElement)d).ApplyStyle((Style)e.NewValue)));
         public static readonly DependencyProperty LanguageProperty = DependencyProperty.Inherited("Language", typeof(XmlLanguage), typeof(FrameworkElement), XmlLanguage.GetLanguage("en-US"));
-        public static readonly DependencyProperty FlowDirectionProperty = DependencyProperty.Register("FlowDirection", typeof(FlowDirection), typeof(FrameworkElement), null);
-        public static readonly DependencyProperty CursorProperty = DependencyProperty.Register("Cursor", typeof(Cursor), typeof(FrameworkElement), null);
         public static readonly DependencyProperty ActualWidthProperty = DependencyProperty.Register("ActualWidth", typeof(double), typeof(FrameworkElement), null);
         public static readonly DependencyProperty ActualHeightProperty = DependencyProperty.Register("ActualHeight", typeof(double), typeof(FrameworkElement), null);
 
         static FrameworkElement()
         {
-            foreach (var dp in new[] { DataContextProperty, NameProperty, TagProperty, CursorProperty, LanguageProperty })
+            foreach (var dp in new[] { DataContextProperty, NameProperty, TagProperty, LanguageProperty })
                 dp.AffectsMeasure = false;
         }
 
@@ -49,8 +47,6 @@ namespace System.Windows
         public VerticalAlignment VerticalAlignment { get { return (VerticalAlignment)GetValue(VerticalAlignmentProperty); } set { SetValue(VerticalAlignmentProperty, value); } }
         public Style Style { get { return (Style)GetValue(StyleProperty); } set { SetValue(StyleProperty, value); } }
         public XmlLanguage Language { get { return (XmlLanguage)GetValue(LanguageProperty); } set { SetValue(LanguageProperty, value); } }
-        public FlowDirection FlowDirection { get { return (FlowDirection)GetValue(FlowDirectionProperty); } set { SetValue(FlowDirectionProperty, value); } }
-        public Cursor Cursor { get { return (Cursor)GetValue(CursorProperty); } set { SetValue(CursorProperty, value); } }
         public double ActualWidth { get { return RenderSize.Width; } }
         public double ActualHeight { get { return RenderSize.Height; } }
 
@@ -62,14 +58,7 @@ namespace System.Windows
         }
         internal bool HasResources { get { return _resources != null; } }
 
-        public TriggerCollection Triggers { get { return _triggers ?? (_triggers = new TriggerCollection()); } }
-        TriggerCollection _triggers;
-
         public event RoutedEventHandler Loaded;
-        public event RoutedEventHandler Unloaded;
-        public event SizeChangedEventHandler SizeChanged;
-        public event EventHandler LayoutUpdated;
-        public event EventHandler<ValidationErrorEventArgs> BindingValidationError;
 
         #region tree
 
@@ -114,12 +103,7 @@ namespace System.Windows
         internal override void OnDetached()
         {
             ContextChanged();
-            if (_loaded)
-            {
-                _loaded = false;
-                var h = Unloaded;
-                if (h != null) h(this, new RoutedEventArgs { OriginalSource = this });
-            }
+            _loaded = false;
         }
 
         /// <summary>The inherited DataContext may have changed: re-evaluate bindings here and below.</summary>
@@ -258,15 +242,7 @@ namespace System.Windows
             double ox = ha == HorizontalAlignment.Left ? 0 : ha == HorizontalAlignment.Right ? aw - rw : (aw - rw) / 2;
             double oy = va == VerticalAlignment.Top ? 0 : va == VerticalAlignment.Bottom ? ah - rh : (ah - rh) / 2;
             VisualOffset = new Point(finalRect.X + m.Left + Math.Max(0, ox), finalRect.Y + m.Top + Math.Max(0, oy));
-            var old = RenderSize;
             RenderSize = new Size(rw, rh);
-            if (old != RenderSize)
-            {
-                var h2 = SizeChanged;
-                if (h2 != null) h2(this, new SizeChangedEventArgs(old, RenderSize) { OriginalSource = this });
-            }
-            var lu = LayoutUpdated;
-            if (lu != null) lu(this, EventArgs.Empty);
         }
 
         /// <summary>Default: measures the visual children (a template root) and takes the largest.</summary>
@@ -292,14 +268,5 @@ namespace System.Windows
         #endregion
 
         public virtual void OnApplyTemplate() { }
-    }
-
-    public delegate void SizeChangedEventHandler(object sender, SizeChangedEventArgs e);
-
-    public partial class SizeChangedEventArgs : RoutedEventArgs
-    {
-        internal SizeChangedEventArgs(Size previousSize, Size newSize) { PreviousSize = previousSize; NewSize = newSize; }
-        public Size PreviousSize { get; private set; }
-        public Size NewSize { get; private set; }
     }
 }

@@ -62,7 +62,5 @@ namespace System.Windows
         object ICollection.SyncRoot { get { return _items; } }
     }
 
-    public sealed partial class TriggerCollection : PresentationFrameworkCollection<TriggerBase> { }
-    public abstract partial class TriggerBase : DependencyObject { }
     public sealed partial class SetterBaseCollection : PresentationFrameworkCollection<SetterBase> { }
 }

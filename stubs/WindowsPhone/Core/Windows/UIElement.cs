@@ -13,15 +13,10 @@ namespace System.Windows
         public static readonly DependencyProperty IsHitTestVisibleProperty = DependencyProperty.Register("IsHitTestVisible", typeof(bool), typeof(UIElement), new PropertyMetadata(true));
         public static readonly DependencyProperty ClipProperty = DependencyProperty.Register("Clip", typeof(Geometry), typeof(UIElement), null);
         public static readonly DependencyProperty RenderTransformProperty = DependencyProperty.Register("RenderTransform", typeof(Transform), typeof(UIElement), null);
-        public static readonly DependencyProperty RenderTransformOriginProperty = DependencyProperty.Register("RenderTransformOrigin", typeof(Point), typeof(UIElement), null);
-        public static readonly DependencyProperty ProjectionProperty = DependencyProperty.Register("Projection", typeof(Projection), typeof(UIElement), null);
-        public static readonly DependencyProperty CacheModeProperty = DependencyProperty.Register("CacheMode", typeof(CacheMode), typeof(UIElement), null);
-        public static readonly DependencyProperty OpacityMaskProperty = DependencyProperty.Register("OpacityMask", typeof(Brush), typeof(UIElement), null);
-        public static readonly DependencyProperty UseLayoutRoundingProperty = DependencyProperty.Register("UseLayoutRounding", typeof(bool), typeof(UIElement), new PropertyMetadata(true));
 
         static UIElement()
         {
-            foreach (var dp in new[] { OpacityProperty, IsHitTestVisibleProperty, ClipProperty, RenderTransformProperty, RenderTransformOriginProperty, ProjectionProperty, CacheModeProperty, OpacityMaskProperty })
+            foreach (var dp in new[] { OpacityProperty, IsHitTestVisibleProperty, ClipProperty, RenderTransformProperty })
                 dp.AffectsMeasure = false;
         }
 
@@ -30,11 +25,6 @@ namespace System.Windows
         public bool IsHitTestVisible { get { return (bool)GetValue(IsHitTestVisibleProperty); } set { SetValue(IsHitTestVisibleProperty, value); } }
         public Geometry Clip { get { return (Geometry)GetValue(ClipProperty); } set { SetValue(ClipProperty, value); } }
         public Transform RenderTransform { get { return (Transform)GetValue(RenderTransformProperty); } set { SetValue(RenderTransformProperty, value); } }
-        public Point RenderTransformOrigin { get { return (Point)GetValue(RenderTransformOriginProperty); } set { SetValue(RenderTransformOriginProperty, value); } }
-        public Projection Projection { get { return (Projection)GetValue(ProjectionProperty); } set { SetValue(ProjectionProperty, value); } }
-        public CacheMode CacheMode { get { return (CacheMode)GetValue(CacheModeProperty); } set { SetValue(CacheModeProperty, value); } }
-        public Brush OpacityMask { get { return (Brush)GetValue(OpacityMaskProperty); } set { SetValue(OpacityMaskProperty, value); } }
-        public bool UseLayoutRounding { get { return (bool)GetValue(UseLayoutRoundingProperty); } set { SetValue(UseLayoutRoundingProperty, value); } }
 
         #region visual tree
 
@@ -213,10 +203,8 @@ namespace System.Windows
 
         public event MouseButtonEventHandler MouseLeftButtonDown;
         public event MouseButtonEventHandler MouseLeftButtonUp;
-        public event MouseEventHandler MouseMove;
         public event MouseEventHandler MouseEnter;
         public event MouseEventHandler MouseLeave;
-        public event MouseEventHandler LostMouseCapture;
         public event KeyEventHandler KeyDown;
         public event KeyEventHandler KeyUp;
         public event RoutedEventHandler GotFocus;
@@ -227,9 +215,6 @@ namespace System.Windows
         public event EventHandler<ManipulationStartedEventArgs> ManipulationStarted;
         public event EventHandler<ManipulationDeltaEventArgs> ManipulationDelta;
         public event EventHandler<ManipulationCompletedEventArgs> ManipulationCompleted;
-
-        public bool CaptureMouse() { return true; }
-        public void ReleaseMouseCapture() { }
 
         /// <summary>Raises a routed event on this element and then on each visual ancestor until handled.</summary>
         internal void RaiseRouted(RoutedEventArgs e, Action<UIElement, RoutedEventArgs> raise)
@@ -244,33 +229,25 @@ namespace System.Windows
 
         internal static void RaiseMouseLeftButtonDown(UIElement e, RoutedEventArgs a) { e.OnMouseLeftButtonDownCore((MouseButtonEventArgs)a); if (!a.HandledCore) e.MouseLeftButtonDown?.Invoke(e, (MouseButtonEventArgs)a); }
         internal static void RaiseMouseLeftButtonUp(UIElement e, RoutedEventArgs a) { e.OnMouseLeftButtonUpCore((MouseButtonEventArgs)a); if (!a.HandledCore) e.MouseLeftButtonUp?.Invoke(e, (MouseButtonEventArgs)a); }
-        internal static void RaiseMouseMove(UIElement e, RoutedEventArgs a) { e.MouseMove?.Invoke(e, (MouseEventArgs)a); }
-        internal void RaiseMouseEnter(MouseEventArgs a) { OnMouseEnterCore(a); MouseEnter?.Invoke(this, a); }
-        internal void RaiseMouseLeave(MouseEventArgs a) { OnMouseLeaveCore(a); MouseLeave?.Invoke(this, a); }
+        internal void RaiseMouseEnter(MouseEventArgs a) { MouseEnter?.Invoke(this, a); }
+        internal void RaiseMouseLeave(MouseEventArgs a) { MouseLeave?.Invoke(this, a); }
         internal static void RaiseKeyDown(UIElement e, RoutedEventArgs a) { e.OnKeyDownCore((KeyEventArgs)a); if (!a.HandledCore) e.KeyDown?.Invoke(e, (KeyEventArgs)a); }
-        internal static void RaiseKeyUp(UIElement e, RoutedEventArgs a) { e.OnKeyUpCore((KeyEventArgs)a); if (!a.HandledCore) e.KeyUp?.Invoke(e, (KeyEventArgs)a); }
-        internal static void RaiseGotFocus(UIElement e, RoutedEventArgs a) { e.OnGotFocusCore(a); e.GotFocus?.Invoke(e, a); }
-        internal static void RaiseLostFocus(UIElement e, RoutedEventArgs a) { e.OnLostFocusCore(a); e.LostFocus?.Invoke(e, a); }
+        internal static void RaiseKeyUp(UIElement e, RoutedEventArgs a) { if (!a.HandledCore) e.KeyUp?.Invoke(e, (KeyEventArgs)a); }
+        internal static void RaiseGotFocus(UIElement e, RoutedEventArgs a) { e.GotFocus?.Invoke(e, a); }
+        internal static void RaiseLostFocus(UIElement e, RoutedEventArgs a) { e.LostFocus?.Invoke(e, a); }
         internal static void RaiseTap(UIElement e, RoutedEventArgs a) { e.OnTapCore((GestureEventArgs)a); if (!a.HandledCore) e.Tap?.Invoke(e, (GestureEventArgs)a); }
         internal static void RaiseDoubleTap(UIElement e, RoutedEventArgs a) { e.DoubleTap?.Invoke(e, (GestureEventArgs)a); }
         internal static void RaiseHold(UIElement e, RoutedEventArgs a) { e.Hold?.Invoke(e, (GestureEventArgs)a); }
-        internal static void RaiseManipulationStarted(UIElement e, RoutedEventArgs a) { e.OnManipulationStartedCore((ManipulationStartedEventArgs)a); if (!a.HandledCore) e.ManipulationStarted?.Invoke(e, (ManipulationStartedEventArgs)a); }
+        internal static void RaiseManipulationStarted(UIElement e, RoutedEventArgs a) { if (!a.HandledCore) e.ManipulationStarted?.Invoke(e, (ManipulationStartedEventArgs)a); }
         internal static void RaiseManipulationDelta(UIElement e, RoutedEventArgs a) { e.OnManipulationDeltaCore((ManipulationDeltaEventArgs)a); if (!a.HandledCore) e.ManipulationDelta?.Invoke(e, (ManipulationDeltaEventArgs)a); }
-        internal static void RaiseManipulationCompleted(UIElement e, RoutedEventArgs a) { e.OnManipulationCompletedCore((ManipulationCompletedEventArgs)a); if (!a.HandledCore) e.ManipulationCompleted?.Invoke(e, (ManipulationCompletedEventArgs)a); }
+        internal static void RaiseManipulationCompleted(UIElement e, RoutedEventArgs a) { if (!a.HandledCore) e.ManipulationCompleted?.Invoke(e, (ManipulationCompletedEventArgs)a); }
 
         // class handlers (Control forwards them to its protected virtuals)
         internal virtual void OnMouseLeftButtonDownCore(MouseButtonEventArgs e) { }
         internal virtual void OnMouseLeftButtonUpCore(MouseButtonEventArgs e) { }
-        internal virtual void OnMouseEnterCore(MouseEventArgs e) { }
-        internal virtual void OnMouseLeaveCore(MouseEventArgs e) { }
         internal virtual void OnKeyDownCore(KeyEventArgs e) { }
-        internal virtual void OnKeyUpCore(KeyEventArgs e) { }
-        internal virtual void OnGotFocusCore(RoutedEventArgs e) { }
-        internal virtual void OnLostFocusCore(RoutedEventArgs e) { }
         internal virtual void OnTapCore(GestureEventArgs e) { }
-        internal virtual void OnManipulationStartedCore(ManipulationStartedEventArgs e) { }
         internal virtual void OnManipulationDeltaCore(ManipulationDeltaEventArgs e) { }
-        internal virtual void OnManipulationCompletedCore(ManipulationCompletedEventArgs e) { }
 
         #endregion
     }

@@ -96,20 +96,8 @@ namespace System.Windows.Controls
             var inf = new Size(double.PositiveInfinity, double.PositiveInfinity);
             // children measured unconstrained first to size the auto (and unconstrained star) definitions
             foreach (var c in Children) c.Measure(inf);
-            Func<Def[], bool, Func<int, double>> auto = (defs, isRow) => i =>
-            {
-                double m = 0;
-                foreach (var c in Children)
-                {
-                    int r, col, rs, cs;
-                    Cell(c, out r, out col, out rs, out cs);
-                    if (isRow ? (r == i && rs == 1) : (col == i && cs == 1))
-                        m = Math.Max(m, isRow ? c.DesiredSize.Height : c.DesiredSize.Width);
-                }
-                return m;
-            };
-            Resolve(_cols, availableSize.Width, auto(_cols, false));
-            Resolve(_rows, availableSize.Height, auto(_rows, true));
+            Resolve(_cols, availableSize.Width, i => AutoSize(false, i));
+            Resolve(_rows, availableSize.Height, i => AutoSize(true, i));
             foreach (var c in Children)
             {
                 int r, col, rs, cs;
@@ -122,6 +110,20 @@ namespace System.Windows.Controls
             return new Size(Span(_cols, 0, _cols.Length), Span(_rows, 0, _rows.Length));
         }
 
+        // the desired size of the largest child standing in auto row (or column) i alone
+        double AutoSize(bool isRow, int i)
+        {
+            double m = 0;
+            foreach (var c in Children)
+            {
+                int r, col, rs, cs;
+                Cell(c, out r, out col, out rs, out cs);
+                if (isRow ? (r == i && rs == 1) : (col == i && cs == 1))
+                    m = Math.Max(m, isRow ? c.DesiredSize.Height : c.DesiredSize.Width);
+            }
+            return m;
+        }
+
         static bool AllAuto(Def[] d, int from, int count)
         {
             for (int i = from; i < from + count; i++) if (!d[i].Len.IsAuto) return false;
@@ -131,20 +133,8 @@ namespace System.Windows.Controls
         protected override Size ArrangeOverride(Size finalSize)
         {
             Build();
-            Func<Def[], bool, Func<int, double>> auto = (defs, isRow) => i =>
-            {
-                double m = 0;
-                foreach (var c in Children)
-                {
-                    int r, col, rs, cs;
-                    Cell(c, out r, out col, out rs, out cs);
-                    if (isRow ? (r == i && rs == 1) : (col == i && cs == 1))
-                        m = Math.Max(m, isRow ? c.DesiredSize.Height : c.DesiredSize.Width);
-                }
-                return m;
-            };
-            Resolve(_cols, finalSize.Width, auto(_cols, false));
-            Resolve(_rows, finalSize.Height, auto(_rows, true));
+            Resolve(_cols, finalSize.Width, i => AutoSize(false, i));
+            Resolve(_rows, finalSize.Height, i => AutoSize(true, i));
             for (int i = 0; i < _cols.Length && i < ColumnDefinitions.Count; i++) ColumnDefinitions[i].ActualWidth = _cols[i].Size;
             for (int i = 0; i < _rows.Length && i < RowDefinitions.Count; i++) RowDefinitions[i].ActualHeight = _rows[i].Size;
             foreach (var c in Children)

@@ -42,7 +42,8 @@ namespace System.Windows.Media
         internal static bool Contains(UIElement e, Point p)
         {
             var o = e.RootOffset();
-            return p.X >= o.X && p.Y >= o.Y && p.X < o.X + e.RenderSize.Width && p.Y < o.Y + e.RenderSize.Height;
+            var s = e.LayoutClip ?? e.RenderSize;
+            return p.X >= o.X && p.Y >= o.Y && p.X < o.X + s.Width && p.Y < o.Y + s.Height;
         }
 
         /// <summary>Adds the hit elements of e's subtree; true when anything was hit.</summary>

@@ -243,6 +243,7 @@ namespace System.Windows
             double oy = va == VerticalAlignment.Top ? 0 : va == VerticalAlignment.Bottom ? ah - rh : (ah - rh) / 2;
             VisualOffset = new Point(finalRect.X + m.Left + Math.Max(0, ox), finalRect.Y + m.Top + Math.Max(0, oy));
             RenderSize = new Size(rw, rh);
+            LayoutClip = rw > aw || rh > ah ? new Size(Math.Min(rw, aw), Math.Min(rh, ah)) : (Size?)null;
         }
 
         /// <summary>Default: measures the visual children (a template root) and takes the largest.</summary>

@@ -104,8 +104,10 @@ namespace System.Windows
         internal virtual void BeforeMeasure() { }
         /// <summary>Hit testing: the element itself can be hit (not only its children).</summary>
         internal virtual bool HitsSelf { get { return true; } }
+        /// <summary>Hit testing: the part of an element larger than its layout slot that lies in the slot (null when it fits).</summary>
+        internal Size? LayoutClip;
         /// <summary>Hit testing: children outside the element's bounds cannot be hit.</summary>
-        internal virtual bool ClipsChildren { get { return Clip != null; } }
+        internal virtual bool ClipsChildren { get { return Clip != null || LayoutClip != null; } }
         internal virtual Size MeasureCore(Size availableSize) { return new Size(); }
         internal virtual void ArrangeCore(Rect finalRect)
         {

@@ -89,7 +89,9 @@ namespace C1.Tests
             // the item stays in edit until the selection leaves its row
             var view = (IEditableCollectionView)grid.CollectionView;
             Assert.True(view.IsEditingItem);
-            grid.Select(1, 0);
+            Assert.Same(grid, FocusManager.GetFocusedElement());
+            HostInput.Key(Key.Down);
+            Assert.Equal(new CellRange(1, 0), grid.Selection);
             Assert.False(view.IsEditingItem);
             Assert.Equal(new[] { "BeginningEdit", "PrepareCellForEdit", "CellEditEnding", "CellEditEnded", "RowEditEnding", "RowEditEnded" }, events);
         }

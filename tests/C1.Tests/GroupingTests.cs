@@ -162,10 +162,11 @@ namespace C1.Tests
             var view = View("Kind");
             var grid = new C1FlexGrid();
             grid.ColumnFooters.Rows.Add(new Row());
+            grid.ColumnFooters.Rows.Add(new Row());
             grid.ItemsSource = view;
+            Layout(grid);
             var price = grid.Columns["Price"];
             price.GroupAggregate = Aggregate.Sum;
-            grid.UpdateFooterAggregates(price);
             Layout(grid);
 
             // the group header spans the columns up to the aggregate
@@ -173,12 +174,19 @@ namespace C1.Tests
             Assert.Equal("9", Text(grid.Cells, 0, 3));
             Assert.Equal("1", Text(grid.Cells, 4, 3));
             Assert.Equal("10", Text(grid.ColumnFooters, 0, 3));
+            Assert.Equal("10", Text(grid.ColumnFooters, 1, 3));
 
             view.SourceCollection.Cast<Item>().First().Price = 7;
             grid.UpdateFooterAggregates(price);
             Layout(grid);
             Assert.Equal("14", Text(grid.Cells, 0, 3));
             Assert.Equal("15", Text(grid.ColumnFooters, 0, 3));
+
+            // without an aggregate the group header spans the whole row again
+            price.GroupAggregate = Aggregate.None;
+            Layout(grid);
+            Assert.Equal("Fruit (3 items)", Text(grid.Cells, 0, 3));
+            Assert.Null(grid.ColumnFooters[0, 3]);
         }
 
         [Fact]

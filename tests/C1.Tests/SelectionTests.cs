@@ -144,12 +144,22 @@ namespace C1.Tests
             Assert.Equal(CellType.RowHeader, ht.CellType);
             Assert.Equal(1, ht.Row);
             Assert.Equal(CellType.TopLeft, grid.HitTest(new Point(10, 10)).CellType);
+
+            // no cell outside the grid, nor past its last row or column
+            Assert.Equal(CellType.None, grid.HitTest(new Point(100, 320)).CellType);
+            Assert.Equal(CellType.None, grid.HitTest(new Point(-5, -5)).CellType);
+            grid = Grid(3, 2);
+            Assert.Equal(CellType.None, grid.HitTest(new Point(24 + 50, 40 + 3 * 40 + 10)).CellType);
+            Assert.Equal(CellType.None, grid.HitTest(new Point(24 + 2 * 100 + 10, 40 + 10)).CellType);
         }
 
         [Fact]
         public void KeysMoveTheSelection()
         {
             var grid = Grid(30, 3, 480, 300);
+            grid.Focus();
+            HostInput.Key(Key.Down);                // nothing selected: nothing to move
+            Assert.False(grid.Selection.IsValid);
             HostInput.Tap(PhoneCollection.Screen, 24 + 50, 40 + 10);
             Assert.Equal(new CellRange(0, 0), grid.Selection);
 

@@ -38,7 +38,6 @@ namespace C1.Phone.FlexGrid
         GridPanel _cells, _colHdrs, _rowHdrs, _topLeft, _colFtrs, _btmLeft;
         PanelHost _host;                    // lays the six panels out
         Size _viewport;                     // area of the scrollable cells, set by the last layout
-        double _hdrWidth, _hdrHeight, _ftrTop;
 
         SelectionHandler _selHdl;
         EditHandler _editHdl;
@@ -667,14 +666,14 @@ namespace C1.Phone.FlexGrid
         }
         /// <summary>
         /// Recomputes the aggregate (<see cref="Column.GroupAggregate"/>) of a column in its group
-        /// rows and in the column footers.
+        /// rows and in the column footers; with no aggregate, those cells are cleared.
         /// </summary>
         /// <param name="col">Column to update.</param>
         public void UpdateFooterAggregates(Column col)
         {
             int c = col.Index;
             var agg = col.GroupAggregate;
-            if (c < 0 || agg == Aggregate.None)
+            if (c < 0)
             {
                 return;
             }
@@ -684,12 +683,12 @@ namespace C1.Phone.FlexGrid
                 if (gr != null && gr.Group != null)
                 {
                     var rng = gr.GetCellRange();
-                    gr[col] = Tally.GetValue(this, agg, new CellRange(rng.TopRow, c, rng.BottomRow, c));
+                    gr[col] = agg == Aggregate.None ? (object)null : Tally.GetValue(this, agg, new CellRange(rng.TopRow, c, rng.BottomRow, c));
                 }
             }
             if (Rows.Count > 0)
             {
-                var value = Tally.GetValue(this, agg, new CellRange(0, c, Rows.Count - 1, c));
+                var value = agg == Aggregate.None ? (object)null : Tally.GetValue(this, agg, new CellRange(0, c, Rows.Count - 1, c));
                 foreach (var footer in _colFtrs.Rows)
                 {
                     _colFtrs[footer.Index, col] = value;
@@ -698,9 +697,13 @@ namespace C1.Phone.FlexGrid
         }
         void UpdateAggregates()
         {
+            // columns without an aggregate keep what their footers were given
             foreach (var col in Columns)
             {
-                UpdateFooterAggregates(col);
+                if (col.GroupAggregate != Aggregate.None)
+                {
+                    UpdateFooterAggregates(col);
+                }
             }
         }
         /// <summary>
@@ -896,26 +899,11 @@ namespace C1.Phone.FlexGrid
         /// <param name="pt">Point relative to the grid.</param>
         public HitTestInfo HitTest(Point pt)
         {
-            // the panel of the area the point is in, then the point relative to that panel
-            bool left = pt.X < _hdrWidth;
-            GridPanel panel;
-            double top;
-            if (pt.Y < _hdrHeight)
-            {
-                panel = left ? _topLeft : _colHdrs;
-                top = 0;
-            }
-            else if (pt.Y >= _ftrTop && _colFtrs.Rows.Count > 0)
-            {
-                panel = left ? _btmLeft : _colFtrs;
-                top = _ftrTop;
-            }
-            else
-            {
-                panel = left ? _rowHdrs : _cells;
-                top = _hdrHeight;
-            }
-            return new HitTestInfo(this, panel, null, new Point(pt.X - (left ? 0 : _hdrWidth), pt.Y - top));
+            // the panel under the point is found as for a tap there: none (CellType.None) outside
+            // the grid or past its last row or column
+            var e = new C1GestureEventArgs();
+            e.SetPosition(this, pt);
+            return new HitTestInfo(this, null, e, pt);
         }
 
         #endregion
@@ -998,6 +986,11 @@ namespace C1.Phone.FlexGrid
                 case Key.Enter: rowMove = SelMove.Next; break;
                 case Key.Tab: rowMove = shift ? SelMove.PreviousCell : SelMove.NextCell; break;
                 default: return;
+            }
+            // no move without a cursor cell to start from
+            if (!IsRangeValid(Selection))
+            {
+                return;
             }
             double page = Math.Max(0, _viewport.Height - Rows.GetFrozenSize());
             _selHdl.MoveSelection(rowMove, colMove, shift && e.Key != Key.Tab, page);
@@ -1331,17 +1324,15 @@ namespace C1.Phone.FlexGrid
                 double hdrH = Math.Min(g._colHdrs.Rows.GetTotalSize(), finalSize.Height);
                 double ftrH = Math.Min(g._colFtrs.Rows.GetTotalSize(), finalSize.Height - hdrH);
                 g._viewport = new Size(finalSize.Width - hdrW, finalSize.Height - hdrH - ftrH);
-                g._hdrWidth = hdrW;
-                g._hdrHeight = hdrH;
 
                 // footers follow the last row when the rows do not fill the view
-                g._ftrTop = hdrH + Math.Min(g._viewport.Height, g.Rows.GetTotalSize());
+                double ftrTop = hdrH + Math.Min(g._viewport.Height, g.Rows.GetTotalSize());
                 g._topLeft.Arrange(new Rect(0, 0, hdrW, hdrH));
                 g._colHdrs.Arrange(new Rect(hdrW, 0, g._viewport.Width, hdrH));
                 g._rowHdrs.Arrange(new Rect(0, hdrH, hdrW, g._viewport.Height));
                 g._cells.Arrange(new Rect(hdrW, hdrH, g._viewport.Width, g._viewport.Height));
-                g._btmLeft.Arrange(new Rect(0, g._ftrTop, hdrW, ftrH));
-                g._colFtrs.Arrange(new Rect(hdrW, g._ftrTop, g._viewport.Width, ftrH));
+                g._btmLeft.Arrange(new Rect(0, ftrTop, hdrW, ftrH));
+                g._colFtrs.Arrange(new Rect(hdrW, ftrTop, g._viewport.Width, ftrH));
 
                 // a larger view may leave the scroll position beyond the content
                 g.ScrollPosition = g._scrollPos;

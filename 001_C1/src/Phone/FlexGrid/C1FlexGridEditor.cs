@@ -271,6 +271,7 @@ namespace C1.Phone.FlexGrid
 				// Enter commits.
 				_flexGrid.FinishEditing(cancel);
 				_flexGrid.IsHitTestVisible = _flexGridHitTestVisible;
+				_flexGrid.Focus();
 			}
 		}
 		private void HandleListBoxSelectionChanged(object sender, SelectionChangedEventArgs e)

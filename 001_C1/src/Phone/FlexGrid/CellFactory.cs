@@ -243,7 +243,7 @@ namespace C1.Phone.FlexGrid
                     // GridLinesVisibility says.
                     border.BorderThickness = _bdrFixed;
                     border.BorderBrush = grid.HeaderGridLinesBrush;
-                    border.Padding = GetCellPadding(grid, grid.ColumnHeaders, range);
+                    border.Padding = GetCellPadding(grid, cellType == CellType.ColumnFooter ? grid.ColumnFooters : grid.ColumnHeaders, range);
                     // The selected-header brush is used only for headers, not footers, and only
                     // when some cell in the column is selected. A row of -1 queries the state of
                     // the whole column.

@@ -23,6 +23,7 @@ namespace C1.Phone.FlexGrid
 		IValueConverter _converter;
 		string _format;
 		Type _dataType;
+		Aggregate _groupAggregate;
 
 		//--- public methods
 		//
@@ -136,7 +137,21 @@ namespace C1.Phone.FlexGrid
 		/// <summary>
 		/// Gets or sets the aggregate shown for this column in group rows and column footers.
 		/// </summary>
-		public Aggregate GroupAggregate { get; set; }
+		public Aggregate GroupAggregate
+		{
+			get { return _groupAggregate; }
+			set
+			{
+				if (value != _groupAggregate)
+				{
+					_groupAggregate = value;
+					if (Grid != null)
+					{
+						Grid.UpdateFooterAggregates(this);
+					}
+				}
+			}
+		}
 		/// <summary>
 		/// Gets or sets a template used to build the content of the column's bound cells.
 		/// </summary>

@@ -168,6 +168,11 @@ namespace PhoneHost
                         return true;
                     Console.WriteLine("the app closed");
                     return false;
+                case "away":
+                    HostPhone.Deactivate();
+                    HostPhone.Activate();
+                    Console.WriteLine("the app went to the background and came back (Deactivated, Activated)");
+                    return true;
                 case "wait":
                     if (Expect(n, 1, "wait MS"))
                         HostClock.Advance(TimeSpan.FromMilliseconds(n[0]));
@@ -176,7 +181,7 @@ namespace PhoneHost
                     HostPhone.Close();
                     return false;
             }
-            Console.WriteLine("unknown command: " + command + " (show, tap NAME, tap X Y, doubletap X Y, drag X Y DX DY, flick X Y VX VY, type TEXT, key NAME, appbar N, menu N, back, wait MS, quit)");
+            Console.WriteLine("unknown command: " + command + " (show, tap NAME, tap X Y, doubletap X Y, drag X Y DX DY, flick X Y VX VY, type TEXT, key NAME, appbar N, menu N, back, away, wait MS, quit)");
             return true;
         }
 

@@ -28,7 +28,7 @@ Partial Public Class PivotWeek
                 myPivotItem1.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
                 DateAdSt = (MainPage.curWeek + 1) * 7 - 1
                 NeueWoNu = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
-                DayPivot.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
+                DayPivot().Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
                 DateAdSt = (MainPage.curWeek + 2) * 7 - 1
                 NeueWoNu = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
                 _weekThreeItem.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
@@ -41,7 +41,7 @@ Partial Public Class PivotWeek
             Case "Ppluss1"
                 Dim DateAdSt As Integer = MainPage.curWeek * 7 - 1
                 Dim NeueWoNu As Integer = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
-                DayPivot.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
+                DayPivot().Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
                 DateAdSt = (MainPage.curWeek + 1) * 7 - 1
                 NeueWoNu = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
                 _weekThreeItem.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
@@ -63,7 +63,7 @@ Partial Public Class PivotWeek
                 myPivotItem1.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
                 DateAdSt = (MainPage.curWeek - 1) * 7 - 1
                 NeueWoNu = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
-                DayPivot.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
+                DayPivot().Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
             Case "PMinus1"
                 Dim DateAdSt As Integer = MainPage.curWeek * 7 - 1
                 Dim NeueWoNu As Integer = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
@@ -73,7 +73,7 @@ Partial Public Class PivotWeek
                 myPivotItem1.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
                 DateAdSt = (MainPage.curWeek + 2) * 7 - 1
                 NeueWoNu = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
-                DayPivot.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
+                DayPivot().Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
                 DateAdSt = (MainPage.curWeek - 1) * 7 - 1
                 NeueWoNu = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
                 _weekThreeItem.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)

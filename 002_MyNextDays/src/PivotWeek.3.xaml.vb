@@ -213,11 +213,11 @@ Partial Public Class PivotWeek
                 'Farben der Tage einstellen
                 TagesTitel01.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34760)), Brush) '1
                 TagesTitel02.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34796)), Brush) '2
-                HeaderLabel.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34832)), Brush) '3
-                TitleLabel.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34868)), Brush) '4
-                DateLabel.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34904)), Brush) '5
-                SummaryLabel.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34940)), Brush) '6
-                CountLabel.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34976)), Brush) '7
+                HeaderLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34832)), Brush) '3
+                TitleLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34868)), Brush) '4
+                DateLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34904)), Brush) '5
+                SummaryLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34940)), Brush) '6
+                CountLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34976)), Brush) '7
 
                 ' All seven titles were just reset to their theme brushes, which clears any
                 ' highlight left from an earlier week before today is marked again. The lower
@@ -241,15 +241,15 @@ Partial Public Class PivotWeek
                         Case DayOfWeek.Tuesday
                             TagesTitel02.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Wednesday
-                            HeaderLabel.Foreground = MainPage.colormagenta
+                            HeaderLabel().Foreground = MainPage.colormagenta
                         Case DayOfWeek.Thursday
-                            TitleLabel.Foreground = MainPage.colormagenta
+                            TitleLabel().Foreground = MainPage.colormagenta
                         Case DayOfWeek.Friday
-                            DateLabel.Foreground = MainPage.colormagenta
+                            DateLabel().Foreground = MainPage.colormagenta
                         Case DayOfWeek.Saturday
-                            SummaryLabel.Foreground = MainPage.colormagenta
+                            SummaryLabel().Foreground = MainPage.colormagenta
                         Case DayOfWeek.Sunday
-                            CountLabel.Foreground = MainPage.colormagenta
+                            CountLabel().Foreground = MainPage.colormagenta
                     End Select
                 End If
 
@@ -692,13 +692,13 @@ Partial Public Class PivotWeek
                     End If
                 Next
                 'Farben der Tage einstellen
-                HintLabel.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35210)), Brush) '1
-                NoteLabel.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35246)), Brush) '2
-                RangeLabel.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35282)), Brush) '3
-                StatusLabel.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35318)), Brush) '4
-                FooterLabel.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35354)), Brush) '5
-                ErrorLabel.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35390)), Brush) '6
-                ReminderLabel.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35426)), Brush) '7
+                HintLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35210)), Brush) '1
+                NoteLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35246)), Brush) '2
+                RangeLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35282)), Brush) '3
+                StatusLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35318)), Brush) '4
+                FooterLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35354)), Brush) '5
+                ErrorLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35390)), Brush) '6
+                ReminderLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35426)), Brush) '7
 
                 i0 = MainPage.curWeek * 7
                 ' As on page 0, i1 holds the week's first-day offset only because the heading
@@ -713,19 +713,19 @@ Partial Public Class PivotWeek
                 If istHeute Then
                     Select Case day
                         Case DayOfWeek.Monday
-                            HintLabel.Foreground = MainPage.colormagenta
+                            HintLabel().Foreground = MainPage.colormagenta
                         Case DayOfWeek.Tuesday
-                            NoteLabel.Foreground = MainPage.colormagenta
+                            NoteLabel().Foreground = MainPage.colormagenta
                         Case DayOfWeek.Wednesday
-                            RangeLabel.Foreground = MainPage.colormagenta
+                            RangeLabel().Foreground = MainPage.colormagenta
                         Case DayOfWeek.Thursday
-                            StatusLabel.Foreground = MainPage.colormagenta
+                            StatusLabel().Foreground = MainPage.colormagenta
                         Case DayOfWeek.Friday
-                            FooterLabel.Foreground = MainPage.colormagenta
+                            FooterLabel().Foreground = MainPage.colormagenta
                         Case DayOfWeek.Saturday
-                            ErrorLabel.Foreground = MainPage.colormagenta
+                            ErrorLabel().Foreground = MainPage.colormagenta
                         Case DayOfWeek.Sunday
-                            ReminderLabel.Foreground = MainPage.colormagenta
+                            ReminderLabel().Foreground = MainPage.colormagenta
                     End Select
                 End If
 

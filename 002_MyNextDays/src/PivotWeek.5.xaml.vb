@@ -29,22 +29,22 @@ Partial Public Class PivotWeek
             If (Not _contentRowsToggled) Then
                 Me.ContentPanel1.Height = _collapsedHeight
                 Me.ContentPanel1.Width = _contentWidth
-                Me.HighlightBar.Height = _collapsedHeight
+                Me.HighlightBar().Height = _collapsedHeight
             Else
                 Me.ContentPanel1.Height = _initialHeight
                 Me.ContentPanel1.Width = _contentWidth
-                Me.HighlightBar.Height = _initialHeight
+                Me.HighlightBar().Height = _initialHeight
             End If
 
             ' Same rule for the second panel, whose bar is BackdropBar.
             If (Not _isRefreshing) Then
-                Me.ContentGrid.Height = _collapsedHeight
-                Me.ContentGrid.Width = _contentWidth
-                Me.BackdropBar.Height = _collapsedHeight
+                Me.ContentGrid().Height = _collapsedHeight
+                Me.ContentGrid().Width = _contentWidth
+                Me.BackdropBar().Height = _collapsedHeight
             Else
-                Me.ContentGrid.Height = _initialHeight
-                Me.ContentGrid.Width = _contentWidth
-                Me.BackdropBar.Height = _initialHeight
+                Me.ContentGrid().Height = _initialHeight
+                Me.ContentGrid().Width = _contentWidth
+                Me.BackdropBar().Height = _initialHeight
             End If
 
             ' Same rule for the third panel, whose bar is _weekThreeBarVertPrimary.
@@ -159,14 +159,14 @@ Partial Public Class PivotWeek
             Grid.SetColumn(Me.YearList, 0)
             ' The second panel gets the same two-by-four shape with its own new definitions, and
             ' its items follow the same k \ 2, k Mod 2 placement.
-            Me.ContentGrid.ColumnDefinitions.Clear()
-            Me.ContentGrid.ColumnDefinitions.Add(cd3)
-            Me.ContentGrid.ColumnDefinitions.Add(cd4)
-            Me.ContentGrid.RowDefinitions.Clear()
-            Me.ContentGrid.RowDefinitions.Add(rd5)
-            Me.ContentGrid.RowDefinitions.Add(rd6)
-            Me.ContentGrid.RowDefinitions.Add(rd7)
-            Me.ContentGrid.RowDefinitions.Add(rd8)
+            Me.ContentGrid().ColumnDefinitions.Clear()
+            Me.ContentGrid().ColumnDefinitions.Add(cd3)
+            Me.ContentGrid().ColumnDefinitions.Add(cd4)
+            Me.ContentGrid().RowDefinitions.Clear()
+            Me.ContentGrid().RowDefinitions.Add(rd5)
+            Me.ContentGrid().RowDefinitions.Add(rd6)
+            Me.ContentGrid().RowDefinitions.Add(rd7)
+            Me.ContentGrid().RowDefinitions.Add(rd8)
             Grid.SetRow(Me.HintLabel, 0)
             Grid.SetColumn(Me.HintLabel, 0)
             Grid.SetRow(Me.NoteLabel, 0)
@@ -279,25 +279,25 @@ Partial Public Class PivotWeek
             ' The label in the eighth cell of each panel is the one whose text depends on
             ' orientation. It shows the Monday to Thursday texts in portrait and the Friday,
             ' Saturday, Sunday and week title texts in landscape.
-            Me.TodayLabel.Text = _mondayText
-            Me.ActionLabel.Text = _tuesdayText
+            Me.TodayLabel().Text = _mondayText
+            Me.ActionLabel().Text = _tuesdayText
             Me._weekThreeHeader.Text = _wednesdayText
             Me.weekFourHeader.Text = _thursdayText
 
             ' Portrait and landscape show complementary sets. Each of these 32 elements is set in
             ' both branches, 16 visible and 16 collapsed each time, so none keeps a visibility
             ' left over from the other orientation.
-            Me.HighlightBar.Visibility = Windows.Visibility.Visible
-            Me.AccentBar.Visibility = Windows.Visibility.Visible
-            Me.DividerBar.Visibility = Windows.Visibility.Visible
+            Me.HighlightBar().Visibility = Windows.Visibility.Visible
+            Me.AccentBar().Visibility = Windows.Visibility.Visible
+            Me.DividerBar().Visibility = Windows.Visibility.Visible
             Me.MarkerBar.Visibility = Windows.Visibility.Visible
-            Me.SeparatorBar.Visibility = Windows.Visibility.Collapsed
-            Me.ShadeBar.Visibility = Windows.Visibility.Collapsed
-            Me.BorderBar.Visibility = Windows.Visibility.Collapsed
+            Me.SeparatorBar().Visibility = Windows.Visibility.Collapsed
+            Me.ShadeBar().Visibility = Windows.Visibility.Collapsed
+            Me.BorderBar().Visibility = Windows.Visibility.Collapsed
             Me.TrackBar.Visibility = Windows.Visibility.Collapsed
-            Me.BackdropBar.Visibility = Windows.Visibility.Visible
-            Me.ProgressBar.Visibility = Windows.Visibility.Visible
-            Me.LegendBar.Visibility = Windows.Visibility.Visible
+            Me.BackdropBar().Visibility = Windows.Visibility.Visible
+            Me.ProgressBar().Visibility = Windows.Visibility.Visible
+            Me.LegendBar().Visibility = Windows.Visibility.Visible
             Me._weekTwoBarHor3Primary.Visibility = Windows.Visibility.Visible
             Me._weekTwoBarVertLight.Visibility = Windows.Visibility.Collapsed
             Me._weekTwoBarHor1Light.Visibility = Windows.Visibility.Collapsed
@@ -338,11 +338,11 @@ Partial Public Class PivotWeek
             End If
 
             If (Not _isSelectionChanged) Then
-                Me.ContentGrid.Height = _compactHeight
-                Me.ContentGrid.Width = _altContentWidth
+                Me.ContentGrid().Height = _compactHeight
+                Me.ContentGrid().Width = _altContentWidth
             Else
-                Me.ContentGrid.Height = _expandedHeight
-                Me.ContentGrid.Width = _altContentWidth
+                Me.ContentGrid().Height = _expandedHeight
+                Me.ContentGrid().Width = _altContentWidth
             End If
 
             If (Not _isEditMode) Then
@@ -363,17 +363,17 @@ Partial Public Class PivotWeek
 
             ' This branch sets visibility before rebuilding the grids, while the portrait branch
             ' does it after. Both branches finish in the same state.
-            Me.HighlightBar.Visibility = Windows.Visibility.Collapsed
-            Me.AccentBar.Visibility = Windows.Visibility.Collapsed
-            Me.DividerBar.Visibility = Windows.Visibility.Collapsed
+            Me.HighlightBar().Visibility = Windows.Visibility.Collapsed
+            Me.AccentBar().Visibility = Windows.Visibility.Collapsed
+            Me.DividerBar().Visibility = Windows.Visibility.Collapsed
             Me.MarkerBar.Visibility = Windows.Visibility.Collapsed
-            Me.SeparatorBar.Visibility = Windows.Visibility.Visible
-            Me.ShadeBar.Visibility = Windows.Visibility.Visible
-            Me.BorderBar.Visibility = Windows.Visibility.Visible
+            Me.SeparatorBar().Visibility = Windows.Visibility.Visible
+            Me.ShadeBar().Visibility = Windows.Visibility.Visible
+            Me.BorderBar().Visibility = Windows.Visibility.Visible
             Me.TrackBar.Visibility = Windows.Visibility.Visible
-            Me.BackdropBar.Visibility = Windows.Visibility.Collapsed
-            Me.ProgressBar.Visibility = Windows.Visibility.Collapsed
-            Me.LegendBar.Visibility = Windows.Visibility.Collapsed
+            Me.BackdropBar().Visibility = Windows.Visibility.Collapsed
+            Me.ProgressBar().Visibility = Windows.Visibility.Collapsed
+            Me.LegendBar().Visibility = Windows.Visibility.Collapsed
             Me._weekTwoBarHor3Primary.Visibility = Windows.Visibility.Collapsed
             Me._weekTwoBarVertLight.Visibility = Windows.Visibility.Visible
             Me._weekTwoBarHor1Light.Visibility = Windows.Visibility.Visible
@@ -471,14 +471,14 @@ Partial Public Class PivotWeek
             Grid.SetColumn(Me.YearList, 2)
             ' The second panel gets the same four-by-two shape with its own definitions, and its
             ' items follow the same k \ 4, k Mod 4 placement.
-            Me.ContentGrid.ColumnDefinitions.Clear()
-            Me.ContentGrid.ColumnDefinitions.Add(cd5)
-            Me.ContentGrid.ColumnDefinitions.Add(cd6)
-            Me.ContentGrid.ColumnDefinitions.Add(cd7)
-            Me.ContentGrid.ColumnDefinitions.Add(cd8)
-            Me.ContentGrid.RowDefinitions.Clear()
-            Me.ContentGrid.RowDefinitions.Add(rd3)
-            Me.ContentGrid.RowDefinitions.Add(rd4)
+            Me.ContentGrid().ColumnDefinitions.Clear()
+            Me.ContentGrid().ColumnDefinitions.Add(cd5)
+            Me.ContentGrid().ColumnDefinitions.Add(cd6)
+            Me.ContentGrid().ColumnDefinitions.Add(cd7)
+            Me.ContentGrid().ColumnDefinitions.Add(cd8)
+            Me.ContentGrid().RowDefinitions.Clear()
+            Me.ContentGrid().RowDefinitions.Add(rd3)
+            Me.ContentGrid().RowDefinitions.Add(rd4)
             Grid.SetRow(Me.HintLabel, 0)
             Grid.SetColumn(Me.HintLabel, 0)
             Grid.SetRow(Me.NoteLabel, 0)
@@ -589,8 +589,8 @@ Partial Public Class PivotWeek
 
             ' These are the same four labels as in portrait, now given the landscape texts.
             ' Without this step they would keep the texts set by the last portrait pass.
-            Me.TodayLabel.Text = _fridayText
-            Me.ActionLabel.Text = _saturdayText
+            Me.TodayLabel().Text = _fridayText
+            Me.ActionLabel().Text = _saturdayText
             Me._weekThreeHeader.Text = _sundayText
             Me.weekFourHeader.Text = _weekTitle
         End If

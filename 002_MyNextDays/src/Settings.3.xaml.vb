@@ -22,7 +22,7 @@ Partial Public Class Settings
 
         ' The list is cleared and rebuilt from WortListe each time, so it shows the current words
         ' only once.
-        TaskList.Items.Clear()
+        TaskList().Items.Clear()
         For Each wort As ColorItem In MainPage.WortListe
             Dim myListBoxItem As New ListBoxItem()
             Dim text As New TextBlock()
@@ -31,15 +31,15 @@ Partial Public Class Settings
 
             text.Foreground = wort.Color
             myListBoxItem.Content = text
-            TaskList.Items.Add(myListBoxItem)
+            TaskList().Items.Add(myListBoxItem)
         Next
 
 
         HeaderRectangle.Fill = MainPage.colorWeekStandard
-        ColorRectangle.Fill = MainPage.colorWeekFullday
-        AccentRectangle.Fill = MainPage.colorWeekFortsetzung
-        MarkerRectangle.Fill = MainPage.TileColor
-        ReminderToggle.IsChecked = MainPage.AccountsFarbe
+        ColorRectangle().Fill = MainPage.colorWeekFullday
+        AccentRectangle().Fill = MainPage.colorWeekFortsetzung
+        MarkerRectangle().Fill = MainPage.TileColor
+        ReminderToggle().IsChecked = MainPage.AccountsFarbe
 
 
         ' Values outside 0 to 6 leave every start view button unchecked.
@@ -56,7 +56,7 @@ Partial Public Class Settings
             Case 4
                 SetStartDayGraphRadio.IsChecked = True
             Case 5
-                DailyRadio.IsChecked = True
+                DailyRadio().IsChecked = True
             Case 6
                 SetStartThisWeekRadio.IsChecked = True
         End Select
@@ -102,17 +102,17 @@ Partial Public Class Settings
             SetDisplayPanel.Children.Add(Toggle)
         Next
 
-        StartDateBox.Text = MainPage.NumZeilenPortraitMonatNormal.ToString
+        StartDateBox().Text = MainPage.NumZeilenPortraitMonatNormal.ToString
         EndDateBox.Text = MainPage.NumZeilenPortraitMonatHoch.ToString
 
-        AmountBox.Text = MainPage.NumSpaltenPortraitMonatNormal.ToString
-        NoteBox.Text = MainPage.NumSpaltenPortraitMonatHoch.ToString
+        AmountBox().Text = MainPage.NumSpaltenPortraitMonatNormal.ToString
+        NoteBox().Text = MainPage.NumSpaltenPortraitMonatHoch.ToString
 
-        TagBox.Text = MainPage.NumZeilenLandscapeMonatNormal.ToString
-        LocationBox.Text = MainPage.NumZeilenLandscapeMonatHoch.ToString
+        TagBox().Text = MainPage.NumZeilenLandscapeMonatNormal.ToString
+        LocationBox().Text = MainPage.NumZeilenLandscapeMonatHoch.ToString
 
-        LinkBox.Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString
-        SearchBox.Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString
+        LinkBox().Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString
+        SearchBox().Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString
 
         SetMonthFontSizeBox.Text = MainPage.Monthfontsize.ToString
         SetDayFontSizeBox.Text = MainPage.Dayfontsize.ToString

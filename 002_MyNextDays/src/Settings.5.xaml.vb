@@ -35,7 +35,7 @@ Partial Public Class Settings
 
         End If
 
-        MainPage.AccountsFarbe = ReminderToggle.IsChecked
+        MainPage.AccountsFarbe = ReminderToggle().IsChecked
 
         'Standardansicht handeln : 0 = Tagesansicht / 1 = ersten Tag in Wochenansicht / 2 = letzter Tag in Wochenansicht
         If SetStartNormalRadio.IsChecked Then
@@ -115,7 +115,7 @@ Partial Public Class Settings
         End If
 
         ' A Boolean joined to a string gives "True" or "False".
-        writer.WriteLine("cbAccountscolor:" & ReminderToggle.IsChecked)
+        writer.WriteLine("cbAccountscolor:" & ReminderToggle().IsChecked)
 
         'Wochenfarben alle so in die Datei schreiben hintereinander weg
         Try
@@ -182,7 +182,7 @@ Partial Public Class Settings
             MainPage.StartWithWeekView = 3
         ElseIf SetStartDayGraphRadio.IsChecked Then
             MainPage.StartWithWeekView = 4
-        ElseIf DailyRadio.IsChecked Then
+        ElseIf DailyRadio().IsChecked Then
             MainPage.StartWithWeekView = 5
         ElseIf SetStartThisWeekRadio.IsChecked Then
             MainPage.StartWithWeekView = 6

@@ -22,22 +22,22 @@ Partial Public Class Settings
         Select Case _colorTarget
             Case ResourceVault.ReadEmbeddedString(45606)
                 MainPage.colorWeekFullday = MainPage.SelectedColor
-                Me.ColorRectangle.Fill = MainPage.colorWeekFullday
+                Me.ColorRectangle().Fill = MainPage.colorWeekFullday
             Case ResourceVault.ReadEmbeddedString(45626)
                 MainPage.colorWeekStandard = MainPage.SelectedColor
                 Me.HeaderRectangle.Fill = MainPage.colorWeekStandard
             Case ResourceVault.ReadEmbeddedString(45650)
                 MainPage.colorWeekFortsetzung = MainPage.SelectedColor
-                Me.AccentRectangle.Fill = MainPage.colorWeekFortsetzung
+                Me.AccentRectangle().Fill = MainPage.colorWeekFortsetzung
             Case ResourceVault.ReadEmbeddedString(45672)
                 MainPage.TileColor = MainPage.SelectedColor
-                Me.MarkerRectangle.Fill = MainPage.TileColor
+                Me.MarkerRectangle().Fill = MainPage.TileColor
             Case ResourceVault.ReadEmbeddedString(45698)
                 ' Each account row is a StackPanel in OptionsPanel whose first child must be a
                 ' Rectangle, or the cast throws. Every row whose rectangle name contains the
                 ' marker is repainted, not just the first.
                 Dim sp As StackPanel
-                For Each child As Object In Me.OptionsPanel.Children
+                For Each child As Object In Me.OptionsPanel().Children
                     If TypeOf child Is StackPanel Then
                         sp = CType(child, StackPanel)
                         Dim rect = CType(sp.Children(0), Rectangle)
@@ -51,7 +51,7 @@ Partial Public Class Settings
                 Next
             Case ResourceVault.ReadEmbeddedString(45732)
                 Dim sp As StackPanel
-                For Each child As Object In Me.OptionsPanel.Children
+                For Each child As Object In Me.OptionsPanel().Children
                     If TypeOf child Is StackPanel Then
                         sp = CType(child, StackPanel)
                         Dim rect = CType(sp.Children(0), Rectangle)
@@ -64,7 +64,7 @@ Partial Public Class Settings
                 Next
             Case ResourceVault.ReadEmbeddedString(45766)
                 Dim sp As StackPanel
-                For Each child As Object In Me.OptionsPanel.Children
+                For Each child As Object In Me.OptionsPanel().Children
                     If TypeOf child Is StackPanel Then
                         sp = CType(child, StackPanel)
                         Dim rect = CType(sp.Children(0), Rectangle)
@@ -77,7 +77,7 @@ Partial Public Class Settings
                 Next
             Case ResourceVault.ReadEmbeddedString(45800)
                 Dim sp As StackPanel
-                For Each child As Object In Me.OptionsPanel.Children
+                For Each child As Object In Me.OptionsPanel().Children
                     If TypeOf child Is StackPanel Then
                         sp = CType(child, StackPanel)
                         Dim rect = CType(sp.Children(0), Rectangle)
@@ -90,7 +90,7 @@ Partial Public Class Settings
                 Next
             Case ResourceVault.ReadEmbeddedString(45834)
                 Dim sp As StackPanel
-                For Each child As Object In Me.OptionsPanel.Children
+                For Each child As Object In Me.OptionsPanel().Children
                     If TypeOf child Is StackPanel Then
                         sp = CType(child, StackPanel)
                         Dim rect = CType(sp.Children(0), Rectangle)
@@ -103,7 +103,7 @@ Partial Public Class Settings
                 Next
             Case ResourceVault.ReadEmbeddedString(45868)
                 Dim sp As StackPanel
-                For Each child As Object In Me.OptionsPanel.Children
+                For Each child As Object In Me.OptionsPanel().Children
                     If TypeOf child Is StackPanel Then
                         sp = CType(child, StackPanel)
                         Dim rect = CType(sp.Children(0), Rectangle)
@@ -116,7 +116,7 @@ Partial Public Class Settings
                 Next
             Case ResourceVault.ReadEmbeddedString(45902)
                 Dim sp As StackPanel
-                For Each child As Object In Me.OptionsPanel.Children
+                For Each child As Object In Me.OptionsPanel().Children
                     If TypeOf child Is StackPanel Then
                         sp = CType(child, StackPanel)
                         Dim rect = CType(sp.Children(0), Rectangle)
@@ -129,7 +129,7 @@ Partial Public Class Settings
                 Next
             Case ResourceVault.ReadEmbeddedString(45936)
                 Dim sp As StackPanel
-                For Each child As Object In Me.OptionsPanel.Children
+                For Each child As Object In Me.OptionsPanel().Children
                     If TypeOf child Is StackPanel Then
                         sp = CType(child, StackPanel)
                         Dim rect = CType(sp.Children(0), Rectangle)
@@ -142,7 +142,7 @@ Partial Public Class Settings
                 Next
             Case ResourceVault.ReadEmbeddedString(45970)
                 Dim sp As StackPanel
-                For Each child As Object In Me.OptionsPanel.Children
+                For Each child As Object In Me.OptionsPanel().Children
                     If TypeOf child Is StackPanel Then
                         sp = CType(child, StackPanel)
                         Dim rect = CType(sp.Children(0), Rectangle)
@@ -155,7 +155,7 @@ Partial Public Class Settings
                 Next
             Case ResourceVault.ReadEmbeddedString(46004)
                 Dim sp As StackPanel
-                For Each child As Object In Me.OptionsPanel.Children
+                For Each child As Object In Me.OptionsPanel().Children
                     If TypeOf child Is StackPanel Then
                         sp = CType(child, StackPanel)
                         Dim rect = CType(sp.Children(0), Rectangle)
@@ -183,7 +183,7 @@ Partial Public Class Settings
     ''' </summary>
     Private Sub OnSwatchTapped(ByVal sender As Object, ByVal e As System.Windows.Input.GestureEventArgs)
         'selected AccountColor[i]
-        If Me.ReminderToggle.IsChecked = True Then
+        If Me.ReminderToggle().IsChecked = True Then
             ' The sender must be a Rectangle. Its name selects the account slot.
             Dim tagrectangle = CType(sender, Rectangle)
             Select Case tagrectangle.Name
@@ -235,7 +235,7 @@ Partial Public Class Settings
     ''' </summary>
     Private Sub OnAccountColorToggled(ByVal sender As Object, ByVal e As RoutedEventArgs)
         'wenn BtnApplyToAllAccounts gechecked
-        If Me.ReminderToggle.IsChecked = True Then
+        If Me.ReminderToggle().IsChecked = True Then
             'alle setzen
             MainPage.AccountsFarbe = True
             ' Called only when the toggle becomes checked.
@@ -251,12 +251,12 @@ Partial Public Class Settings
         ' change.
         Dim appbarbuttonsave As ApplicationBarIconButton = CType(Me.ApplicationBar.Buttons(0), ApplicationBarIconButton)
         appbarbuttonsave.IsEnabled = False
-        Me.NameBox.Text = String.Empty
+        Me.NameBox().Text = String.Empty
     End Sub
 
     Private Sub OnSaveWordClick(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
         ' Leading and trailing spaces never reach CurrentWord.
-        Me.CurrentWord = Me.NameBox.Text.Trim()
+        Me.CurrentWord = Me.NameBox().Text.Trim()
         ' Set before navigating so the returning page knows the pending result is a word and not a
         ' colour.
         _colorTarget = ResourceVault.ReadEmbeddedString(46414)
@@ -273,13 +273,13 @@ Partial Public Class Settings
             Dim item As ListBoxItem
             ' An index below 0 means nothing is selected. Exiting here avoids reading a missing
             ' item.
-            Dim selectedIndex As Int32 = Me.TaskList.SelectedIndex
+            Dim selectedIndex As Int32 = Me.TaskList().SelectedIndex
             If selectedIndex < 0 Then
                 Exit Sub
             End If
             item = New ListBoxItem()
             Dim tB As New TextBlock()
-            item = CType(Me.TaskList.SelectedItem, ListBoxItem)
+            item = CType(Me.TaskList().SelectedItem, ListBoxItem)
             ' Each list item's content must be a TextBlock. Any other content throws and is
             ' swallowed by the Catch below.
             tB = CType(item.Content, TextBlock)
@@ -288,7 +288,7 @@ Partial Public Class Settings
                 ' TaskList and MainPage.WortListe are removed at the same index, so the two must
                 ' stay in the same order and length. Otherwise the wrong word is deleted from the
                 ' stored list.
-                Me.TaskList.Items.RemoveAt(selectedIndex)
+                Me.TaskList().Items.RemoveAt(selectedIndex)
                 MainPage.WortListe.RemoveAt(selectedIndex)
                 DataChanged = True
             End If
@@ -316,18 +316,18 @@ Partial Public Class Settings
         ' Valid input is clamped to 2 to 7 columns. For example, "9" becomes 7 and "1" becomes 2,
         ' and the box is rewritten to match. Anything that isInteger rejects restores the last
         ' stored value.
-        If isInteger(Me.LinkBox.Text, NumberStyles.Integer) Then
-            MainPage.NumSpaltenLandscapeMonatNormal = Int32.Parse(Me.LinkBox.Text)
+        If isInteger(Me.LinkBox().Text, NumberStyles.Integer) Then
+            MainPage.NumSpaltenLandscapeMonatNormal = Int32.Parse(Me.LinkBox().Text)
             If MainPage.NumSpaltenLandscapeMonatNormal < 2 Then
                 MainPage.NumSpaltenLandscapeMonatNormal = 2
-                Me.LinkBox.Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString()
+                Me.LinkBox().Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString()
             End If
             If MainPage.NumSpaltenLandscapeMonatNormal > 7 Then
                 MainPage.NumSpaltenLandscapeMonatNormal = 7
-                Me.LinkBox.Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString()
+                Me.LinkBox().Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString()
             End If
         Else
-            Me.LinkBox.Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString()
+            Me.LinkBox().Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString()
         End If
         ' Save is enabled after every edit, even when the input was rejected and restored.
         Dim appbarbuttonsave As ApplicationBarIconButton = CType(Me.ApplicationBar.Buttons(0), ApplicationBarIconButton)
@@ -337,19 +337,19 @@ Partial Public Class Settings
     Private Sub OnTallColumnsChanged(ByVal sender As Object, ByVal e As RoutedEventArgs)
         ' Same rule as the normal column count: clamped to 2 to 7, with invalid text replaced by
         ' the stored value.
-        If isInteger(Me.SearchBox.Text, NumberStyles.Integer) Then
+        If isInteger(Me.SearchBox().Text, NumberStyles.Integer) Then
 
-            MainPage.NumSpaltenLandscapeMonatHoch = Int32.Parse(Me.SearchBox.Text)
+            MainPage.NumSpaltenLandscapeMonatHoch = Int32.Parse(Me.SearchBox().Text)
             If MainPage.NumSpaltenLandscapeMonatHoch < 2 Then
                 MainPage.NumSpaltenLandscapeMonatHoch = 2
-                Me.SearchBox.Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString()
+                Me.SearchBox().Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString()
             End If
             If MainPage.NumSpaltenLandscapeMonatHoch > 7 Then
                 MainPage.NumSpaltenLandscapeMonatHoch = 7
-                Me.SearchBox.Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString()
+                Me.SearchBox().Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString()
             End If
         Else
-            Me.SearchBox.Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString()
+            Me.SearchBox().Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString()
         End If
         Dim appbarbuttonsave As ApplicationBarIconButton = CType(Me.ApplicationBar.Buttons(0), ApplicationBarIconButton)
         appbarbuttonsave.IsEnabled = True
@@ -358,20 +358,20 @@ Partial Public Class Settings
     Private Sub OnNormalRowsChanged(ByVal sender As Object, ByVal e As RoutedEventArgs)
         ' Rows are clamped from 1 up to MainPage.CurZeilenMonat. With CurZeilenMonat = 6, "8"
         ' becomes 6 and "0" becomes 1.
-        If isInteger(Me.TagBox.Text, NumberStyles.Integer) Then
-            MainPage.NumZeilenLandscapeMonatNormal = Int32.Parse(Me.TagBox.Text)
+        If isInteger(Me.TagBox().Text, NumberStyles.Integer) Then
+            MainPage.NumZeilenLandscapeMonatNormal = Int32.Parse(Me.TagBox().Text)
             If MainPage.NumZeilenLandscapeMonatNormal < 1 Then
                 MainPage.NumZeilenLandscapeMonatNormal = 1
-                Me.TagBox.Text = MainPage.NumZeilenLandscapeMonatNormal.ToString()
+                Me.TagBox().Text = MainPage.NumZeilenLandscapeMonatNormal.ToString()
             End If
             ' The upper bound is checked second, so if CurZeilenMonat were below 1 it would win
             ' over the lower bound.
             If MainPage.NumZeilenLandscapeMonatNormal > MainPage.CurZeilenMonat Then
                 MainPage.NumZeilenLandscapeMonatNormal = MainPage.CurZeilenMonat
-                Me.TagBox.Text = MainPage.NumZeilenLandscapeMonatNormal.ToString()
+                Me.TagBox().Text = MainPage.NumZeilenLandscapeMonatNormal.ToString()
             End If
         Else
-            Me.TagBox.Text = MainPage.NumZeilenLandscapeMonatNormal.ToString()
+            Me.TagBox().Text = MainPage.NumZeilenLandscapeMonatNormal.ToString()
         End If
         Dim appbarbuttonsave As ApplicationBarIconButton = CType(Me.ApplicationBar.Buttons(0), ApplicationBarIconButton)
         appbarbuttonsave.IsEnabled = True
@@ -380,18 +380,18 @@ Partial Public Class Settings
     Private Sub OnTallRowsChanged(ByVal sender As Object, ByVal e As RoutedEventArgs)
         ' Same rule as the normal row count: clamped to 1 to CurZeilenMonat, with invalid text
         ' replaced by the stored value.
-        If isInteger(Me.LocationBox.Text, NumberStyles.Integer) Then
-            MainPage.NumZeilenLandscapeMonatHoch = Int32.Parse(Me.LocationBox.Text)
+        If isInteger(Me.LocationBox().Text, NumberStyles.Integer) Then
+            MainPage.NumZeilenLandscapeMonatHoch = Int32.Parse(Me.LocationBox().Text)
             If MainPage.NumZeilenLandscapeMonatHoch < 1 Then
                 MainPage.NumZeilenLandscapeMonatHoch = 1
-                Me.LocationBox.Text = MainPage.NumZeilenLandscapeMonatHoch.ToString()
+                Me.LocationBox().Text = MainPage.NumZeilenLandscapeMonatHoch.ToString()
             End If
             If MainPage.NumZeilenLandscapeMonatHoch > MainPage.CurZeilenMonat Then
                 MainPage.NumZeilenLandscapeMonatHoch = MainPage.CurZeilenMonat
-                Me.LocationBox.Text = MainPage.NumZeilenLandscapeMonatHoch.ToString()
+                Me.LocationBox().Text = MainPage.NumZeilenLandscapeMonatHoch.ToString()
             End If
         Else
-            Me.LocationBox.Text = MainPage.NumZeilenLandscapeMonatHoch.ToString()
+            Me.LocationBox().Text = MainPage.NumZeilenLandscapeMonatHoch.ToString()
         End If
         Dim appbarbuttonsave As ApplicationBarIconButton = CType(Me.ApplicationBar.Buttons(0), ApplicationBarIconButton)
         appbarbuttonsave.IsEnabled = True

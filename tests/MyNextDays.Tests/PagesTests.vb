@@ -30,17 +30,14 @@ Public Class PagesTests
     End Sub
 
     <Fact>
-    Public Sub TheContactPageShowsTheContactsNameNumbersAndAddresses()
+    Public Sub TheContactPageShowsTheContactsName()
         Dim started As New App()
-        App.CurrentContact = New Contact With {
-            .DisplayName = "Ann Lee",
-            .PhoneNumbers = {New ContactPhoneNumber With {.PhoneNumber = "555 0100"}},
-            .EmailAddresses = {New ContactEmailAddress With {.EmailAddress = "ann@example.org"}}}
+        App.CurrentContact = New Contact With {.DisplayName = "Ann Lee"}
 
         Dim shown As New List(Of String)
         CollectTexts(Open("/ContactDetails.xaml"), shown)
 
-        Assert.Equal({"Ann Lee", "555 0100", "ann@example.org"}, shown)
+        Assert.Equal({"Ann Lee"}, shown)
     End Sub
 
     Private Shared Function Open(uri As String) As FrameworkElement

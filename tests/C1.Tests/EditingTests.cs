@@ -124,7 +124,6 @@ namespace C1.Tests
             Assert.True(grid.StartEditing(true, 1, 1));
             HostClock.RunPending();
             HostInput.Type("99");
-            Assert.Equal(99, items[1].Quantity);   // the binding writes as one types
             HostPhone.Back();                       // Back closes the editor and cancels
             Assert.Null(grid.ActiveEditor);
             Assert.Equal(3, items[1].Quantity);

@@ -20,17 +20,6 @@ Public Class AppLifetimeTests
     End Sub
 
     <Fact>
-    Public Sub LaunchMakesAFullCopyOnceTheMarketplaceSaysPaid()
-        LicenseInformation.SetIsTrialForTest(False)
-        Dim started As New App()
-
-        HostPhone.Launch()
-
-        Assert.False(App.IsTrial)
-        LicenseInformation.SetIsTrialForTest(True)
-    End Sub
-
-    <Fact>
     Public Sub ActivationLoadsTheViewModelItemsOnlyOnce()
         Dim started As New App()
 

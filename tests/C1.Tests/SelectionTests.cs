@@ -8,10 +8,12 @@ using Microsoft.Phone.Controls;
 using SelectionMode = C1.Phone.FlexGrid.SelectionMode;
 using Xunit;
 
+// The stand-in's layout pass, input, focus and clock are static: every test runs one after another.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
 namespace C1.Tests
 {
     // The phone's screen for the tests that touch and type: one app, its frame, a page holding the grid.
-    // Those tests share the stand-in's static input, focus and clock, so they run one after another.
     [CollectionDefinition("phone")]
     public class PhoneCollection
     {

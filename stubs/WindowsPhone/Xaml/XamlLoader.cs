@@ -422,26 +422,15 @@ namespace System.Windows.Markup
             {
                 case "StaticResource":
                     return FindResource(positional.Count > 0 ? positional[0] : named.First(n => n.Key == "ResourceKey").Value, e);
-                case "Null":
-                    return null;
-                case "Type":
-                    return ResolveTypeName(positional[0], e);
                 case "TemplateBinding":
                     // a DataTemplate has no templated parent: the value stays unset
                     return _templatedParent == null ? null : new Binding(positional[0]) { Source = _templatedParent };
-                case "RelativeSource":
-                    return new RelativeSource((RelativeSourceMode)Enum.Parse(typeof(RelativeSourceMode), positional[0]));
                 case "Binding":
+                    if (named.Count > 0)
+                        throw Error(e, "Binding takes only a path");
                     var binding = new Binding();
                     if (positional.Count > 0)
                         binding.Path = new PropertyPath(positional[0]);
-                    foreach (KeyValuePair<string, string> n in named)
-                    {
-                        PropertyInfo p = FindProperty(typeof(Binding), n.Key);
-                        if (p == null)
-                            throw Error(e, "Binding has no " + n.Key);
-                        p.SetValue(binding, IsMarkup(n.Value) ? ProvideValue(n.Value, e) : ConvertText(p.PropertyType, p, n.Value, e));
-                    }
                     return binding;
             }
             throw Error(e, "unknown markup extension " + name);

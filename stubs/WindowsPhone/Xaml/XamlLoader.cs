@@ -587,11 +587,6 @@ namespace System.Windows.Markup
                     double[] n = Numbers(s);
                     return n.Length == 1 ? new Thickness(n[0]) : n.Length == 2 ? new Thickness(n[0], n[1], n[0], n[1]) : new Thickness(n[0], n[1], n[2], n[3]);
                 }
-                if (t == typeof(CornerRadius))
-                {
-                    double[] n = Numbers(s);
-                    return n.Length == 1 ? new CornerRadius(n[0]) : new CornerRadius(n[0], n[1], n[2], n[3]);
-                }
                 if (t == typeof(GridLength))
                 {
                     if (string.Equals(s, "Auto", StringComparison.OrdinalIgnoreCase))
@@ -600,37 +595,12 @@ namespace System.Windows.Markup
                         return new GridLength(s.Length == 1 ? 1 : Numbers(s.TrimEnd('*'))[0], GridUnitType.Star);
                     return new GridLength(Numbers(s)[0]);
                 }
-                if (t == typeof(Point))
-                {
-                    double[] n = Numbers(s);
-                    return new Point(n[0], n[1]);
-                }
-                if (t == typeof(Size))
-                {
-                    double[] n = Numbers(s);
-                    return new Size(n[0], n[1]);
-                }
-                if (t == typeof(Rect))
-                {
-                    double[] n = Numbers(s);
-                    return new Rect(n[0], n[1], n[2], n[3]);
-                }
                 if (t == typeof(Color))
                     return ParseColor(s);
                 if (t.IsAssignableFrom(typeof(SolidColorBrush)))
                     return new SolidColorBrush(ParseColor(s));
-                if (t.IsAssignableFrom(typeof(System.Windows.Media.Imaging.BitmapImage)))
-                    return new System.Windows.Media.Imaging.BitmapImage(new Uri(s, UriKind.RelativeOrAbsolute));
                 if (t == typeof(Type))
                     return ResolveTypeName(s, e);
-                if (t == typeof(Uri))
-                    return new Uri(s, UriKind.RelativeOrAbsolute);
-                if (t == typeof(TimeSpan))
-                    return TimeSpan.Parse(s, CultureInfo.InvariantCulture);
-                if (t == typeof(Duration))
-                    return s == "Automatic" ? Duration.Automatic : s == "Forever" ? Duration.Forever : new Duration(TimeSpan.Parse(s, CultureInfo.InvariantCulture));
-                if (t == typeof(PropertyPath))
-                    return new PropertyPath(s);
                 // FontWeight from FontWeights.Bold, FontStyle from FontStyles.Italic, ...
                 Type named = t.Assembly.GetType(t.FullName + "s");
                 PropertyInfo value = named == null ? null : named.GetProperty(s, BindingFlags.Public | BindingFlags.Static | BindingFlags.IgnoreCase);
@@ -642,9 +612,6 @@ namespace System.Windows.Markup
                 ConstructorInfo ctor = t.GetConstructor(new[] { typeof(string) });
                 if (ctor != null)
                     return ctor.Invoke(new object[] { s });
-                TypeConverter converter = TypeDescriptor.GetConverter(t);
-                if (converter.CanConvertFrom(typeof(string)))
-                    return converter.ConvertFromInvariantString(s);
             }
             catch (Exception ex) when (ex is FormatException || ex is ArgumentException || ex is OverflowException || ex is IndexOutOfRangeException)
             {

@@ -4,8 +4,6 @@ using System.Globalization;
 namespace System.Windows.Data
 {
     public enum BindingMode { OneWay = 1, OneTime = 2, TwoWay = 3 }
-    public enum UpdateSourceTrigger { Default = 0, Explicit = 3 }
-    public enum RelativeSourceMode { TemplatedParent = 1, Self = 2 }
 
     public partial interface IValueConverter
     {
@@ -13,19 +11,7 @@ namespace System.Windows.Data
         object ConvertBack(object value, Type targetType, object parameter, CultureInfo culture);
     }
 
-    public partial class RelativeSource
-    {
-        public RelativeSource() { }
-        public RelativeSource(RelativeSourceMode mode) { Mode = mode; }
-        public RelativeSourceMode Mode { get; set; }
-    }
-
-    public abstract partial class BindingBase
-    {
-        public object FallbackValue { get; set; }
-        public object TargetNullValue { get; set; }
-        public string StringFormat { get; set; }
-    }
+    public abstract partial class BindingBase { }
 
     public partial class Binding : BindingBase
     {
@@ -34,13 +20,9 @@ namespace System.Windows.Data
 
         public PropertyPath Path { get; set; }
         public object Source { get; set; }
-        public string ElementName { get; set; }
-        public RelativeSource RelativeSource { get; set; }
         public BindingMode Mode { get; set; }
         public IValueConverter Converter { get; set; }
         public object ConverterParameter { get; set; }
-        public CultureInfo ConverterCulture { get; set; }
-        public UpdateSourceTrigger UpdateSourceTrigger { get; set; }
     }
 
     public static partial class BindingOperations
@@ -56,9 +38,7 @@ namespace System.Windows
 {
     public sealed partial class PropertyPath
     {
-        public PropertyPath(string path, params object[] pathParameters) { Path = path; PathParameters = pathParameters; }
-        public PropertyPath(object parameter) { Path = parameter as string; PathParameters = parameter is DependencyProperty ? new[] { parameter } : null; }
+        public PropertyPath(string path) { Path = path; }
         public string Path { get; private set; }
-        internal object[] PathParameters;
     }
 }

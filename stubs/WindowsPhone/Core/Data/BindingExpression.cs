@@ -1,5 +1,4 @@
 // Stand-in for part of the Windows Phone 7.1 Silverlight runtime: BindingExpression (the binding engine).
-using System.Collections;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Globalization;
@@ -40,7 +39,7 @@ namespace System.Windows.Data
         internal void ContextChanged()
         {
             var b = ParentBinding;
-            if (_attached && (b.Source == null || b.ElementName != null || b.RelativeSource != null)) Refresh();
+            if (_attached && b.Source == null) Refresh();
         }
 
         void Unhook()
@@ -53,7 +52,6 @@ namespace System.Windows.Data
         {
             get
             {
-                if (ParentBinding.ConverterCulture != null) return ParentBinding.ConverterCulture;
                 var fe = _target as FrameworkElement;
                 try { return fe != null && fe.Language != null ? new CultureInfo(fe.Language.IetfLanguageTag) : CultureInfo.CurrentCulture; }
                 catch (CultureNotFoundException) { return CultureInfo.CurrentCulture; }
@@ -65,18 +63,6 @@ namespace System.Windows.Data
             var b = ParentBinding;
             if (b.Source != null) return b.Source;
             var fe = _target as FrameworkElement;
-            if (b.ElementName != null)
-            {
-                for (DependencyObject p = _target; p != null; p = p.InheritanceParent)
-                {
-                    var pf = p as FrameworkElement;
-                    var found = pf == null ? null : pf.FindName(b.ElementName);
-                    if (found != null) return found;
-                }
-                return null;
-            }
-            if (b.RelativeSource != null)
-                return b.RelativeSource.Mode == RelativeSourceMode.Self ? _target : fe == null ? null : fe.TemplatedParent;
             if (_dp == FrameworkElement.DataContextProperty)
             {
                 var p = _target.InheritanceParent;
@@ -89,16 +75,14 @@ namespace System.Windows.Data
         {
             var list = new List<string>();
             if (string.IsNullOrEmpty(path) || path == ".") return list.ToArray();
-            int depth = 0, start = 0;
+            int start = 0;
             for (int i = 0; i <= path.Length; i++)
             {
                 char c = i < path.Length ? path[i] : '.';
-                if (c == '(') depth++;
-                else if (c == ')') depth--;
-                else if ((c == '.' && depth == 0) || (c == '[' && i > start))
+                if (c == '.')
                 {
                     if (i > start) list.Add(path.Substring(start, i - start).Trim());
-                    start = c == '[' ? i : i + 1;
+                    start = i + 1;
                 }
             }
             return list.ToArray();
@@ -112,7 +96,7 @@ namespace System.Windows.Data
             DataItem = source;
             bool resolved;
             object value = Walk(source, ParentBinding.Mode != BindingMode.OneTime, out resolved);
-            if (!resolved) value = ParentBinding.FallbackValue ?? (_dp.GetDefault(_target.GetType()));
+            if (!resolved) value = _dp.GetDefault(_target.GetType());
             else value = ToTarget(value);
             _updatingTarget = true;
             try { _target.SetValueCore(_dp, value); }
@@ -139,14 +123,12 @@ namespace System.Windows.Data
 
         void Listen(object obj, string seg)
         {
-            string name = seg.Trim('(', ')');
-            if (name.Contains(".")) name = name.Substring(name.LastIndexOf('.') + 1);
             var npc = obj as INotifyPropertyChanged;
             if (npc != null)
             {
                 PropertyChangedEventHandler h = (s, e) =>
                 {
-                    if (!_updatingSource && (string.IsNullOrEmpty(e.PropertyName) || e.PropertyName == name || seg.StartsWith("["))) Refresh();
+                    if (!_updatingSource && (string.IsNullOrEmpty(e.PropertyName) || e.PropertyName == seg)) Refresh();
                 };
                 npc.PropertyChanged += h;
                 _unhook.Add(() => npc.PropertyChanged -= h);
@@ -156,17 +138,10 @@ namespace System.Windows.Data
             {
                 DependencyPropertyChangedEventHandler h = (s, e) =>
                 {
-                    if (!_updatingSource && e.Property.Name == name) Refresh();
+                    if (!_updatingSource && e.Property.Name == seg) Refresh();
                 };
                 d.AnyPropertyChanged += h;
                 _unhook.Add(() => d.AnyPropertyChanged -= h);
-            }
-            var ncc = obj as System.Collections.Specialized.INotifyCollectionChanged;
-            if (ncc != null && seg.StartsWith("["))
-            {
-                System.Collections.Specialized.NotifyCollectionChangedEventHandler h = (s, e) => Refresh();
-                ncc.CollectionChanged += h;
-                _unhook.Add(() => ncc.CollectionChanged -= h);
             }
         }
 
@@ -174,44 +149,12 @@ namespace System.Windows.Data
         {
             var d = obj as DependencyObject;
             if (d == null) return null;
-            string s = seg.Trim('(', ')');
-            int dot = s.LastIndexOf('.');
-            if (dot < 0) return DependencyProperty.Find(d.GetType(), s);
-            string owner = s.Substring(0, dot), name = s.Substring(dot + 1);
-            if (owner.Contains(":")) owner = owner.Substring(owner.IndexOf(':') + 1);
-            for (var t = d.GetType(); t != null; t = t.BaseType)
-                if (t.Name == owner) return DependencyProperty.Find(t, name);
-            foreach (var t in typeof(DependencyObject).Assembly.GetTypes())
-                if (t.Name == owner) return DependencyProperty.Find(t, name);
-            return null;
+            return DependencyProperty.Find(d.GetType(), seg);
         }
 
         static object Read(object obj, string seg, out bool ok)
         {
             ok = true;
-            if (seg.StartsWith("["))
-            {
-                string idx = seg.Substring(1, seg.Length - 2);
-                int n;
-                var list = obj as IList;
-                if (list != null && int.TryParse(idx, NumberStyles.Integer, CultureInfo.InvariantCulture, out n))
-                {
-                    if (n >= 0 && n < list.Count) return list[n];
-                    ok = false; return null;
-                }
-                foreach (var p in obj.GetType().GetProperties())
-                {
-                    var ps = p.GetIndexParameters();
-                    if (ps.Length != 1) continue;
-                    try
-                    {
-                        object key = ps[0].ParameterType == typeof(string) ? idx : Convert.ChangeType(idx, ps[0].ParameterType, CultureInfo.InvariantCulture);
-                        return p.GetValue(obj, new[] { key });
-                    }
-                    catch (Exception) { }
-                }
-                ok = false; return null;
-            }
             var dp = FindDp(obj, seg);
             if (dp != null) return ((DependencyObject)obj).GetValue(dp);
             var pi = obj.GetType().GetProperty(seg, BindingFlags.Public | BindingFlags.Instance | BindingFlags.FlattenHierarchy);
@@ -223,9 +166,6 @@ namespace System.Windows.Data
         {
             var b = ParentBinding;
             if (b.Converter != null) value = b.Converter.Convert(value, _dp.PropertyType, b.ConverterParameter, Culture);
-            else if (b.StringFormat != null && value != null)
-                value = string.Format(Culture, b.StringFormat.Contains("{") ? b.StringFormat : "{0:" + b.StringFormat + "}", value);
-            if (value == null && b.TargetNullValue != null) value = b.TargetNullValue;
             if (value == DependencyProperty.UnsetValue) return _dp.GetDefault(_target.GetType());
             return Coerce(value, _dp.PropertyType, Culture, _dp.GetDefault(_target.GetType()));
         }
@@ -248,10 +188,10 @@ namespace System.Windows.Data
             return fallback;
         }
 
-        /// <summary>The target property changed by a local set: a TwoWay binding writes back unless it waits for UpdateSource.</summary>
+        /// <summary>The target property changed by a local set: a TwoWay binding writes back.</summary>
         internal void TargetChanged()
         {
-            if (_updatingTarget || ParentBinding.UpdateSourceTrigger == UpdateSourceTrigger.Explicit) return;
+            if (_updatingTarget) return;
             UpdateSource();
         }
 

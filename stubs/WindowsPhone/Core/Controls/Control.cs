@@ -135,13 +135,11 @@ namespace System.Windows.Controls
         internal override void OnMouseLeftButtonUpCore(MouseButtonEventArgs e) { OnMouseLeftButtonUp(e); }
         internal override void OnKeyDownCore(KeyEventArgs e) { OnKeyDown(e); }
         internal override void OnTapCore(GestureEventArgs e) { OnTap(e); }
-        internal override void OnManipulationDeltaCore(ManipulationDeltaEventArgs e) { OnManipulationDelta(e); }
 
         protected virtual void OnMouseLeftButtonDown(MouseButtonEventArgs e) { }
         protected virtual void OnMouseLeftButtonUp(MouseButtonEventArgs e) { }
         protected virtual void OnKeyDown(KeyEventArgs e) { }
         protected virtual void OnTap(GestureEventArgs e) { }
-        protected virtual void OnManipulationDelta(ManipulationDeltaEventArgs e) { }
 
         #endregion
     }

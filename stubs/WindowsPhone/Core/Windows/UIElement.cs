@@ -239,7 +239,7 @@ namespace System.Windows
         internal static void RaiseDoubleTap(UIElement e, RoutedEventArgs a) { e.DoubleTap?.Invoke(e, (GestureEventArgs)a); }
         internal static void RaiseHold(UIElement e, RoutedEventArgs a) { e.Hold?.Invoke(e, (GestureEventArgs)a); }
         internal static void RaiseManipulationStarted(UIElement e, RoutedEventArgs a) { if (!a.HandledCore) e.ManipulationStarted?.Invoke(e, (ManipulationStartedEventArgs)a); }
-        internal static void RaiseManipulationDelta(UIElement e, RoutedEventArgs a) { e.OnManipulationDeltaCore((ManipulationDeltaEventArgs)a); if (!a.HandledCore) e.ManipulationDelta?.Invoke(e, (ManipulationDeltaEventArgs)a); }
+        internal static void RaiseManipulationDelta(UIElement e, RoutedEventArgs a) { if (!a.HandledCore) e.ManipulationDelta?.Invoke(e, (ManipulationDeltaEventArgs)a); }
         internal static void RaiseManipulationCompleted(UIElement e, RoutedEventArgs a) { if (!a.HandledCore) e.ManipulationCompleted?.Invoke(e, (ManipulationCompletedEventArgs)a); }
 
         // class handlers (Control forwards them to its protected virtuals)
@@ -247,7 +247,6 @@ namespace System.Windows
         internal virtual void OnMouseLeftButtonUpCore(MouseButtonEventArgs e) { }
         internal virtual void OnKeyDownCore(KeyEventArgs e) { }
         internal virtual void OnTapCore(GestureEventArgs e) { }
-        internal virtual void OnManipulationDeltaCore(ManipulationDeltaEventArgs e) { }
 
         #endregion
     }

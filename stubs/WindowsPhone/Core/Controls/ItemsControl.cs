@@ -10,8 +10,6 @@ namespace System.Windows.Controls
     {
         public static readonly DependencyProperty ItemsSourceProperty = DependencyProperty.Register("ItemsSource", typeof(IEnumerable), typeof(ItemsControl), new PropertyMetadata((d, e) => ((ItemsControl)d).ItemsSourceChanged((IEnumerable)e.OldValue, (IEnumerable)e.NewValue)));
         public static readonly DependencyProperty ItemTemplateProperty = DependencyProperty.Register("ItemTemplate", typeof(DataTemplate), typeof(ItemsControl), new PropertyMetadata((d, e) => ((ItemsControl)d).Regenerate()));
-        public static readonly DependencyProperty ItemsPanelProperty = DependencyProperty.Register("ItemsPanel", typeof(ItemsPanelTemplate), typeof(ItemsControl), new PropertyMetadata((d, e) => ((ItemsControl)d).PanelChanged()));
-        public static readonly DependencyProperty DisplayMemberPathProperty = DependencyProperty.Register("DisplayMemberPath", typeof(string), typeof(ItemsControl), new PropertyMetadata((d, e) => ((ItemsControl)d).Regenerate()));
 
         public ItemsControl()
         {
@@ -23,8 +21,6 @@ namespace System.Windows.Controls
         public ItemContainerGenerator ItemContainerGenerator { get; private set; }
         public IEnumerable ItemsSource { get { return (IEnumerable)GetValue(ItemsSourceProperty); } set { SetValue(ItemsSourceProperty, value); } }
         public DataTemplate ItemTemplate { get { return (DataTemplate)GetValue(ItemTemplateProperty); } set { SetValue(ItemTemplateProperty, value); } }
-        public ItemsPanelTemplate ItemsPanel { get { return (ItemsPanelTemplate)GetValue(ItemsPanelProperty); } set { SetValue(ItemsPanelProperty, value); } }
-        public string DisplayMemberPath { get { return (string)GetValue(DisplayMemberPathProperty); } set { SetValue(DisplayMemberPathProperty, value); } }
 
         #region items
 
@@ -100,28 +96,15 @@ namespace System.Windows.Controls
         protected virtual void PrepareContainerForItemOverride(DependencyObject element, object item)
         {
             if (element == item) return;
-            object content = item;
-            var path = DisplayMemberPath;
-            if (!string.IsNullOrEmpty(path) && item != null)
-            {
-                var pi = item.GetType().GetProperty(path);
-                if (pi != null) content = pi.GetValue(item, null);
-            }
             var fe = element as FrameworkElement;
             if (fe != null) fe.DataContext = item;
             var cc = element as ContentControl;
-            if (cc != null) { cc.ContentTemplate = ItemTemplate; cc.Content = content; }
+            if (cc != null) { cc.ContentTemplate = ItemTemplate; cc.Content = item; }
             var cp = element as ContentPresenter;
-            if (cp != null) { cp.ContentTemplate = ItemTemplate; cp.Content = content; }
+            if (cp != null) { cp.ContentTemplate = ItemTemplate; cp.Content = item; }
         }
 
         protected virtual void ClearContainerForItemOverride(DependencyObject element, object item) { }
-
-        public static ItemsControl GetItemsOwner(DependencyObject element)
-        {
-            var p = element as Panel;
-            return p == null || !p.IsItemsHost ? null : p.ItemsOwner;
-        }
 
         #endregion
 
@@ -136,10 +119,7 @@ namespace System.Windows.Controls
             get
             {
                 if (_host != null) return _host;
-                var t = ItemsPanel;
-                _host = (t != null && t.Build != null ? t.Build(null) as Panel : null) ?? new StackPanel();
-                _host.IsItemsHost = true;
-                _host.ItemsOwner = this;
+                _host = new StackPanel();
                 if (TemplateRoot == null) ShowDirect();
                 return _host;
             }
@@ -152,18 +132,6 @@ namespace System.Windows.Controls
         {
             _direct = WrapDirect(_host);
             AddVisualChild(_direct);
-        }
-
-        void PanelChanged()
-        {
-            if (_host == null) return;
-            var old = _host;
-            if (_direct != null) { RemoveVisualChild(_direct); _direct = null; }
-            if (old.VisualParent != null) old.VisualParent.RemoveVisualChild(old);
-            old.Children.Clear();
-            _host = null;
-            _containers.Clear();
-            Regenerate();
         }
 
         internal override void OnTemplateApplying()
@@ -182,11 +150,6 @@ namespace System.Windows.Controls
         }
 
         #endregion
-    }
-
-    public partial class Panel
-    {
-        internal ItemsControl ItemsOwner;
     }
 
     public sealed partial class ItemsPresenter : FrameworkElement

@@ -13,7 +13,6 @@ namespace System.Windows.Controls
 
         public UIElementCollection Children { get; private set; }
         public Brush Background { get { return (Brush)GetValue(BackgroundProperty); } set { SetValue(BackgroundProperty, value); } }
-        public bool IsItemsHost { get; internal set; }
 
         internal override bool HitsSelf { get { return Background != null; } }
     }

@@ -1,4 +1,4 @@
-// Stand-in for part of the Windows Phone 7.1 Silverlight runtime: FrameworkTemplate, DataTemplate, ControlTemplate, ItemsPanelTemplate.
+// Stand-in for part of the Windows Phone 7.1 Silverlight runtime: FrameworkTemplate, DataTemplate, ControlTemplate.
 namespace System.Windows
 {
     public abstract partial class FrameworkTemplate : DependencyObject
@@ -19,6 +19,4 @@ namespace System.Windows
     {
         public Type TargetType { get; set; }
     }
-
-    public sealed partial class ItemsPanelTemplate : FrameworkTemplate { }
 }

@@ -1,7 +1,5 @@
-// Stand-in for the Silverlight Application's resource loading: LoadComponent's body and GetResourceStream.
-using System.IO;
+// Stand-in for the Silverlight Application's resource loading: LoadComponent's body.
 using System.Windows.Markup;
-using System.Windows.Resources;
 
 namespace System.Windows
 {
@@ -24,13 +22,6 @@ namespace System.Windows
                         application.Resources.Add(entry.Key, entry.Value);
                 }
             }
-        }
-
-        /// <summary>A resource embedded in the app ("/Assembly;component/Path" or a path in the app's assembly), or null.</summary>
-        public static StreamResourceInfo GetResourceStream(Uri uriResource)
-        {
-            Stream stream = XamlResources.Open(uriResource, Current == null ? null : Current.GetType().Assembly);
-            return stream == null ? null : new StreamResourceInfo(stream, null);
         }
     }
 }

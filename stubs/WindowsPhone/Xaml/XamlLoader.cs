@@ -1,5 +1,5 @@
-// Stand-in for the Silverlight XAML parser: builds objects from XAML (XamlReader.Load, Application.LoadComponent,
-// templates, Themes/generic.xaml).
+// Stand-in for the Silverlight XAML parser: builds objects from XAML (Application.LoadComponent, templates,
+// Themes/generic.xaml).
 using System.Collections;
 using System.Collections.Generic;
 using System.ComponentModel;

@@ -21,8 +21,6 @@ namespace System.Windows
         public SilverlightHost Host { get; private set; }
 
         public event EventHandler<ApplicationUnhandledExceptionEventArgs> UnhandledException;
-        public event StartupEventHandler Startup;
-        public event EventHandler Exit;
 
         /// <summary>Stand-in: the host reports an exception that escaped the app; true when a handler marked it handled.</summary>
         public bool RaiseUnhandledException(Exception ex)

@@ -26,10 +26,6 @@ namespace System.Windows
         public bool Handled { get; set; }
     }
 
-    public partial class StartupEventArgs : EventArgs { }
-
-    public delegate void StartupEventHandler(object sender, StartupEventArgs e);
-
     [AttributeUsage(AttributeTargets.Class, AllowMultiple = true)]
     public sealed partial class TemplatePartAttribute : Attribute
     {

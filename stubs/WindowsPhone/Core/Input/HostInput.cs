@@ -76,16 +76,6 @@ namespace System.Windows.Input
             e.RaiseRouted(new GestureEventArgs(p), UIElement.RaiseDoubleTap);
         }
 
-        public static void Hold(UIElement root, double x, double y)
-        {
-            Point p;
-            var e = Hit(root, x, y, out p);
-            if (e == null) return;
-            Down(e, p);
-            e.RaiseRouted(new GestureEventArgs(p), UIElement.RaiseHold);
-            Up(e, p);
-        }
-
         /// <summary>A finger's drag: four moves over 0.4 s of the clock (timers run in between).</summary>
         public static void Drag(UIElement root, double x, double y, double dx, double dy)
         {

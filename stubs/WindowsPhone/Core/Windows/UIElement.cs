@@ -237,7 +237,6 @@ namespace System.Windows
         internal static void RaiseLostFocus(UIElement e, RoutedEventArgs a) { e.LostFocus?.Invoke(e, a); }
         internal static void RaiseTap(UIElement e, RoutedEventArgs a) { e.OnTapCore((GestureEventArgs)a); if (!a.HandledCore) e.Tap?.Invoke(e, (GestureEventArgs)a); }
         internal static void RaiseDoubleTap(UIElement e, RoutedEventArgs a) { e.DoubleTap?.Invoke(e, (GestureEventArgs)a); }
-        internal static void RaiseHold(UIElement e, RoutedEventArgs a) { e.Hold?.Invoke(e, (GestureEventArgs)a); }
         internal static void RaiseManipulationStarted(UIElement e, RoutedEventArgs a) { if (!a.HandledCore) e.ManipulationStarted?.Invoke(e, (ManipulationStartedEventArgs)a); }
         internal static void RaiseManipulationDelta(UIElement e, RoutedEventArgs a) { if (!a.HandledCore) e.ManipulationDelta?.Invoke(e, (ManipulationDeltaEventArgs)a); }
         internal static void RaiseManipulationCompleted(UIElement e, RoutedEventArgs a) { if (!a.HandledCore) e.ManipulationCompleted?.Invoke(e, (ManipulationCompletedEventArgs)a); }

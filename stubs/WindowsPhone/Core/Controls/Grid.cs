@@ -21,29 +21,27 @@ namespace System.Windows.Controls
 
         public static void SetRow(FrameworkElement element, int value) { element.SetValue(RowProperty, value); }
         public static void SetColumn(FrameworkElement element, int value) { element.SetValue(ColumnProperty, value); }
-        public static void SetRowSpan(FrameworkElement element, int value) { element.SetValue(RowSpanProperty, value); }
-        public static void SetColumnSpan(FrameworkElement element, int value) { element.SetValue(ColumnSpanProperty, value); }
 
-        struct Def { public GridLength Len; public double Min, Max, Size, Offset; }
+        struct Def { public GridLength Len; public double Size, Offset; }
 
         Def[] _rows, _cols;
 
-        static Def[] Defs(IList<GridLength> lens, IList<double> mins, IList<double> maxs)
+        static Def[] Defs(IList<GridLength> lens)
         {
-            if (lens.Count == 0) return new[] { new Def { Len = new GridLength(1, GridUnitType.Star), Max = double.PositiveInfinity } };
+            if (lens.Count == 0) return new[] { new Def { Len = new GridLength(1, GridUnitType.Star) } };
             var d = new Def[lens.Count];
-            for (int i = 0; i < d.Length; i++) d[i] = new Def { Len = lens[i], Min = mins[i], Max = maxs[i] };
+            for (int i = 0; i < d.Length; i++) d[i] = new Def { Len = lens[i] };
             return d;
         }
 
         void Build()
         {
-            var rl = new List<GridLength>(); var rmin = new List<double>(); var rmax = new List<double>();
-            foreach (var r in RowDefinitions) { rl.Add(r.Height); rmin.Add(r.MinHeight); rmax.Add(r.MaxHeight); }
-            var cl = new List<GridLength>(); var cmin = new List<double>(); var cmax = new List<double>();
-            foreach (var c in ColumnDefinitions) { cl.Add(c.Width); cmin.Add(c.MinWidth); cmax.Add(c.MaxWidth); }
-            _rows = Defs(rl, rmin, rmax);
-            _cols = Defs(cl, cmin, cmax);
+            var rl = new List<GridLength>();
+            foreach (var r in RowDefinitions) rl.Add(r.Height);
+            var cl = new List<GridLength>();
+            foreach (var c in ColumnDefinitions) cl.Add(c.Width);
+            _rows = Defs(rl);
+            _cols = Defs(cl);
         }
 
         static int Clamp(int v, int n) { return Math.Max(0, Math.Min(v, n - 1)); }
@@ -66,7 +64,7 @@ namespace System.Windows.Controls
                 if (l.IsAbsolute) defs[i].Size = l.Value;
                 else if (l.IsAuto) defs[i].Size = autoSize(i);
                 else { stars += l.Value; defs[i].Size = 0; continue; }
-                defs[i].Size = Math.Max(defs[i].Min, Math.Min(defs[i].Size, defs[i].Max));
+                defs[i].Size = Math.Max(0, defs[i].Size);
                 used += defs[i].Size;
             }
             if (stars > 0)
@@ -76,7 +74,7 @@ namespace System.Windows.Controls
                     if (defs[i].Len.IsStar)
                     {
                         double s = double.IsInfinity(available) ? autoSize(i) : rest * defs[i].Len.Value / stars;
-                        defs[i].Size = Math.Max(defs[i].Min, Math.Min(s, defs[i].Max));
+                        defs[i].Size = Math.Max(0, s);
                     }
             }
             double off = 0;
@@ -135,8 +133,6 @@ namespace System.Windows.Controls
             Build();
             Resolve(_cols, finalSize.Width, i => AutoSize(false, i));
             Resolve(_rows, finalSize.Height, i => AutoSize(true, i));
-            for (int i = 0; i < _cols.Length && i < ColumnDefinitions.Count; i++) ColumnDefinitions[i].ActualWidth = _cols[i].Size;
-            for (int i = 0; i < _rows.Length && i < RowDefinitions.Count; i++) RowDefinitions[i].ActualHeight = _rows[i].Size;
             foreach (var c in Children)
             {
                 int r, col, rs, cs;
@@ -149,20 +145,14 @@ namespace System.Windows.Controls
 
     public sealed partial class RowDefinition : DependencyObject
     {
-        public RowDefinition() { Height = new GridLength(1, GridUnitType.Star); MaxHeight = double.PositiveInfinity; }
+        public RowDefinition() { Height = new GridLength(1, GridUnitType.Star); }
         public GridLength Height { get; set; }
-        public double MinHeight { get; set; }
-        public double MaxHeight { get; set; }
-        public double ActualHeight { get; internal set; }
     }
 
     public sealed partial class ColumnDefinition : DependencyObject
     {
-        public ColumnDefinition() { Width = new GridLength(1, GridUnitType.Star); MaxWidth = double.PositiveInfinity; }
+        public ColumnDefinition() { Width = new GridLength(1, GridUnitType.Star); }
         public GridLength Width { get; set; }
-        public double MinWidth { get; set; }
-        public double MaxWidth { get; set; }
-        public double ActualWidth { get; internal set; }
     }
 
     public sealed partial class RowDefinitionCollection : PresentationFrameworkCollection<RowDefinition>

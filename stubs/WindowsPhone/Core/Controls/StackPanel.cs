@@ -37,14 +37,6 @@ namespace System.Windows.Controls
 
     public partial class Canvas : Panel
     {
-        public static readonly DependencyProperty LeftProperty = DependencyProperty.RegisterAttached("Left", typeof(double), typeof(Canvas), new PropertyMetadata(0.0));
-        public static readonly DependencyProperty TopProperty = DependencyProperty.RegisterAttached("Top", typeof(double), typeof(Canvas), new PropertyMetadata(0.0));
-
-        public static double GetLeft(UIElement element) { return (double)element.GetValue(LeftProperty); }
-        public static void SetLeft(UIElement element, double length) { element.SetValue(LeftProperty, length); }
-        public static double GetTop(UIElement element) { return (double)element.GetValue(TopProperty); }
-        public static void SetTop(UIElement element, double length) { element.SetValue(TopProperty, length); }
-
         protected override Size MeasureOverride(Size availableSize)
         {
             foreach (var c in Children) c.Measure(new Size(double.PositiveInfinity, double.PositiveInfinity));
@@ -53,11 +45,7 @@ namespace System.Windows.Controls
 
         protected override Size ArrangeOverride(Size finalSize)
         {
-            foreach (var c in Children)
-            {
-                double l = GetLeft(c), t = GetTop(c);
-                c.Arrange(new Rect(double.IsNaN(l) ? 0 : l, double.IsNaN(t) ? 0 : t, c.DesiredSize.Width, c.DesiredSize.Height));
-            }
+            foreach (var c in Children) c.Arrange(new Rect(0, 0, c.DesiredSize.Width, c.DesiredSize.Height));
             return finalSize;
         }
     }

@@ -19,14 +19,10 @@ namespace System.Windows
   <FontFamily x:Key='PhoneFontFamilyNormal'>Segoe WP</FontFamily>
   <FontFamily x:Key='PhoneFontFamilySemiLight'>Segoe WP SemiLight</FontFamily>
   <FontFamily x:Key='PhoneFontFamilySemiBold'>Segoe WP Semibold</FontFamily>
-  <sys:Double x:Key='PhoneFontSizeSmall'>18.667</sys:Double>
   <sys:Double x:Key='PhoneFontSizeNormal'>20</sys:Double>
-  <sys:Double x:Key='PhoneFontSizeMedium'>22.667</sys:Double>
   <sys:Double x:Key='PhoneFontSizeLarge'>32</sys:Double>
-  <sys:Double x:Key='PhoneFontSizeExtraLarge'>42.667</sys:Double>
   <sys:Double x:Key='PhoneFontSizeExtraExtraLarge'>72</sys:Double>
   <Thickness x:Key='PhoneHorizontalMargin'>12,0</Thickness>
-  <Thickness x:Key='PhoneMargin'>12</Thickness>
   <Style x:Key='PhoneTextBlockBase' TargetType='TextBlock'>
     <Setter Property='FontFamily' Value='{StaticResource PhoneFontFamilyNormal}'/>
     <Setter Property='FontSize' Value='{StaticResource PhoneFontSizeNormal}'/>

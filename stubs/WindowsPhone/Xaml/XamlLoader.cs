@@ -426,8 +426,6 @@ namespace System.Windows.Markup
                     // a DataTemplate has no templated parent: the value stays unset
                     return _templatedParent == null ? null : new Binding(positional[0]) { Source = _templatedParent };
                 case "Binding":
-                    if (named.Count > 0)
-                        throw Error(e, "Binding takes only a path");
                     var binding = new Binding();
                     if (positional.Count > 0)
                         binding.Path = new PropertyPath(positional[0]);

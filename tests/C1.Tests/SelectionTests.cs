@@ -111,6 +111,15 @@ namespace C1.Tests
             last = grid.ScrollPosition.Y;
             HostClock.Advance(TimeSpan.FromSeconds(1));
             Assert.Equal(last, grid.ScrollPosition.Y);
+
+            // a drag while a flick still runs stops the flick and moves as the finger does
+            HostInput.Flick(PhoneCollection.Screen, 200, 200, 0, 900);
+            HostClock.Advance(TimeSpan.FromMilliseconds(80));
+            var flicked = grid.ScrollPosition;
+            HostInput.Drag(PhoneCollection.Screen, 200, 200, 0, -40);
+            Assert.Equal(new Point(flicked.X, flicked.Y - 40), grid.ScrollPosition);
+            HostClock.Advance(TimeSpan.FromSeconds(1));
+            Assert.Equal(new Point(flicked.X, flicked.Y - 40), grid.ScrollPosition);
         }
 
         [Fact]

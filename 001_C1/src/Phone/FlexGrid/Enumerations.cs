@@ -195,11 +195,11 @@ namespace C1.Phone.FlexGrid
         /// <summary>
         /// All headers are included.
         /// </summary>
-        IncludeAllHeaders = 0x0002,
+        IncludeAllHeaders = 0x0006,
         /// <summary>
         /// Column headers are included.
         /// </summary>
-        IncludeColumnHeaders = 0x0003,
+        IncludeColumnHeaders = 0x0002,
         /// <summary>
         /// Row headers are included.
         /// </summary>

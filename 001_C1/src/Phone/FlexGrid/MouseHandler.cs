@@ -83,6 +83,8 @@ namespace C1.Phone.FlexGrid
 
         private void BeginMoving()
         {
+            // a new drag stops a flick that is still running
+            _isFlicking = false;
             this.EndMoving();
 
             _targetPoint = new Point(_grid.ScrollPosition.X, _grid.ScrollPosition.Y);

@@ -79,7 +79,7 @@ Partial Public Class MainPage
                 s = s.Substring(1, s.Length - 1)
                 inlinesToAdd.Add(New Run() With {.Text = s, .FontSize = 16, .FontFamily = New FontFamily("Segoe WP")})
 
-            ElseIf s.Substring(0, 2) = "§#" Then
+            ElseIf s.Length >= 2 AndAlso s.Substring(0, 2) = "§#" Then
                 s = s.Substring(2, s.Length - 2)
                 Dim WortGefunden As Boolean = False
                 Try
@@ -90,6 +90,7 @@ Partial Public Class MainPage
                         If s.Contains(item.Text) Then
                             inlinesToAdd.Add(New Run() With {.Text = s, .Foreground = item.Color})
                             WortGefunden = True
+                            Exit For
                         End If
                     Next
 
@@ -135,7 +136,7 @@ Partial Public Class MainPage
                 store.CreateDirectory(rc)
             End If
 
-            Using output As IsolatedStorageFileStream = store.OpenFile(filename, FileMode.OpenOrCreate)
+            Using output As IsolatedStorageFileStream = store.OpenFile(filename, FileMode.Create)
                 WBmp.SaveJpeg(output, 173, 173, Nothing, 100)
                 output.Close()
             End Using
@@ -168,7 +169,7 @@ Partial Public Class MainPage
             Monate(2) = 29
         End If
 
-        StartDate = CDate("" & Heute.Month & "/1/" & Heute.Year & "")
+        StartDate = New Date(Heute.Year, Heute.Month, 1)
         ' DayOfWeek gives Sunday as 0. Mapping it to 7 makes Monday 1, so weeks run Monday to
         ' Sunday.
         StartDay = StartDate.DayOfWeek
@@ -277,7 +278,7 @@ Partial Public Class MainPage
                 End If
 
 
-                Using output As IsolatedStorageFileStream = store.OpenFile(filename, FileMode.OpenOrCreate)
+                Using output As IsolatedStorageFileStream = store.OpenFile(filename, FileMode.Create)
                     WBmp.SaveJpeg(output, 173, 173, Nothing, 100)
                     output.Close()
                 End Using

@@ -31,7 +31,7 @@ Partial Public Class MainPage
 
         Dim tag, Jahr, Monat As Integer
         Dim IsoWeek As Integer = PivotWeek.GetIsoWeek(PivotWeek.FirstDayOfWeek(DateTime.Today))
-        geraeteGroesse = "WXGA" & IsoWeek.ToString.Substring(4, 2)
+        geraeteGroesse = "WXGA" & IsoWeek.ToString("00")
 
         Dim RectHeight As Double
 
@@ -52,8 +52,8 @@ Partial Public Class MainPage
         If WDay = 0 Then WDay = 7
         Dim TageJeMonat() As Integer = {0, 31, 28, 31, 30, 31, 30, 31, 31, 30, 31, 30, 31}
         If Date.IsLeapYear(HeuteDatum.Year) Then TageJeMonat(2) = 29
-        ' Header dates start on the Monday on or before the first of the current month.
-        Dim Kalenderanfang = Ende.AddDays(-(WDay - 1))
+        ' Header dates start on the Monday of the week whose appointments are drawn below.
+        Dim Kalenderanfang = GetWeekStart()
         Dim numberOfRows As Integer
         ' Six or seven rows depending on how the month falls, e.g. a 31-day month starting on
         ' Sunday gives 7 + 31 = 38, so 7 rows. This only changes the header height.
@@ -82,7 +82,7 @@ Partial Public Class MainPage
                 .Foreground = colorTileForeground
                 .TextAlignment = TextAlignment.Center
                 ' Wenn heutiger Tag, dann die Farbe ändern
-                If i = HeuteDatum.DayOfWeek Then
+                If i = Weekday(HeuteDatum, Microsoft.VisualBasic.FirstDayOfWeek.Monday) Then
                     .Foreground = colorTileContrast
                 End If
 
@@ -101,7 +101,7 @@ Partial Public Class MainPage
 
         For i = 1 To 7
             Dim Dline As New Rectangle With {.Height = 142, .Width = 22}
-            If i = HeuteDatum.DayOfWeek Then
+            If i = Weekday(HeuteDatum, Microsoft.VisualBasic.FirstDayOfWeek.Monday) Then
                 Dline.Stroke = colorTileContrast
             Else
                 Dline.Stroke = colorTileForeground
@@ -269,7 +269,7 @@ Partial Public Class MainPage
                 End If
                 ' The use of "Using" is important with isolated storage as it disposes of the storage
                 ' properly.
-                Using fileStream As IsolatedStorageFileStream = myIsolatedStorage.OpenFile(imgFilename, FileMode.OpenOrCreate)
+                Using fileStream As IsolatedStorageFileStream = myIsolatedStorage.OpenFile(imgFilename, FileMode.Create)
                     wb.SaveJpeg(fileStream, 173, 173, 0, 100)
 
                     fileStream.Close()

@@ -72,9 +72,9 @@ Partial Public Class MainPage
                             End If
                         Case 1
                             Text = Text & ts.Days.ToString & DaySingular
-                            If ts.Hours = 0 Then
+                            If ts.Hours = 1 Then
                                 Text = Text & Localization.ResourceVault.ReadEmbeddedString(18120) & ts.Hours.ToString & HourSingular
-                            ElseIf ts.Hours > 0 Then
+                            ElseIf ts.Hours > 1 Then
                                 Text = Text & Localization.ResourceVault.ReadEmbeddedString(18128) & ts.Hours.ToString & HoursPlural
                             End If
                         Case Is > 1
@@ -202,8 +202,8 @@ Partial Public Class MainPage
                             End If
                         Case 0
                             If ts.Hours = 0 Then
-                                If ts.Minutes > 0 Then
-                                    Text = Text & ts.Minutes.ToString & MinutesSuffix & TimeSuffix & Localization.ResourceVault.ReadEmbeddedString(18414)
+                                If ts.Minutes < 0 Then
+                                    Text = Text & (-1 * ts.Minutes) & MinutesSuffix & TimeSuffix & Localization.ResourceVault.ReadEmbeddedString(18414)
                                 End If
                             Else
                                 Text = Text & Localization.ResourceVault.ReadEmbeddedString(18420) & (-1 * ts.Hours.ToString)

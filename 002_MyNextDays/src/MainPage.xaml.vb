@@ -30,7 +30,7 @@ Partial Public Class MainPage
     Public Shared HellGrau As New SolidColorBrush(Color.FromArgb(255, 104, 104, 104))
     Public Shared DodgerBlue As New SolidColorBrush(Color.FromArgb(255, 30, 144, 255))
     Public Shared LightSkyBlue As New SolidColorBrush(Color.FromArgb(255, 135, 206, 250))
-    Public Shared Salmon As New SolidColorBrush(Color.FromArgb(255, 250, 128, 14))
+    Public Shared Salmon As New SolidColorBrush(Color.FromArgb(255, 250, 128, 114))
     Public Shared Black As New SolidColorBrush(Color.FromArgb(255, 0, 0, 0))
     Public Shared White As New SolidColorBrush(Color.FromArgb(255, 255, 255, 255))
     Public Shared colorWeekStandard As SolidColorBrush

@@ -41,6 +41,9 @@ Public Class DateFormatter
         Dim restTage As String = "Resttage"
         Dim restText As String = " übrig"
         Dim archTageLang As String = "Tage"
+        Dim archUm As String = " um "
+        Dim archMorgen As String = "morgen "
+        Dim archTermin As String = "Termin: "
 
 
         Select Case MainPage.Kultur
@@ -58,6 +61,9 @@ Public Class DateFormatter
                 archMinuten = "min"
                 restText = " übrig"
                 archTageLang = "Tage"
+                archUm = " um "
+                archMorgen = "morgen "
+                archTermin = "Termin: "
             Case "English"
                 totalMinutes = "Total Minuten"
                 totalHours = "Total Hours"
@@ -70,6 +76,9 @@ Public Class DateFormatter
                 restMinuten = "min. left"
                 restText = " left"
                 archTageLang = "days"
+                archUm = " at "
+                archMorgen = "tom. "
+                archTermin = "appointment: "
             Case "Français"
                 totalMinutes = "Total Minutes"
                 totalHours = "Total Heures"
@@ -82,6 +91,9 @@ Public Class DateFormatter
                 restMinuten = "min. restantes"
                 restText = " restant"
                 archTageLang = "jours"
+                archUm = " à "
+                archMorgen = "demain "
+                archTermin = "rendez-vous : "
             Case "Español"
                 totalMinutes = "Total Minutos"
                 totalHours = "Total horas"
@@ -94,6 +106,9 @@ Public Class DateFormatter
                 restMinuten = "min. restantes"
                 restText = " restante"
                 archTageLang = "días"
+                archUm = " a las "
+                archMorgen = "mañana "
+                archTermin = "cita: "
             Case Else
                 totalMinutes = "Tot. Minuten"
                 totalHours = "Tot. Uren"
@@ -106,6 +121,9 @@ Public Class DateFormatter
                 restMinuten = "min. resterend"
                 restText = " resterend"
                 archTageLang = "Dagen"
+                archUm = " om "
+                archMorgen = "morgen "
+                archTermin = "afspraak: "
         End Select
 
         ' With no parameter string, including a parameter that is not a String, the value's own
@@ -131,7 +149,7 @@ Public Class DateFormatter
                 If MainPage.AppStartTermin.Hour > 0 Or MainPage.AppStartTermin.Minute > 0 Then
                     myResult = myResult & " " & termin.ToString("H:mm", culture)
                 End If
-                Return String.Format(culture, MessageText, myResult)
+                Return myResult
             Else
                 aktuell = termin
                 ' Every figure below comes from this span. A date 2 days, 3 hours and 15 minutes
@@ -146,11 +164,11 @@ Public Class DateFormatter
                     If MainPage.AppStartTermin.Day = termin.Day Then
                         MessageText = "today"
                         myResult = MainPage.AppStartTermin.ToString("dd/MM/yyyy", culture)
-                        myResult = myResult & " at " & aktuell.ToString("H:mm", culture)
+                        myResult = myResult & archUm & aktuell.ToString("H:mm", culture)
                     Else
-                        myResult = "tom. " & termin.ToString("dd/MM/yyyy", culture)
+                        myResult = archMorgen & termin.ToString("dd/MM/yyyy", culture)
                         If MainPage.AppStartTermin.Hour > 0 Or MainPage.AppStartTermin.Minute > 0 Then
-                            myResult = myResult & " at " & aktuell.ToString("H:mm", culture)
+                            myResult = myResult & archUm & aktuell.ToString("H:mm", culture)
                         End If
                     End If
                     dauer = False
@@ -181,13 +199,13 @@ Public Class DateFormatter
                                 End If
                         End Select
                         ' In English, a span of 1:30 with 0:45 left gives "(1h 30min 45min left)".
-                        ' Once nothing is left, the bracket closes right after the span.
-                        If restDauer.TotalMinutes > 0 Then
+                        ' Once less than a minute is left, the bracket closes right after the span.
+                        If restDauer.TotalMinutes >= 1 Then
                             myResult = myResult & " "
                         Else
                             myResult = myResult & ")"
                         End If
-                        If restDauer.Hours = 0 Then
+                        If restDauer.Hours <= 0 Then
                             If restDauer.Minutes > 0 Then
                                 myResult = myResult & restDauer.Minutes.ToString & archMinuten & restText & ")"
                             End If
@@ -208,17 +226,17 @@ Public Class DateFormatter
                 Else
                     MessageText = "in"
                     If MainPage.AppStartTermin.Hour > 0 Or MainPage.AppStartTermin.Minute > 0 Then
-                        myResult = "appointment: " & aktuell.ToString("dd/MM/yyyy", culture) & " at " & aktuell.ToString("H:mm", culture)
+                        myResult = archTermin & aktuell.ToString("dd/MM/yyyy", culture) & archUm & aktuell.ToString("H:mm", culture)
                     ElseIf aktuell.Hour > 0 Or aktuell.Minute > 0 Then
-                        myResult = "appointment: " & aktuell.ToString("dd/MM/yyyy", culture)
+                        myResult = archTermin & aktuell.ToString("dd/MM/yyyy", culture)
                     Else
                         ' A midnight date with a midnight start shows the previous day's date.
-                        myResult = "appointment: " & aktuell.AddDays(-1).ToString("dd/MM/yyyy", culture)
+                        myResult = archTermin & aktuell.AddDays(-1).ToString("dd/MM/yyyy", culture)
                     End If
-                    ' A gap of exactly one day replaces the whole appointment text with the long
-                    ' word for days alone.
+                    ' A gap of exactly one day shows the appointment text and its one day, with
+                    ' no countdown.
                     If tdauer.Days = 1 And tdauer.Hours = 0 And tdauer.Minutes = 0 Then
-                        myResult = archTageLang
+                        myResult = myResult & ": " & tdauer.Days.ToString & archT
                     Else
                         If DateTime.Compare(DateTime.Now, MainPage.AppStartTermin) > 0 Then
                             restDauer = aktuell - DateTime.Now
@@ -243,12 +261,15 @@ Public Class DateFormatter
                                     myResult = myResult & " " & tdauer.Minutes.ToString & archMinuten
                             End Select
                             ' The separator " - " is used only from here on, between the total
-                            ' span and the remaining time.
+                            ' span and the remaining time. Once less than a minute is left, or the
+                            ' date has passed, the bracket closes right after the span.
                             Select Case restDauer.Days
-                                Case Is = 0
-                                    If restDauer.Hours = 0 Then
+                                Case Is <= 0
+                                    If restDauer.Hours <= 0 Then
                                         If restDauer.Minutes > 0 Then
-                                            myResult = myResult & restDauer.Minutes.ToString & archMinuten & restText & ")"
+                                            myResult = myResult & " - " & restDauer.Minutes.ToString & archMinuten & restText & ")"
+                                        Else
+                                            myResult = myResult & ")"
                                         End If
                                     Else
                                         myResult = myResult & " - " & restDauer.Hours.ToString
@@ -283,7 +304,7 @@ Public Class DateFormatter
                         Else
                             ' Before the start point there is a static span with no bracket. A
                             ' value of 0 or 1 takes the singular unit, so 3 days and 20 minutes
-                            ' shows ": 3d 0h ".
+                            ' shows ": 3d 0h 20min".
                             If tdauer.Hours > 0 Or tdauer.Minutes > 0 Then
                                 myResult = myResult & ": " & tdauer.Days.ToString 'Tage
                                 Select Case tdauer.Days
@@ -299,6 +320,9 @@ Public Class DateFormatter
                                     Case Else
                                         myResult = myResult & archStunde & " "
                                 End Select
+                                If tdauer.Minutes > 0 Then
+                                    myResult = myResult & tdauer.Minutes.ToString & archMinuten
+                                End If
                             Else
                                 myResult = myResult & ": " & tdauer.Days.ToString 'Tage
                                 Select Case tdauer.Days
@@ -312,7 +336,7 @@ Public Class DateFormatter
                         End If
                     End If
                 End If
-                Return String.Format(culture, MessageText, myResult)
+                Return myResult
             End If
         Else
             Return value.ToString

@@ -41,9 +41,6 @@ Public Class DateFormatter
         Dim restTage As String = "Resttage"
         Dim restText As String = " übrig"
         Dim archTageLang As String = "Tage"
-        Dim archUm As String = " um "
-        Dim archMorgen As String = "morgen "
-        Dim archTermin As String = "Termin: "
 
 
         Select Case MainPage.Kultur
@@ -61,9 +58,6 @@ Public Class DateFormatter
                 archMinuten = "min"
                 restText = " übrig"
                 archTageLang = "Tage"
-                archUm = " um "
-                archMorgen = "morgen "
-                archTermin = "Termin: "
             Case "English"
                 totalMinutes = "Total Minuten"
                 totalHours = "Total Hours"
@@ -76,9 +70,6 @@ Public Class DateFormatter
                 restMinuten = "min. left"
                 restText = " left"
                 archTageLang = "days"
-                archUm = " at "
-                archMorgen = "tom. "
-                archTermin = "appointment: "
             Case "Français"
                 totalMinutes = "Total Minutes"
                 totalHours = "Total Heures"
@@ -91,9 +82,6 @@ Public Class DateFormatter
                 restMinuten = "min. restantes"
                 restText = " restant"
                 archTageLang = "jours"
-                archUm = " à "
-                archMorgen = "demain "
-                archTermin = "rendez-vous : "
             Case "Español"
                 totalMinutes = "Total Minutos"
                 totalHours = "Total horas"
@@ -106,9 +94,6 @@ Public Class DateFormatter
                 restMinuten = "min. restantes"
                 restText = " restante"
                 archTageLang = "días"
-                archUm = " a las "
-                archMorgen = "mañana "
-                archTermin = "cita: "
             Case Else
                 totalMinutes = "Tot. Minuten"
                 totalHours = "Tot. Uren"
@@ -121,9 +106,6 @@ Public Class DateFormatter
                 restMinuten = "min. resterend"
                 restText = " resterend"
                 archTageLang = "Dagen"
-                archUm = " om "
-                archMorgen = "morgen "
-                archTermin = "afspraak: "
         End Select
 
         ' With no parameter string, including a parameter that is not a String, the value's own
@@ -164,11 +146,11 @@ Public Class DateFormatter
                     If MainPage.AppStartTermin.Day = termin.Day Then
                         MessageText = "today"
                         myResult = MainPage.AppStartTermin.ToString("dd/MM/yyyy", culture)
-                        myResult = myResult & archUm & aktuell.ToString("H:mm", culture)
+                        myResult = myResult & " at " & aktuell.ToString("H:mm", culture)
                     Else
-                        myResult = archMorgen & termin.ToString("dd/MM/yyyy", culture)
+                        myResult = "tom. " & termin.ToString("dd/MM/yyyy", culture)
                         If MainPage.AppStartTermin.Hour > 0 Or MainPage.AppStartTermin.Minute > 0 Then
-                            myResult = myResult & archUm & aktuell.ToString("H:mm", culture)
+                            myResult = myResult & " at " & aktuell.ToString("H:mm", culture)
                         End If
                     End If
                     dauer = False
@@ -226,12 +208,12 @@ Public Class DateFormatter
                 Else
                     MessageText = "in"
                     If MainPage.AppStartTermin.Hour > 0 Or MainPage.AppStartTermin.Minute > 0 Then
-                        myResult = archTermin & aktuell.ToString("dd/MM/yyyy", culture) & archUm & aktuell.ToString("H:mm", culture)
+                        myResult = "appointment: " & aktuell.ToString("dd/MM/yyyy", culture) & " at " & aktuell.ToString("H:mm", culture)
                     ElseIf aktuell.Hour > 0 Or aktuell.Minute > 0 Then
-                        myResult = archTermin & aktuell.ToString("dd/MM/yyyy", culture)
+                        myResult = "appointment: " & aktuell.ToString("dd/MM/yyyy", culture)
                     Else
                         ' A midnight date with a midnight start shows the previous day's date.
-                        myResult = archTermin & aktuell.AddDays(-1).ToString("dd/MM/yyyy", culture)
+                        myResult = "appointment: " & aktuell.AddDays(-1).ToString("dd/MM/yyyy", culture)
                     End If
                     ' A gap of exactly one day shows the appointment text and its one day, with
                     ' no countdown.

@@ -31,7 +31,7 @@ Partial Public Class MainPage
 
         Dim tag, Jahr, Monat As Integer
         Dim IsoWeek As Integer = PivotWeek.GetIsoWeek(PivotWeek.FirstDayOfWeek(DateTime.Today))
-        geraeteGroesse = "WXGA" & IsoWeek.ToString("00")
+        geraeteGroesse = "WXGA" & IsoWeek.ToString.Substring(4, 2)
 
         Dim RectHeight As Double
 

@@ -139,8 +139,8 @@ Partial Public Class MainPage
             End If
         Next
 
-        ' An empty result only marks this account as answered. The merge check further down is not
-        ' reached from here.
+        ' An empty result adds nothing but still counts as this account's answer for the merge
+        ' check further down.
         If (e.Results.Count() = 0) Then
             Me.FirstItemLink.Text = e.StartTimeInclusive.ToString(ResourceVault.ReadEmbeddedString(12620))
             Me.SecondItemLink.Text = e.EndTimeInclusive.ToString(ResourceVault.ReadEmbeddedString(12626))
@@ -154,6 +154,13 @@ Partial Public Class MainPage
             Me.EndDateNextWeek.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12674))
 
             _accountSearchCounts(_currentAccountIndex) = _accountSearchCounts(_currentAccountIndex) + 1
+
+            _dayOffset = 0
+            For k As Integer = 1 To numAccounts
+                If _accountSearchCounts(k) > 0 Then
+                    _dayOffset = _dayOffset + 1
+                End If
+            Next
         Else
             ' Prüfung: ist der Kalender überhaupt anzeigen?
             Dim j1 As Integer = 0
@@ -216,27 +223,27 @@ Partial Public Class MainPage
                     End If
                 Next
             End If
+        End If
 
-            ' Merge only when every account has answered at least once, so the lists are rebuilt
-            ' once per refresh instead of once per calendar.
-            If _dayOffset >= numAccounts Then
+        ' Merge only when every account has answered at least once, so the lists are rebuilt
+        ' once per refresh instead of once per calendar.
+        If _dayOffset >= numAccounts Then
 
-                ' Frühere Listen löschen
-                myList.Clear()
+            ' Frühere Listen löschen
+            myList.Clear()
 
-                ' TmpList nach List umkopieren
-                For Each listedAppt As Appointment In mytmpList
-                    myList.Add(listedAppt)
-                Next
+            ' TmpList nach List umkopieren
+            For Each listedAppt As Appointment In mytmpList
+                myList.Add(listedAppt)
+            Next
 
-                ListenLoeschen()
-                mytmpList.Clear()
+            ListenLoeschen()
+            mytmpList.Clear()
 
-                RefreshAppointmentViews()
+            RefreshAppointmentViews()
 
-                If LiveTileGenerated = True Then
-                    ApplyStartView(Nothing, Nothing)
-                End If
+            If LiveTileGenerated = True Then
+                ApplyStartView(Nothing, Nothing)
             End If
         End If
 

@@ -154,6 +154,11 @@ Partial Public Class MainPage
                         Else
                             IstVonBisNoch = False
                         End If
+                        If item.IsPrivate Then
+                            tmpSubject = "(Privat)"
+                        Else
+                            tmpSubject = item.Subject
+                        End If
 
                         If strf IsNot String.Empty Then
                             ' erster Termin ist schon drin
@@ -162,13 +167,13 @@ Partial Public Class MainPage
                                     ' A flagged all-day event ends at midnight after its last day,
                                     ' so one day is taken off. An event stored as 03.05 00:00 to
                                     ' 06.05 00:00 shows as "-05.05".
-                                    strf = strF + "|" + "-" + item.EndTime.Date.AddDays(-1).ToString(Formatierung) + " :" + item.Subject + ""
+                                    strf = strF + "|" + "-" + item.EndTime.Date.AddDays(-1).ToString(Formatierung) + " :" + tmpSubject + ""
                                 Else
-                                    strf = strF + "|" + "-" + item.EndTime.Date.ToString(Formatierung) + " :" + item.Subject + ""
+                                    strf = strF + "|" + "-" + item.EndTime.Date.ToString(Formatierung) + " :" + tmpSubject + ""
                                 End If
 
                             Else
-                                strf = strF + "|" + item.Subject + ""
+                                strf = strF + "|" + tmpSubject + ""
                             End If
                             count = count + 1
                         Else
@@ -178,13 +183,13 @@ Partial Public Class MainPage
                                     ' The first all-day entry starts with a space and later ones
                                     ' with "|". The splitting of the text uses "|" as its
                                     ' separator.
-                                    strf = strF + " " + "-" + item.EndTime.Date.AddDays(-1).ToString(Formatierung) + " :" + item.Subject + ""
+                                    strf = strF + " " + "-" + item.EndTime.Date.AddDays(-1).ToString(Formatierung) + " :" + tmpSubject + ""
                                 Else
-                                    strf = strF + " " + "-" + item.EndTime.Date.ToString(Formatierung) + " :" + item.Subject + ""
+                                    strf = strF + " " + "-" + item.EndTime.Date.ToString(Formatierung) + " :" + tmpSubject + ""
                                 End If
 
                             Else
-                                strf = strF + " " + item.Subject + ""
+                                strf = strF + " " + tmpSubject + ""
                             End If
                             count = count + 1
                         End If
@@ -329,6 +334,7 @@ Partial Public Class MainPage
                         If aktlowercase.Contains(tmp.Text) Then
                             inlinen.Add(New Run With {.Text = aktlowercase, .Foreground = CType(tmp.Color, Brush)})
                             Alles = True
+                            Exit For
                         End If
                     Next
                 Catch
@@ -357,7 +363,7 @@ Partial Public Class MainPage
         backgroundimage.Render(txtTermine, New TranslateTransform With {.X = 3, .Y = 25})
 
         Dim txtbottom As New TextBlock
-        txtbottom.Text = Line1 & " " & DateTime.Now.ToString("yyyyww")
+        txtbottom.Text = Line1 & " " & PivotWeek.GetIsoWeek(DateTime.Now).ToString
         txtbottom.FontSize = 16
         txtbottom.Foreground = colorTileForeground
         backgroundimage.Render(txtbottom, New TranslateTransform With {.X = 3, .Y = 150})
@@ -377,7 +383,7 @@ Partial Public Class MainPage
             If Not appStorage.DirectoryExists(strIsostoreFilename) Then
                 appStorage.CreateDirectory(strIsostoreFilename)
             End If
-            Using bmpWriteStream As IsolatedStorageFileStream = appStorage.OpenFile(strTmp, FileMode.OpenOrCreate)
+            Using bmpWriteStream As IsolatedStorageFileStream = appStorage.OpenFile(strTmp, FileMode.Create)
                 ' The arguments are width and height 173, orientation 0 and quality 100.
                 backgroundimage.SaveJpeg(bmpWriteStream, 173, 173, 0, 100)
                 bmpWriteStream.Close()

@@ -129,11 +129,6 @@ Partial Public Class MainPage
             colorWeekFortsetzung = GetColorFromHexa(tmpres)
 
 
-            ' Because the count is read inside the colour Try, a colour field that fails to
-            ' convert skips it, and the account loops below run with whatever count numAccounts
-            ' already held.
-            numAccounts = New Microsoft.Phone.UserData.Appointments().Accounts.Count
-
         Catch
             ' Visible gives black standard entries and the matching set of darker colours;
             ' otherwise white and lighter ones. This is the same kind of resource check used for
@@ -150,6 +145,8 @@ Partial Public Class MainPage
             End If
 
         End Try
+        ' Read after the colour Try, so a colour field that fails to convert cannot skip it.
+        numAccounts = New Microsoft.Phone.UserData.Appointments().Accounts.Count
         If numAccounts > 0 Then
             Dim maxAccounts As Integer = numAccounts
             ' Account colours sit in fields 15 to 24, so only the first ten accounts get one. For
@@ -436,9 +433,10 @@ Partial Public Class MainPage
 
         For i = 1 To numAccounts
             Try
-                ' These are read as one Boolean per account in account order, starting at field 1.
-                ' A missing or non-Boolean field counts as False.
-                Kalender(i) = Boolean.Parse(mystringarray(i))
+                ' These are read as one Boolean per account in account order, in fields 1 to 10.
+                ' Accounts past the tenth have no field, and like a missing or non-Boolean field
+                ' count as False.
+                Kalender(i) = i <= 10 AndAlso Boolean.Parse(mystringarray(i))
             Catch
                 Kalender(i) = False
             End Try

@@ -37,9 +37,9 @@ Partial Public Class MainPage
             Dim sStartDatum As String
             Dim sEndDatum As String
             Dim dauer As TimeSpan = (App.EndTime - App.StartTime)
-            ' The Double-to-Integer conversion rounds, so a 12-hour entry (0.5 days) gives 0 but a
-            ' 13-hour entry (about 0.54 days) gives 1 and takes the multi-day path.
-            numDays = dauer.TotalDays
+            ' Whole days only, so an entry shorter than 24 hours gives 0 and takes the under-a-day
+            ' branch below.
+            numDays = dauer.Days
             If AccountsFarbe Then
                 ' SiCo is not reset per appointment, so an account with no match keeps the
                 ' previous entry's colour, or Nothing for the first entry.
@@ -63,9 +63,9 @@ Partial Public Class MainPage
             isAllDat = False
 
             If dauer.Days > 0 Then
-                ' An entry lasting exactly one day whose start equals this fixed tick value counts
-                ' as all-day even when IsAllDayEvent is not set.
-                If dauer.Days = 1 And dauer.Hours = 0 And dauer.Minutes = 0 And App.StartTime = New DateTime(432000000000L) Then
+                ' An entry lasting exactly one day from midnight counts as all-day even when
+                ' IsAllDayEvent is not set.
+                If dauer.Days = 1 And dauer.Hours = 0 And dauer.Minutes = 0 And App.StartTime = App.StartTime.Date Then
                     isAllDat = True
                 End If
             End If

@@ -35,7 +35,9 @@ Partial Public Class AppointmentDetails
     Dim txtDeleted As String = "deleted"
     Dim txtChanged As String = "changed"
     Dim txtCreatedOn As String = "adcreated on: "
+    Dim txtLocation As String = "Location: "
     Dim txtStatus As String = "Status: "
+    Dim txtBusy As String = "Busy"
     Dim txtParticipants As String = "Participants:"
     Dim txtAndLater As String = " and later"
     Dim txtUpcomingIn As String = "upcoming in"
@@ -48,6 +50,10 @@ Partial Public Class AppointmentDetails
     Dim txtPrivateEvent As String = "Private Event"
     Dim txtAlarmLast As String = "Alarm last raised in: "
 
+    ''' <summary>
+    ''' The clock timer, made on the first visit. OnNavigatedTo starts it, OnNavigatedFrom stops it.
+    ''' </summary>
+    Dim Timer As Windows.Threading.DispatcherTimer
 
     ''' <summary>
     ''' Builds the three app-bar buttons. Their labels depend on MainPage.Kultur at construction
@@ -148,7 +154,9 @@ Partial Public Class AppointmentDetails
                 txtDeleted = "gel" & ChrW(246) & "scht"
                 txtChanged = "ge" & ChrW(228) & "ndert"
                 txtCreatedOn = "angelegt am: "
+                txtLocation = "Ort: "
                 txtStatus = "Status: "
+                txtBusy = "Gebucht"
                 txtParticipants = "Teilnehmer:"
                 txtAndLater = " und sp" & ChrW(228) & "ter"
                 txtWeeklyEvent = "W" & ChrW(246) & "chentlicher Termin"
@@ -166,7 +174,9 @@ Partial Public Class AppointmentDetails
                 txtDeleted = "deleted"
                 txtChanged = "changed"
                 txtCreatedOn = "adcreated on: "
+                txtLocation = "Location: "
                 txtStatus = "Status: "
+                txtBusy = "Busy"
                 txtParticipants = "Participants:"
                 txtAndLater = " and later"
                 txtWeeklyEvent = "Weekly Event"
@@ -184,7 +194,9 @@ Partial Public Class AppointmentDetails
                 txtDeleted = "apagada"
                 txtChanged = "modificada"
                 txtCreatedOn = "agendado: "
+                txtLocation = "Emplacement: "
                 txtStatus = "Estado: "
+                txtBusy = "Occup" & ChrW(233)
                 txtParticipants = "Participantes: "
                 txtAndLater = " y mas "
                 txtWeeklyEvent = "Marcaci" & ChrW(243) & "n Semanal: "
@@ -202,7 +214,9 @@ Partial Public Class AppointmentDetails
                 txtDeleted = "deleted"
                 txtChanged = "changed"
                 txtCreatedOn = "adc reated on: "
+                txtLocation = "Luogo: "
                 txtStatus = "Status: "
+                txtBusy = "Occupato"
                 txtParticipants = "Participants:"
                 txtAndLater = " and later"
                 txtWeeklyEvent = "Weekly Event"
@@ -220,7 +234,9 @@ Partial Public Class AppointmentDetails
                 txtDeleted = "deleted"
                 txtChanged = "changed"
                 txtCreatedOn = "adcreated on: "
+                txtLocation = "Location: "
                 txtStatus = "Status: "
+                txtBusy = "Busy"
                 txtParticipants = "Participants:"
                 txtAndLater = " and later"
                 txtWeeklyEvent = "Weekly Event"
@@ -230,15 +246,25 @@ Partial Public Class AppointmentDetails
 
         ' A DispatcherTimer ticks on the UI thread, so OnTimerTick may write to the controls
         ' directly.
-        Dim Timer As New Windows.Threading.DispatcherTimer 'Define Timer
-        Timer.Interval = System.TimeSpan.FromSeconds(1) 'Set interval to 1 second so that time is updated of the screen
+        If Timer Is Nothing Then
+            Timer = New Windows.Threading.DispatcherTimer 'Define Timer
+            Timer.Interval = System.TimeSpan.FromSeconds(1) 'Set interval to 1 second so that time is updated of the screen
 
-        ' Add event handler see "Sub OnTimerTick()"
-        AddHandler Timer.Tick, AddressOf OnTimerTick
+            ' Add event handler see "Sub OnTimerTick()"
+            AddHandler Timer.Tick, AddressOf OnTimerTick
+        End If
 
         Timer.Start()
 
         ShowTimedata()
+    End Sub
+
+    ''' <summary>
+    ''' Stops the clock while the page is not shown; OnNavigatedTo starts it again.
+    ''' </summary>
+    Protected Overrides Sub OnNavigatedFrom(ByVal e As System.Windows.Navigation.NavigationEventArgs)
+        MyBase.OnNavigatedFrom(e)
+        Timer.Stop()
     End Sub
 
     ''' <summary>
@@ -345,9 +371,9 @@ Partial Public Class AppointmentDetails
 
             End If
 
-            ' "hh" is the 12-hour clock with no AM/PM marker, and "HH" is 24-hour. For a start at
-            ' 14:30 the lines below give "02:30 14:30".
-            utagujenix = "hh:mm"
+            ' The date; the 24-hour time ("HH:mm") is added after it where needed. For a start on
+            ' 5 March 2024 at 14:30 the lines below give "Tue. 05.03.2024 14:30".
+            utagujenix = "ddd. dd.MM.yyyy"
 
             ' An end before the start goes to the last Else, which hides the end time and the
             ' remaining time.
@@ -764,9 +790,9 @@ Partial Public Class AppointmentDetails
                     End If
 
                     If selectedApp.StartTime.Day = selectedApp.EndTime.Day Then
-                        ' Both times use the 12-hour "hh:mm" format, so 13:00 - 15:00 shows as
-                        ' "01:00 - 03:00".
-                        Endtime.Text = selectedApp.StartTime.ToString("hh:mm") & " - " & selectedApp.EndTime.ToString("hh:mm")
+                        ' Both times use the 24-hour "HH:mm" format, so 13:00 - 15:00 shows as
+                        ' "13:00 - 15:00".
+                        Endtime.Text = selectedApp.StartTime.ToString("HH:mm") & " - " & selectedApp.EndTime.ToString("HH:mm")
                     Else
 
                         start_till_end_format = "- " & selectedApp.EndTime.ToString(utagujenix)
@@ -915,7 +941,7 @@ Partial Public Class AppointmentDetails
                 Case AppointmentStatus.Free
                     iStatus = txtNoEvent
                 Case AppointmentStatus.Busy
-                    iStatus = txtMinute
+                    iStatus = txtBusy
                 Case AppointmentStatus.OutOfOffice
                     iStatus = txtDeleted
                 Case AppointmentStatus.Tentative
@@ -927,7 +953,7 @@ Partial Public Class AppointmentDetails
 
             lblAcc.Text = txtFrame
             Account.Text = selectedApp.Account.Name.ToString 'Account (e.g ICloud is shown to remind if alarm or not)
-            lblLocation.Text = txtCreatedOn
+            lblLocation.Text = txtLocation
 
             If selectedApp.Location IsNot Nothing Then  'if there is any location save to txtBlock
                 Location.Text = selectedApp.Location
@@ -988,11 +1014,10 @@ Partial Public Class AppointmentDetails
 
     Private Sub Week_Click(ByVal sender As Object, ByVal e As EventArgs) 'go to the week view of the appointment
 
-        ' The date string holds no time of day, so parsing it back gives midnight of that first
-        ' day of the week.
+        ' Only the date part is kept, so this is midnight of that first day of the week.
         Dim App_Date As Date = PivotWeek.FirstDayOfWeek(MainPage.UserDataStart)
 
-        Dim tmpDate As Date = CDate(App_Date.ToString("dd/MM/yyyy"))
+        Dim tmpDate As Date = App_Date.Date
 
         Dim myTmpTime As TimeSpan = selectedApp.StartTime - tmpDate
 

@@ -20,7 +20,10 @@ Partial Public Class ContactDetails
         ' keeps its previous source.
         Try
             Dim ScreenImage = New BitmapImage()
-            ScreenImage.SetSource(App.CurrentContact.GetPicture)
+            ' The picture stream is closed once the image has read it.
+            Using pictureStream As System.IO.Stream = App.CurrentContact.GetPicture
+                ScreenImage.SetSource(pictureStream)
+            End Using
             Picture.Source = ScreenImage
         Catch ex As Exception
         End Try

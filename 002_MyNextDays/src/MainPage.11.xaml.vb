@@ -140,8 +140,10 @@ Public Class ContactPictureConverter
         ' A missing contact and a contact with no stored picture both return Nothing, so the image
         ' stays empty rather than failing.
         If (contact Is Nothing) Then Return Nothing
-        Dim str As Stream = contact.GetPicture()
-        If (str IsNot Nothing) Then Return Microsoft.Phone.PictureDecoder.DecodeJpeg(str)
+        ' The picture stream is closed once it is decoded.
+        Using str As Stream = contact.GetPicture()
+            If (str IsNot Nothing) Then Return Microsoft.Phone.PictureDecoder.DecodeJpeg(str)
+        End Using
         Return Nothing
     End Function
     Public Function ConvertBack(ByVal value As Object, ByVal targetType As Type, ByVal parameter As Object, ByVal culture As CultureInfo) As Object Implements IValueConverter.ConvertBack

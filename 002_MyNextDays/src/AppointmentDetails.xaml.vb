@@ -382,11 +382,9 @@ Partial Public Class AppointmentDetails
                 Dim span As TimeSpan = selectedApp.EndTime - selectedApp.StartTime
                 If span.Days > 0 Then
 
-                    ' The date literal has no date part, so it stands for noon on 1 January of
-                    ' year 1. This test is true only for a StartTime with exactly that value and a
-                    ' length of exactly one day; every other span of a day or more takes the Else
-                    ' branch.
-                    If span.Days = 1 And (span.Hours = 0 And span.Minutes = 0) And selectedApp.StartTime = #12:00:00 PM# Then
+                    ' An entry lasting exactly one day from midnight; every other span of a day or
+                    ' more takes the Else branch.
+                    If span.Days = 1 And (span.Hours = 0 And span.Minutes = 0) And selectedApp.StartTime = selectedApp.StartTime.Date Then
 
                         Starttime.Text = selectedApp.StartTime.ToString(utagujenix)
 

@@ -87,13 +87,15 @@ Partial Public Class Page3
     Private Sub acBox_LostFocus(sender As Object, e As RoutedEventArgs) Handles acBox.LostFocus
 
         Dim val As Integer = 0
-        ' result is Shared, so a suggestion picked on an earlier visit to this page still triggers
-        ' this lookup the next time the box loses focus.
+        ' result is Shared, so it is cleared once taken; a suggestion picked on an earlier visit
+        ' to this page does not trigger this lookup again.
         If Not String.IsNullOrEmpty(result) Then
             MainPage.Suchterm = result.ToString
+            result = Nothing
+            ' The number starts after the six characters of " - Nr ", and the subject ends before " -".
             Dim lastIndex As Integer = MainPage.Suchterm.LastIndexOf(" - Nr ")
-            val = CInt(MainPage.Suchterm.Substring(lastIndex + 1, MainPage.Suchterm.Length - lastIndex - 1))
-            MainPage.Suchterm = MainPage.Suchterm.Substring(0, MainPage.Suchterm.IndexOf(" -") - 1)
+            val = CInt(MainPage.Suchterm.Substring(lastIndex + 6, MainPage.Suchterm.Length - lastIndex - 6))
+            MainPage.Suchterm = MainPage.Suchterm.Substring(0, MainPage.Suchterm.IndexOf(" -"))
             Try
                 ' The number at the end of the suggestion is one-based, hence val - 1. An index
                 ' outside myList throws here and is swallowed, so no navigation happens.

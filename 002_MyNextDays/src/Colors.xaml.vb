@@ -70,9 +70,9 @@ Partial Public Class Colors
     End Sub
 
     Private Sub AppBarOK_Click(ByVal e As Object, ByVal o As EventArgs)
-        ' Accepting with no pick in this visit sets MainPage.White rather than keeping the colour
-        ' shown on entry.
-        If ColorChanged = False Then
+        ' Accepting with no pick in this visit keeps the colour shown on entry; only when there is
+        ' none does it set MainPage.White.
+        If ColorChanged = False AndAlso MainPage.SelectedColor Is Nothing Then
             MainPage.SelectedColor = MainPage.White
         End If
         If NavigationService.CanGoBack Then

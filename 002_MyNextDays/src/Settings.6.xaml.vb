@@ -18,7 +18,7 @@ Partial Public Class Settings
     ''' MainPage.SelectedColor into whichever setting _colorTarget names and repaints that preview.
     ''' It does nothing when _colorTarget matches no case.
     ''' </summary>
-    Private Sub UserControl_LayoutUpdated(ByVal sender As Object, ByVal e As SelectionChangedEventArgs)
+    Private Sub UserControl_LayoutUpdated(ByVal sender As Object, ByVal e As EventArgs)
         Select Case _colorTarget
             Case ResourceVault.ReadEmbeddedString(45606)
                 MainPage.colorWeekFullday = MainPage.SelectedColor

@@ -12,7 +12,7 @@ Partial Public Class Settings
 
         'Die aktuell gesetzte Eingabe wieder prüfen - dazu die Textbox lesen
 
-        If isNumeric(SetColumnsInput.Text, Globalization.NumberStyles.Integer) Then
+        If isInteger(SetColumnsInput.Text, Globalization.NumberStyles.Integer) Then
             'War Zahl - dann übertragen
             MainPage.HorizonForward = SetColumnsInput.Text
             ' Zero is replaced with 90 and written back, so the box shows the value in use.
@@ -26,7 +26,7 @@ Partial Public Class Settings
         End If
 
         'Rückwärtstage prüfen
-        If isNumeric(SetHorizonBackBox.Text, Globalization.NumberStyles.Integer) Then
+        If isInteger(SetHorizonBackBox.Text, Globalization.NumberStyles.Integer) Then
             'War Zahl - dann übertragen
             MainPage.HorizonBack = SetHorizonBackBox.Text
 
@@ -47,7 +47,11 @@ Partial Public Class Settings
         ElseIf SetStartWeekGraphRadio.IsChecked Then
             MainPage.StartWithWeekView = 3
         ElseIf SetStartDayGraphRadio.IsChecked Then
-            MainPage.StartWithWeekView = 3
+            MainPage.StartWithWeekView = 4
+        ElseIf DailyRadio().IsChecked Then
+            MainPage.StartWithWeekView = 5
+        ElseIf SetStartThisWeekRadio.IsChecked Then
+            MainPage.StartWithWeekView = 6
         Else
             MainPage.StartWithWeekView = 0
         End If
@@ -169,8 +173,8 @@ Partial Public Class Settings
 
         End Try
 
-        ' This mapping (0 to 6) overwrites the StartWithWeekView value set in OnNavigatedFrom, so
-        ' whichever of the two runs last decides what is kept.
+        ' This mapping (0 to 6) is the same as the one in OnNavigatedFrom, so whichever of the two
+        ' runs last keeps the same value.
         writer.Write("v:sichtW:")
         If SetStartNormalRadio.IsChecked Then
             MainPage.StartWithWeekView = 0
@@ -321,9 +325,9 @@ Partial Public Class Settings
             SetColumnsInput.Text = zwerg.ToString
             If zwerg = 0 Then
                 zwerg = 90
-                ' The box keeps this explanatory text, which is not numeric, so OnNavigatedFrom
-                ' later leaves HorizonForward and EndeDatum as they are.
-                SetColumnsInput.Text = "90 (because 0 is not allowed)"
+                ' The box shows the 90 in use, as OnNavigatedFrom does, so it stays numeric for
+                ' OnNavigatedFrom and StoreData.
+                SetColumnsInput.Text = zwerg.ToString
 
             End If
             MainPage.EndeDatum = MainPage.StartDatum.AddDays(zwerg)

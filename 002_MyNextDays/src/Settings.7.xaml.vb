@@ -177,9 +177,10 @@ Partial Public Class Settings
             SetHorizonBackBox.Text = dummy.ToString
             MainPage.HorizonBack = dummy
         Catch
-            ' Text that cannot be converted, or that overflows, resets only the box to "1".
-            ' MainPage.HorizonBack keeps its previous value.
+            ' Text that cannot be converted, or that overflows, resets the box and
+            ' MainPage.HorizonBack to 1.
             SetHorizonBackBox.Text = "1"
+            MainPage.HorizonBack = 1
         End Try
     End Sub
 
@@ -218,7 +219,7 @@ Partial Public Class Settings
         Dim dummy As Double
         ' Unlike the month validators, non-integer input here leaves both the box text and
         ' MainPage.DisplayStart unchanged.
-        If (isNumeric(SetStartDisplayTextBox.Text, NumberStyles.Integer)) Then
+        If (isInteger(SetStartDisplayTextBox.Text, NumberStyles.Integer)) Then
             dummy = Integer.Parse(SetStartDisplayTextBox.Text)
             If (dummy < 0) Then : dummy = 0 : SetStartDisplayTextBox.Text = "0" : End If
             ' If the start is not before the end, it is pulled back to four hours before the end.
@@ -230,12 +231,12 @@ Partial Public Class Settings
     Private Sub ValidateDisplayEnd(sender As Object, e As System.Windows.RoutedEventArgs)
 
         Dim dummy As Double
-        If (isNumeric(SetEndDisplayTextBox.Text, NumberStyles.Integer)) Then
+        If (isInteger(SetEndDisplayTextBox.Text, NumberStyles.Integer)) Then
             dummy = Integer.Parse(SetEndDisplayTextBox.Text)
             If (dummy > 24) Then : dummy = 24 : SetEndDisplayTextBox.Text = dummy.ToString : End If
-            ' This minimum check runs after the cap at 24, so the four-hour span from DisplayStart
-            ' takes precedence. For example, with a start of 8, typing 10 gives 12.
-            If (dummy <= MainPage.DisplayStart + 4) Then : dummy = MainPage.DisplayStart + 4 : SetEndDisplayTextBox.Text = dummy.ToString : End If
+            ' The four-hour span from DisplayStart is kept as far as the cap at 24 allows. For
+            ' example, with a start of 8, typing 10 gives 12; with a start of 22, any value gives 24.
+            If (dummy <= MainPage.DisplayStart + 4) Then : dummy = Math.Min(MainPage.DisplayStart + 4, 24) : SetEndDisplayTextBox.Text = dummy.ToString : End If
             MainPage.DisplayEnde = dummy
         End If
     End Sub
@@ -245,7 +246,7 @@ Partial Public Class Settings
         Dim dummy As Integer
         ' The value is held to 5 through 7 days. Non-integer input falls back to 7 instead of
         ' keeping the previous value.
-        If (isNumeric(SetDisplayDaysPerWeekBox.Text, NumberStyles.Integer)) Then
+        If (isInteger(SetDisplayDaysPerWeekBox.Text, NumberStyles.Integer)) Then
             dummy = Integer.Parse(SetDisplayDaysPerWeekBox.Text)
             If (dummy > 7) Then : dummy = 7 : SetDisplayDaysPerWeekBox.Text = dummy.ToString : End If
             If (dummy < 5) Then : dummy = 5 : SetDisplayDaysPerWeekBox.Text = dummy.ToString : End If
@@ -260,7 +261,7 @@ Partial Public Class Settings
 
 #Region "Fontsize"
     Private Sub ValidateMonthFontSize(sender As Object, e As System.Windows.RoutedEventArgs)
-        If isNumeric(SetMonthFontSizeBox.Text, NumberStyles.Integer) Then
+        If isInteger(SetMonthFontSizeBox.Text, NumberStyles.Integer) Then
             MainPage.Monthfontsize = Integer.Parse(SetMonthFontSizeBox.Text)
             ' In a single-line If, every statement after Then belongs to the condition, so the box
             ' text is rewritten only when the value is clamped. Font sizes stay within 6 through
@@ -272,7 +273,7 @@ Partial Public Class Settings
         End If
     End Sub
     Private Sub ValidateDayFontSize(sender As Object, e As System.Windows.RoutedEventArgs)
-        If isNumeric(SetDayFontSizeBox.Text, NumberStyles.Integer) Then
+        If isInteger(SetDayFontSizeBox.Text, NumberStyles.Integer) Then
             MainPage.Dayfontsize = Integer.Parse(SetDayFontSizeBox.Text)
             If (MainPage.Dayfontsize > 36) Then MainPage.Dayfontsize = 36 : SetDayFontSizeBox.Text = MainPage.Dayfontsize.ToString()
             If (MainPage.Dayfontsize < 6) Then MainPage.Dayfontsize = 6 : SetDayFontSizeBox.Text = MainPage.Dayfontsize.ToString()

@@ -279,9 +279,10 @@ Partial Public Class PivotWeek
 
                     ' Account colours are matched by exact name over entries 1 to numAccounts,
                     ' and the first match wins. NewColor is declared once for the whole
-                    ' method, so if no name matches, it keeps the colour of the last
-                    ' appointment that did match.
+                    ' method, so it is reset for each appointment: if no name matches, it
+                    ' takes the standard week colour, as unused account slots do.
                     If MainPage.AccountsFarbe = True Then
+                        NewColor = MainPage.colorWeekStandard
                         For jj = 1 To MainPage.numAccounts
                             If ersterTermin.Account.Name = MainPage.AccountName(jj) Then
                                 NewColor = MainPage.AccountColor(jj)
@@ -743,6 +744,7 @@ Partial Public Class PivotWeek
                     Dim ToDate As Double = Math.Floor(ersterTermin.EndTime.ToOADate)
 
                     If MainPage.AccountsFarbe = True Then
+                        NewColor = MainPage.colorWeekStandard
                         For jj = 1 To MainPage.numAccounts
                             If ersterTermin.Account.Name = MainPage.AccountName(jj) Then
                                 NewColor = MainPage.AccountColor(jj)
@@ -1125,6 +1127,7 @@ Partial Public Class PivotWeek
                     Dim ToDate As Double = Math.Floor(ersterTermin.EndTime.ToOADate)
 
                     If MainPage.AccountsFarbe = True Then
+                        NewColor = MainPage.colorWeekStandard
                         For jj = 1 To MainPage.numAccounts
                             If ersterTermin.Account.Name = MainPage.AccountName(jj) Then
                                 NewColor = MainPage.AccountColor(jj)
@@ -1499,6 +1502,7 @@ Partial Public Class PivotWeek
 
 
                     If MainPage.AccountsFarbe = True Then
+                        NewColor = MainPage.colorWeekStandard
                         For jj = 1 To MainPage.numAccounts
                             If ersterTermin.Account.Name = MainPage.AccountName(jj) Then
                                 NewColor = MainPage.AccountColor(jj)

@@ -25,8 +25,8 @@ Partial Public Class Page3
 
         InitializeComponent()
 
-        ' Suggestions come from MainPage.Termine. acBox_LostFocus expects each entry to carry " -
-        ' Nr " followed by its position in MainPage.myList.
+        ' Suggestions come from MainPage.Termine. acBox_LostFocus expects each entry to end in
+        ' " ( n)", n being its position in MainPage.myList.
         acBox.ItemsSource = MainPage.Termine
 
         ' Any culture other than these four gets the English labels.
@@ -92,10 +92,11 @@ Partial Public Class Page3
         If Not String.IsNullOrEmpty(result) Then
             MainPage.Suchterm = result.ToString
             result = Nothing
-            ' The number starts after the six characters of " - Nr ", and the subject ends before " -".
-            Dim lastIndex As Integer = MainPage.Suchterm.LastIndexOf(" - Nr ")
-            val = CInt(MainPage.Suchterm.Substring(lastIndex + 6, MainPage.Suchterm.Length - lastIndex - 6))
-            MainPage.Suchterm = MainPage.Suchterm.Substring(0, MainPage.Suchterm.IndexOf(" -"))
+            ' An entry reads "Subject, date ( n)": the number stands between " ( " and ")", and
+            ' the subject ends before the ", " of the date.
+            Dim lastIndex As Integer = MainPage.Suchterm.LastIndexOf(" ( ")
+            val = CInt(MainPage.Suchterm.Substring(lastIndex + 3, MainPage.Suchterm.Length - lastIndex - 4))
+            MainPage.Suchterm = MainPage.Suchterm.Substring(0, MainPage.Suchterm.LastIndexOf(", ", lastIndex))
             Try
                 ' The number at the end of the suggestion is one-based, hence val - 1. An index
                 ' outside myList throws here and is swallowed, so no navigation happens.

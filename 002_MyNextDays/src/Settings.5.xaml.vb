@@ -106,8 +106,10 @@ Partial Public Class Settings
         writer.WriteLine(SetColumnsInput.Text)
 
         ' Accounts are indexed from 1, so Kalender and AccountColor must hold entries 1 to Count.
+        ' The file has ten account slots; accounts past the tenth get none, so the fields after
+        ' them stay where MainPage reads them.
         Dim anzahlKalender As Integer = (New Microsoft.Phone.UserData.Appointments()).Accounts.Count
-        For i As Integer = 1 To anzahlKalender
+        For i As Integer = 1 To Math.Min(anzahlKalender, 10)
             writer.WriteLine("appointmentcollection:" & CType(MainPage.Kalender(i), String))
         Next
         'auf 10 Einträge auffüllen, da vorerst mehr nicht möglich sind
@@ -144,7 +146,7 @@ Partial Public Class Settings
         'Kalenderfarben nich als individuell zugeordnet
         Try
             'Kalendercolor schreiben - hier keine Option nötig, denn immer schreiben !!
-            For AccountZähler = 1 To anzahlKalender
+            For AccountZähler = 1 To Math.Min(anzahlKalender, 10)
                 writer.Write("col:Account:")
                 writer.Write(MainPage.AccountColor(AccountZähler).Color)
             Next

@@ -41,8 +41,9 @@ Partial Public Class MainPage
             ' branch below.
             numDays = dauer.Days
             If AccountsFarbe Then
-                ' SiCo is not reset per appointment, so an account with no match keeps the
-                ' previous entry's colour, or Nothing for the first entry.
+                ' SiCo is reset per appointment, so an account with no match gets the standard
+                ' week colour, as unused account slots do.
+                SiCo = colorWeekStandard
                 For a As Integer = 1 To numAccounts
                     If App.Account.Name = AccountName(a) Then
                         SiCo = AccountColor(a)

@@ -168,9 +168,10 @@ Partial Public Class MainPage
                 differenz = termin.StartTime.ToOADate - xmf
 
                 If AccountsFarbe = True Then
+                    appColor = colorWeekStandard
                     For i = 1 To numAccounts
-                        ' AccountName and AccountColor are read from index 1. appColor is not
-                        ' reset, so with no match it keeps the previous appointment's colour.
+                        ' AccountName and AccountColor are read from index 1. appColor is reset
+                        ' above, so with no match it is the standard week colour.
                         If Not termin.Account.Name <> AccountName(i) Then
                             appColor = AccountColor(i)
                             Exit For

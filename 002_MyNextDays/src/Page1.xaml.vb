@@ -41,6 +41,10 @@ Partial Public Class Page1
     Dim GesamtListe As List(Of Appointment) = New List(Of Appointment)
     Dim RefreshStatus As Integer
     Dim fertig As Integer
+    ''' <summary>
+    ''' The page's one-second timer. It runs while the page is shown.
+    ''' </summary>
+    Dim timer As DispatcherTimer
 
     'Localization
     Dim Eigenschaften As String = ResourceVault.ReadEmbeddedString(24898)
@@ -91,9 +95,11 @@ Partial Public Class Page1
 
 
     ''' <summary>
-    ''' Leaving the page drops the partly gathered results and resets the week view's day to today.
+    ''' Leaving the page stops the timer, drops the partly gathered results and resets the week
+    ''' view's day to today.
     ''' </summary>
     Protected Overrides Sub OnNavigatedFrom(ByVal e As System.Windows.Navigation.NavigationEventArgs)
+        If timer IsNot Nothing Then timer.Stop()
         GesamtListe.Clear()
         MainPage.TagausWoche = System.DateTime.Today
     End Sub
@@ -104,10 +110,12 @@ Partial Public Class Page1
         MainPage.BackFromSettings = True
 
 
-        ' A new timer is created and started each time the page is shown.
-        Dim timer As New DispatcherTimer()
-        timer.Interval = TimeSpan.FromSeconds(1)
-        AddHandler timer.Tick, AddressOf Me.OnTimerTick
+        ' The timer is created on the first visit and started again on each one.
+        If timer Is Nothing Then
+            timer = New DispatcherTimer()
+            timer.Interval = TimeSpan.FromSeconds(1)
+            AddHandler timer.Tick, AddressOf Me.OnTimerTick
+        End If
         timer.Start()
 
         ' _LoadData is called directly; the sender and event arguments are unused.
@@ -281,7 +289,7 @@ Partial Public Class Page1
 
                 ' This first pass only counts columns. It must classify appointments the same way
                 ' as the drawing pass below, or the column width will not match what is drawn.
-                If app.IsAllDayEvent Or (app.StartTime < app.EndTime.Date And app.EndTime > app.StartTime.Date.AddDays(2)) Or (app.EndTime.ToOADate - app.StartTime.ToOADate = 1 And app.StartTime.TimeOfDay.Minutes = 0) Then
+                If app.IsAllDayEvent Or (app.StartTime < app.EndTime.Date And app.EndTime > app.StartTime.Date.AddDays(2)) Or (app.EndTime.ToOADate - app.StartTime.ToOADate = 1 And app.StartTime.TimeOfDay.TotalMinutes = 0) Then
                     _allDayAppointment = True
                 Else
                     _allDayAppointment = False
@@ -685,7 +693,12 @@ Partial Public Class Page1
                         End If
                         If IstVergangen Then
                             .Opacity = 1
-                            .Stroke.Opacity = 0.7
+                            ' The stroke brush may be shared with other elements, or missing for an
+                            ' unmatched account, so a copy of it is dimmed.
+                            If TypeOf .Stroke Is SolidColorBrush Then
+                                .Stroke = New SolidColorBrush(CType(.Stroke, SolidColorBrush).Color)
+                                .Stroke.Opacity = 0.7
+                            End If
                         ElseIf MainPage.AppRahmenFill = True Then
                             .Opacity = 1
                         Else
@@ -1077,6 +1090,8 @@ Partial Public Class Page1
     Private Sub appointments_SearchCompleted(ByVal sender As Object, ByVal e As AppointmentsSearchEventArgs)
         Dim strname As String = CStr(e.State)
 
+        ' A reply for another day belongs to an earlier round and is ignored.
+        If e.StartTimeInclusive <> MainPage.curDate Then Exit Sub
 
         Dim vonKalender As Integer
         Dim j As Integer

@@ -99,21 +99,21 @@ Partial Public Class Page4
         ' Buttons appear in the order they are added.
         ApplicationBar.Buttons.Add(todayButton)
         AddHandler todayButton.Click, AddressOf Zoom_Click
-        'Button vorwärts
+        'Button Termindatum
         Dim saveButton As New ApplicationBarIconButton(New Uri("/Icons/check.png", UriKind.Relative))
         saveButton.Text = btnYes
         ApplicationBar.Buttons.Add(saveButton)
-        AddHandler saveButton.Click, AddressOf Weiter_Click
-        'Button zurück
+        AddHandler saveButton.Click, AddressOf TermindatumAendern_Click
+        'Button vorwärts
         Dim cancelButton As New ApplicationBarIconButton(New Uri("/Icons/next.png", UriKind.Relative))
         cancelButton.Text = btnNext
         ApplicationBar.Buttons.Add(cancelButton)
-        AddHandler cancelButton.Click, AddressOf Zurueck_Click
-        'Button Termindatum
+        AddHandler cancelButton.Click, AddressOf Weiter_Click
+        'Button zurück
         Dim VorButton As New ApplicationBarIconButton(New Uri("/Icons/back.png", UriKind.Relative))
         VorButton.Text = btnPrev
         ApplicationBar.Buttons.Add(VorButton)
-        AddHandler VorButton.Click, AddressOf TermindatumAendern_Click
+        AddHandler VorButton.Click, AddressOf Zurueck_Click
         Gridaufbau()
 
         MainPage.ErsterAufruf = False
@@ -158,7 +158,7 @@ Partial Public Class Page4
             TextBlock6.Text = curSelect.AddDays(5).ToString("ddd,d.M.yy", CultureInfo.CurrentCulture)
             ContentPanel.Children.Add(TextBlock6)
             Grid.SetColumn(TextBlock6, 5)
-            TextBlock7.Text = curSelect.AddDays(-1).ToString("ddd,d.M.yy", CultureInfo.CurrentCulture)
+            TextBlock7.Text = curSelect.AddDays(6).ToString("ddd,d.M.yy", CultureInfo.CurrentCulture)
             ContentPanel.Children.Add(TextBlock7)
             Grid.SetColumn(TextBlock7, 6)
             curWeek = MainPage.curDate
@@ -272,7 +272,7 @@ Partial Public Class Page4
         TextBlock4.Text = curSelect.AddDays(3).ToString("ddd,d.M.yy", CultureInfo.CurrentCulture)
         TextBlock5.Text = curSelect.AddDays(4).ToString("ddd,d.M.yy", CultureInfo.CurrentCulture)
         TextBlock6.Text = curSelect.AddDays(5).ToString("ddd,d.M.yy", CultureInfo.CurrentCulture)
-        TextBlock7.Text = curSelect.AddDays(-1).ToString("ddd,d.M.yy", CultureInfo.CurrentCulture)
+        TextBlock7.Text = curSelect.AddDays(6).ToString("ddd,d.M.yy", CultureInfo.CurrentCulture)
         monate = curSweek.Month
         jahr = curSweek.Year
 
@@ -420,7 +420,7 @@ Partial Public Class Page4
                                     End If
 
                                     'Termin Fortsetzung
-                                    If (timeSincePassed.Days >= 0 And timeTillPassed.Days > 0) Or timeTotalPassed.TotalMinutes > timeTillPassed.TotalMinutes Then
+                                    If (timeSincePassed.TotalMinutes >= 0 And timeTillPassed.Days > 0) Or timeTotalPassed.TotalMinutes > timeTillPassed.TotalMinutes Then
                                         datstr = Nothing
                                         subjectBlock.Foreground = MainPage.colorWeekFortsetzung
 
@@ -632,8 +632,9 @@ Partial Public Class Page4
     End Sub
     Public Sub GestureListenerFlick(ByVal sender As Object, ByVal e As Microsoft.Phone.Controls.FlickGestureEventArgs)
         ' Shrinks only the entry lists; the day numbers keep their size. The new size is kept in
-        ' MainPage and used by the next build.
+        ' MainPage and used by the next build. The font size never drops below 4.
         MainPage.Monthfontsize = MainPage.Monthfontsize - 2
+        If MainPage.Monthfontsize < 4 Then MainPage.Monthfontsize = 4
         MainPage.Weekfontsize = MainPage.Monthfontsize
         Try
             For Each items As Object In ContentPanel.Children
@@ -706,7 +707,7 @@ Partial Public Class Page4
         TextBlock6.Text = curSelect.AddDays(5).ToString("ddd,d.M.yy", CultureInfo.CurrentCulture)
         ContentPanel.Children.Add(TextBlock6)
         Grid.SetColumn(TextBlock6, 5)
-        TextBlock7.Text = curSelect.AddDays(-1).ToString("ddd,d.M.yy", CultureInfo.CurrentCulture)
+        TextBlock7.Text = curSelect.AddDays(6).ToString("ddd,d.M.yy", CultureInfo.CurrentCulture)
         ContentPanel.Children.Add(TextBlock7)
         Grid.SetColumn(TextBlock7, 6)
 
@@ -757,7 +758,7 @@ Partial Public Class Page4
         TextBlock6.Text = curSelect.AddDays(5).ToString("ddd,d.M.yy", CultureInfo.CurrentCulture)
         ContentPanel.Children.Add(TextBlock6)
         Grid.SetColumn(TextBlock6, 5)
-        TextBlock7.Text = curSelect.AddDays(-1).ToString("ddd,d.M.yy", CultureInfo.CurrentCulture)
+        TextBlock7.Text = curSelect.AddDays(6).ToString("ddd,d.M.yy", CultureInfo.CurrentCulture)
         ContentPanel.Children.Add(TextBlock7)
         Grid.SetColumn(TextBlock7, 6)
         Try
@@ -812,6 +813,7 @@ Partial Public Class Page4
     Private Sub ApplicationKleiner_Click(ByVal sender As Object, ByVal e As EventArgs)
         ' Shrinks only the entry lists, the same way as the flick handler.
         MainPage.Monthfontsize = MainPage.Monthfontsize - 2
+        If MainPage.Monthfontsize < 4 Then MainPage.Monthfontsize = 4
         MainPage.Weekfontsize = MainPage.Monthfontsize
 
         Try

@@ -58,6 +58,10 @@ Partial Public Class Page5
     Dim DisplayHours As Integer = CInt(MainPage.DisplayEnde - MainPage.DisplayStart)
     Dim curWeekNum As Integer
     Dim diffAllDay As Double
+    ''' <summary>
+    ''' The page's one-second timer. It runs while the page is shown.
+    ''' </summary>
+    Dim tickTime1 As System.Windows.Threading.DispatcherTimer
 
 #End Region
 
@@ -117,6 +121,7 @@ Partial Public Class Page5
     '*********************************************************************************************************************
     Protected Overrides Sub OnNavigatedFrom(ByVal e As System.Windows.Navigation.NavigationEventArgs)
 
+        If tickTime1 IsNot Nothing Then tickTime1.Stop()
         AppointmentListAll.Clear()
 
 
@@ -135,9 +140,12 @@ Partial Public Class Page5
         ' Old Timer versoin (WP7)
         ' Erstellen von Dispatcher Timer um nach mitternacht Neu zu laden
 
-        Dim tickTime1 As New System.Windows.Threading.DispatcherTimer()
-        tickTime1.Interval = TimeSpan.FromSeconds(1)
-        AddHandler tickTime1.Tick, AddressOf OnTimerTick
+        ' The timer is created on the first visit and started again on each one.
+        If tickTime1 Is Nothing Then
+            tickTime1 = New System.Windows.Threading.DispatcherTimer()
+            tickTime1.Interval = TimeSpan.FromSeconds(1)
+            AddHandler tickTime1.Tick, AddressOf OnTimerTick
+        End If
         tickTime1.Start()
 
         ' The week is rebuilt from MainPage.curDate on every visit, so weeks reached with the
@@ -489,6 +497,9 @@ Partial Public Class Page5
 
 
                 Next
+                ' Copies are counted once, for the appointment that created them, as in the
+                ' drawing pass.
+                myAppointmentListDayNum2.Clear()
 
                 If isAllDayEvent = False Then
 
@@ -925,10 +936,10 @@ Partial Public Class Page5
 
                     Next
 
-                    If skipAppointment Then Continue For
-
                     ' Copies are used once, for the appointment that created them.
                     myAppointmentListDayNum2.Clear()
+
+                    If skipAppointment Then Continue For
 
 
                     ' Draw the Appointment
@@ -1054,7 +1065,7 @@ Partial Public Class Page5
                             appWeekSubj = "Private !"
                         Else
                             Dim myAppLenght As Integer
-                            myAppLenght = anzahlSingle.EndTime.Day - anzahlSingle.StartTime.Day
+                            myAppLenght = (anzahlSingle.EndTime.Date - anzahlSingle.StartTime.Date).Days
                             If myOverlap(myDayNr) <= 2 Then
                                 Select Case myAppLenght
                                     Case Is < 1
@@ -1408,6 +1419,8 @@ Partial Public Class Page5
         Dim anzahlSingle As Appointment
         Dim myAccountCount As Integer
 
+        ' A reply for another week belongs to an earlier scan and is ignored.
+        If e.StartTimeInclusive <> StartVonDate Then Exit Sub
 
         ' Es können mehrere Termin-Tagesgruppen gleichzeitig abgelesen werden
         ' dazu wird am Ende geprüft, ob ALLE Gruppen abgearbeitet sind (scannedAccounts).

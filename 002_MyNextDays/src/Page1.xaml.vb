@@ -348,6 +348,7 @@ Partial Public Class Page1
                 'AccountColor
                 If MainPage.AccountsFarbe Then
                     Dim Acc As Integer
+                    myBrush = MainPage.colorWeekStandard
                     For Acc = 1 To MainPage.numAccounts
                         If app.Account.Name = MainPage.AccountName(Acc) Then
                             myBrush = MainPage.AccountColor(Acc)
@@ -488,6 +489,7 @@ Partial Public Class Page1
                                                 myrun.Foreground = Textfa.Color
                                                 textfarbe_liste.Add(myrun)
                                                 wort_ist_drin = True
+                                                Exit For
                                             End If
                                         Next
                                     Catch

@@ -584,9 +584,10 @@ Partial Public Class Page5
                     Case Else : myDayNr = 7
                 End Select
 
-                ' myBackColor is not reset for each appointment. If no account name matches, the
-                ' previous appointment's colour is used, or Nothing before any match.
+                ' myBackColor is reset for each appointment. If no account name matches, the
+                ' standard week colour is used, as for unused account slots.
                 If MainPage.AccountsFarbe = True Then
+                    myBackColor = MainPage.colorWeekStandard
                     For myAccountCount = 1 To MainPage.numAccounts
                         If anzahlSingle.Account.Name = MainPage.AccountName(myAccountCount) Then
                             myBackColor = MainPage.AccountColor(myAccountCount)

@@ -317,7 +317,7 @@ Partial Public Class PivotWeek
                                 ' lands only in the columns it covers.
                                 Array.Clear(days, 0, days.Length)
                                 Dim TerminNächstenTag As Boolean = False
-                                If ersterTermin.EndTime.Day - ersterTermin.StartTime.Day > 0 Then TerminNächstenTag = True
+                                If (ersterTermin.EndTime.Date - ersterTermin.StartTime.Date).Days > 0 Then TerminNächstenTag = True
                                 Dim duration = ersterTermin.EndTime - ersterTermin.StartTime
                                 ' _isDataLoaded is a field reused here as a per-appointment
                                 ' flag. It is reset before every test so no earlier
@@ -776,7 +776,7 @@ Partial Public Class PivotWeek
                                 Array.Clear(days, 0, days.Length)
 
                                 Dim TerminNächstenTag As Boolean = False
-                                If ersterTermin.EndTime.Day - ersterTermin.StartTime.Day > 0 Then TerminNächstenTag = True
+                                If (ersterTermin.EndTime.Date - ersterTermin.StartTime.Date).Days > 0 Then TerminNächstenTag = True
                                 Dim duration = ersterTermin.EndTime - ersterTermin.StartTime
                                 _isDataLoaded = False
                                 If duration.Days > 0 AndAlso duration.Days = 1 And duration.Hours = 0 And duration.Minutes = 0 Then _isDataLoaded = True
@@ -1151,7 +1151,7 @@ Partial Public Class PivotWeek
 
                                 Array.Clear(days, 0, days.Length)
                                 Dim TerminNächstenTag As Boolean = False
-                                If ersterTermin.EndTime.Day - ersterTermin.StartTime.Day > 0 Then TerminNächstenTag = True
+                                If (ersterTermin.EndTime.Date - ersterTermin.StartTime.Date).Days > 0 Then TerminNächstenTag = True
                                 Dim duration = ersterTermin.EndTime - ersterTermin.StartTime
                                 _isDataLoaded = False
                                 If duration.Days > 0 AndAlso duration.Days = 1 And duration.Hours = 0 And duration.Minutes = 0 Then _isDataLoaded = True
@@ -1529,7 +1529,7 @@ Partial Public Class PivotWeek
                                 Array.Clear(days, 0, days.Length)
 
                                 Dim TerminNächstenTag As Boolean = False
-                                If ersterTermin.EndTime.Day - ersterTermin.StartTime.Day > 0 Then TerminNächstenTag = True
+                                If (ersterTermin.EndTime.Date - ersterTermin.StartTime.Date).Days > 0 Then TerminNächstenTag = True
                                 Dim duration = ersterTermin.EndTime - ersterTermin.StartTime
                                 _isDataLoaded = False
                                 If duration.Days > 0 AndAlso duration.Days = 1 And duration.Hours = 0 And duration.Minutes = 0 Then _isDataLoaded = True

@@ -70,7 +70,7 @@ Partial Public Class App
         Dim dictionary As ResourceDictionary
         ' This resource must hold a Visibility: Visible picks the first dictionary, any other
         ' value the second.
-        Dim themeVisibility As Visibility = CType(Resources("RESOURCE_KEY_PLACEHOLDER"), Visibility)
+        Dim themeVisibility As Visibility = CType(Resources("PhoneDarkThemeVisibility"), Visibility)
         If themeVisibility = Visibility.Visible Then
             source = "DICTIONARY_URI_PLACEHOLDER_1"
         Else

@@ -12,6 +12,7 @@ namespace System.Windows
   <Color x:Key='PhoneForegroundColor'>#FFFFFFFF</Color>
   <Color x:Key='PhoneBackgroundColor'>#FF000000</Color>
   <Color x:Key='PhoneSubtleColor'>#99FFFFFF</Color>
+  <Visibility x:Key='PhoneDarkThemeVisibility'>Visible</Visibility>
   <SolidColorBrush x:Key='PhoneAccentBrush' Color='{StaticResource PhoneAccentColor}'/>
   <SolidColorBrush x:Key='PhoneForegroundBrush' Color='{StaticResource PhoneForegroundColor}'/>
   <SolidColorBrush x:Key='PhoneBackgroundBrush' Color='{StaticResource PhoneBackgroundColor}'/>

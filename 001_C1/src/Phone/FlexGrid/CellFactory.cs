@@ -420,20 +420,20 @@ namespace C1.Phone.FlexGrid
         /// </summary>
         private void SetBorderContent(Border bdr, UIElement e1, UIElement e2, int autoCol)
         {
-            var col = new Grid();
+            var grid = new Grid();
             // A null background is not hit-testable, so a transparent brush lets the empty parts
             // of the grid receive pointer input.
-            col.Background = _brTransparent; // (have to do this to trigger mouse events)
-            col.ColumnDefinitions.Add(new ColumnDefinition());
-            col.ColumnDefinitions.Add(new ColumnDefinition());
-            col.ColumnDefinitions[autoCol].Width = new GridLength(1, GridUnitType.Auto);
+            grid.Background = _brTransparent; // (have to do this to trigger mouse events)
+            grid.ColumnDefinitions.Add(new ColumnDefinition());
+            grid.ColumnDefinitions.Add(new ColumnDefinition());
+            grid.ColumnDefinitions[autoCol].Width = new GridLength(1, GridUnitType.Auto);
             // The border's child is cleared first because an element that still has a parent
             // cannot be added to the new grid.
             bdr.Child = null;
-            col.Children.Add(e1);
-            col.Children.Add(e2);
+            grid.Children.Add(e1);
+            grid.Children.Add(e2);
             e2.SetValue(Grid.ColumnProperty, 1);
-            bdr.Child = col;
+            bdr.Child = grid;
         }
 
         /// <summary>
@@ -820,8 +820,8 @@ namespace C1.Phone.FlexGrid
                         {
                             // null counts as unchecked, so a tap on an indeterminate box checks
                             // it.
-                            bool isCheckbox = chk.IsChecked == true;
-                            chk.IsChecked = !isCheckbox;
+                            bool isChecked = chk.IsChecked == true;
+                            chk.IsChecked = !isChecked;
                         }
                     }
                 }
@@ -1000,12 +1000,12 @@ namespace C1.Phone.FlexGrid
             bdr.Width = gr.Grid.TreeIndent;
 
             // create glyph
-            bool expanded = gr.Grid == null || gr.Grid.GroupRowPosition == GroupRowPosition.AboveData;
+            bool below = gr.Grid == null || gr.Grid.GroupRowPosition == GroupRowPosition.AboveData;
             if (gr.HasChildren)
             {
                 var p = collapsed
                     ? C1.Util.Util.CreatePolygon(brush, 0, 0, 0, 8, 5, 4)
-                    : (!expanded
+                    : (!below
                         ? C1.Util.Util.CreatePolygon(brush, 0, 0, 6, 0, 6, 6)
                         : C1.Util.Util.CreatePolygon(brush, 0, 6, 6, 6, 6, 0));
                 // Only groups with children get a glyph and handlers. Other groups keep an empty

@@ -138,10 +138,10 @@ namespace C1.Phone.FlexGrid
 			panel.UpdateLayout();
 			foreach (var ele in panel.Children)
 			{
-				var col = ele as Border;
-				if (col != null)
+				var bdr = ele as Border;
+				if (bdr != null)
 				{
-					var rng = new CellRange(col);
+					var rng = new CellRange(bdr);
 					if (columns)
 					{
 						// A negative row marks the range as a column header, which
@@ -152,7 +152,7 @@ namespace C1.Phone.FlexGrid
 					{
 						rng.Column = -1;
 					}
-					col.Background = GetSelectedState(rng) == SelectedState.None
+					bdr.Background = GetSelectedState(rng) == SelectedState.None
 						? defBkg
 						: selBkg;
 				}

@@ -101,7 +101,6 @@ namespace C1.Phone.FlexGrid
             }
 
             // creata appropriate control
-            var cells = grid.Cells;
             // Content is created before styles are applied, so CellStyle.Apply sees the editor
             // control as the border child.
             CreateCellContentEditor(grid, bdr, range);

@@ -8,7 +8,7 @@ namespace C1.Phone.FlexGrid
 		// calculate a range with a certain aggregate
 		internal static decimal GetValue(C1FlexGrid grid, Aggregate agg, CellRange rng)
 		{
-			decimal min = 0, max = 0, count = 0, sum = 0, sum2 = 0, result = 0;
+			decimal min = 0, max = 0, count = 0, sum = 0, sum2 = 0;
 
 			// enumerate range
 			foreach (CellRange r in rng.Cells)

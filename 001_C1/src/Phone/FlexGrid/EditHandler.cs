@@ -482,8 +482,7 @@ namespace C1.Phone.FlexGrid
 			{
 				// get selection
 				var range = _grid.Selection; // selected range
-				var tapped = hti.CellRange;
-				if (tapped.Row == range.Row && hti.CellRange.Column == range.Column)
+				if (hti.CellRange.Row == range.Row && hti.CellRange.Column == range.Column)
 				{
 					// handle the event
 					e.Handled = true;

@@ -368,15 +368,13 @@ namespace C1.Phone.FlexGrid
 
 			// shrink to next cell to provide the base for a new selection
 
-			SelMove rowDir = rowMove;
 			// A forward move starts from the far edge of a merged cell, so it leaves the merged
 			// range instead of landing inside it.
-			if (rowDir == SelMove.Next || rowDir == SelMove.NextCell)
+			if (rowMove == SelMove.Next || rowMove == SelMove.NextCell)
 			{
 				rng.Row = rng.BottomRow;
 			}
-			SelMove colDir = colMove;
-			if (colDir == SelMove.Next || colDir == SelMove.NextCell)
+			if (colMove == SelMove.Next || colMove == SelMove.NextCell)
 			{
 				rng.Column = rng.RightColumn;
 			}

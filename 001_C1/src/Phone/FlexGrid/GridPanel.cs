@@ -575,11 +575,10 @@ namespace C1.Phone.FlexGrid
                 // resize using computed size
                 var rc = this.GetCellRect(rng);
                 // resize using computed size
-                var fe = ele as FrameworkElement;
-                if (fe != null)
+                if (ele != null)
                 {
-                    fe.MaxWidth = rc.Width;
-                    fe.MaxHeight = rc.Height;
+                    ele.MaxWidth = rc.Width;
+                    ele.MaxHeight = rc.Height;
                 }
                 // clip cells represented in scrollable areas if we have frozen columns and rows
                 if (this.Rows.Frozen > 0 || this.Columns.Frozen > 0)

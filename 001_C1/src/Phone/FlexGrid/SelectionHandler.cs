@@ -138,10 +138,10 @@ namespace C1.Phone.FlexGrid
 			panel.UpdateLayout();
 			foreach (var ele in panel.Children)
 			{
-				var col = ele as Border;
-				if (col != null)
+				var bdr = ele as Border;
+				if (bdr != null)
 				{
-					var rng = new CellRange(col);
+					var rng = new CellRange(bdr);
 					if (columns)
 					{
 						// A negative row marks the range as a column header, which
@@ -152,7 +152,7 @@ namespace C1.Phone.FlexGrid
 					{
 						rng.Column = -1;
 					}
-					col.Background = GetSelectedState(rng) == SelectedState.None
+					bdr.Background = GetSelectedState(rng) == SelectedState.None
 						? defBkg
 						: selBkg;
 				}
@@ -368,15 +368,13 @@ namespace C1.Phone.FlexGrid
 
 			// shrink to next cell to provide the base for a new selection
 
-			SelMove rowDir = rowMove;
 			// A forward move starts from the far edge of a merged cell, so it leaves the merged
 			// range instead of landing inside it.
-			if (rowDir == SelMove.Next || rowDir == SelMove.NextCell)
+			if (rowMove == SelMove.Next || rowMove == SelMove.NextCell)
 			{
 				rng.Row = rng.BottomRow;
 			}
-			SelMove colDir = colMove;
-			if (colDir == SelMove.Next || colDir == SelMove.NextCell)
+			if (colMove == SelMove.Next || colMove == SelMove.NextCell)
 			{
 				rng.Column = rng.RightColumn;
 			}

@@ -6,31 +6,9 @@ Partial Public Class PivotWeek
     ''' Declared WithEvents so any method in this class can attach to these controls through a
     ''' Handles clause. Assigning a new control to one of these fields moves those handlers onto it,
     ''' and a field that is still Nothing raises no events.
-    ''' </summary>
-    Friend WithEvents PrimaryList As System.Windows.Controls.ListBox
-    Friend WithEvents HeaderLabel As System.Windows.Controls.TextBlock
-    Friend WithEvents ContentList As System.Windows.Controls.ListBox
-    Friend WithEvents TitleLabel As System.Windows.Controls.TextBlock
-    Friend WithEvents DayList As System.Windows.Controls.ListBox
-    Friend WithEvents DateLabel As System.Windows.Controls.TextBlock
-    Friend WithEvents WeekList As System.Windows.Controls.ListBox
-    Friend WithEvents SummaryLabel As System.Windows.Controls.TextBlock
-    Friend WithEvents MonthList As System.Windows.Controls.ListBox
-    Friend WithEvents CountLabel As System.Windows.Controls.TextBlock
-    Friend WithEvents YearList As System.Windows.Controls.ListBox
-    Friend WithEvents TodayLabel As System.Windows.Controls.TextBlock
-    ''' <summary>
     ''' The colour bars are also WithEvents, so taps and holds on a bar can be handled the same way
     ''' as on the lists and labels.
     ''' </summary>
-    Friend WithEvents HighlightBar As System.Windows.Shapes.Rectangle
-    Friend WithEvents AccentBar As System.Windows.Shapes.Rectangle
-    Friend WithEvents DividerBar As System.Windows.Shapes.Rectangle
-    Friend WithEvents MarkerBar As System.Windows.Shapes.Rectangle
-    Friend WithEvents SeparatorBar As System.Windows.Shapes.Rectangle
-    Friend WithEvents ShadeBar As System.Windows.Shapes.Rectangle
-    Friend WithEvents BorderBar As System.Windows.Shapes.Rectangle
-    Friend WithEvents TrackBar As System.Windows.Shapes.Rectangle
     Friend WithEvents DayPivot As Microsoft.Phone.Controls.PivotItem
     Friend WithEvents ContentGrid As System.Windows.Controls.Grid
     Friend WithEvents HintLabel As System.Windows.Controls.TextBlock

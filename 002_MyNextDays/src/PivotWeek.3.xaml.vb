@@ -213,11 +213,11 @@ Partial Public Class PivotWeek
                 'Farben der Tage einstellen
                 TagesTitel01.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34760)), Brush) '1
                 TagesTitel02.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34796)), Brush) '2
-                HeaderLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34832)), Brush) '3
-                TitleLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34868)), Brush) '4
-                DateLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34904)), Brush) '5
-                SummaryLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34940)), Brush) '6
-                CountLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34976)), Brush) '7
+                TagesTitel03.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34832)), Brush) '3
+                TagesTitel04.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34868)), Brush) '4
+                TagesTitel05.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34904)), Brush) '5
+                TagesTitel06.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34940)), Brush) '6
+                TagesTitel07.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34976)), Brush) '7
 
                 ' All seven titles were just reset to their theme brushes, which clears any
                 ' highlight left from an earlier week before today is marked again. The lower
@@ -241,15 +241,15 @@ Partial Public Class PivotWeek
                         Case DayOfWeek.Tuesday
                             TagesTitel02.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Wednesday
-                            HeaderLabel().Foreground = MainPage.colormagenta
+                            TagesTitel03.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Thursday
-                            TitleLabel().Foreground = MainPage.colormagenta
+                            TagesTitel04.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Friday
-                            DateLabel().Foreground = MainPage.colormagenta
+                            TagesTitel05.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Saturday
-                            SummaryLabel().Foreground = MainPage.colormagenta
+                            TagesTitel06.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Sunday
-                            CountLabel().Foreground = MainPage.colormagenta
+                            TagesTitel07.Foreground = MainPage.colormagenta
                     End Select
                 End If
 

@@ -29,11 +29,11 @@ Partial Public Class PivotWeek
             If (Not _contentRowsToggled) Then
                 Me.ContentPanel1.Height = _collapsedHeight
                 Me.ContentPanel1.Width = _contentWidth
-                Me.HighlightBar().Height = _collapsedHeight
+                Me.rectBalken1Vertp.Height = _collapsedHeight
             Else
                 Me.ContentPanel1.Height = _initialHeight
                 Me.ContentPanel1.Width = _contentWidth
-                Me.HighlightBar().Height = _initialHeight
+                Me.rectBalken1Vertp.Height = _initialHeight
             End If
 
             ' Same rule for the second panel, whose bar is BackdropBar.
@@ -128,35 +128,35 @@ Partial Public Class PivotWeek
             Grid.SetColumn(Me.TagesTitel01, 0)
             Grid.SetRow(Me.TagesTitel02, 0)
             Grid.SetColumn(Me.TagesTitel02, 1)
-            Grid.SetRow(Me.HeaderLabel, 1)
-            Grid.SetColumn(Me.HeaderLabel, 0)
-            Grid.SetRow(Me.TitleLabel, 1)
-            Grid.SetColumn(Me.TitleLabel, 1)
-            Grid.SetRow(Me.DateLabel, 2)
-            Grid.SetColumn(Me.DateLabel, 0)
-            Grid.SetRow(Me.SummaryLabel, 2)
-            Grid.SetColumn(Me.SummaryLabel, 1)
-            Grid.SetRow(Me.CountLabel, 3)
-            Grid.SetColumn(Me.CountLabel, 0)
-            Grid.SetRow(Me.TodayLabel, 3)
-            Grid.SetColumn(Me.TodayLabel, 1)
+            Grid.SetRow(Me.TagesTitel03, 1)
+            Grid.SetColumn(Me.TagesTitel03, 0)
+            Grid.SetRow(Me.TagesTitel04, 1)
+            Grid.SetColumn(Me.TagesTitel04, 1)
+            Grid.SetRow(Me.TagesTitel05, 2)
+            Grid.SetColumn(Me.TagesTitel05, 0)
+            Grid.SetRow(Me.TagesTitel06, 2)
+            Grid.SetColumn(Me.TagesTitel06, 1)
+            Grid.SetRow(Me.TagesTitel07, 3)
+            Grid.SetColumn(Me.TagesTitel07, 0)
+            Grid.SetRow(Me.GridTitel91, 3)
+            Grid.SetColumn(Me.GridTitel91, 1)
             ' Every element is placed again because its Grid.Row and Grid.Column keep the values
             ' from the previous orientation. A landscape column of 2 or 3 left unchanged would be
             ' clamped into the last of the two portrait columns instead of the intended cell.
             Grid.SetRow(Me.ListBox01, 0)
             Grid.SetColumn(Me.ListBox01, 0)
-            Grid.SetRow(Me.PrimaryList, 0)
-            Grid.SetColumn(Me.PrimaryList, 1)
-            Grid.SetRow(Me.ContentList, 1)
-            Grid.SetColumn(Me.ContentList, 0)
-            Grid.SetRow(Me.DayList, 1)
-            Grid.SetColumn(Me.DayList, 1)
-            Grid.SetRow(Me.WeekList, 2)
-            Grid.SetColumn(Me.WeekList, 0)
-            Grid.SetRow(Me.MonthList, 2)
-            Grid.SetColumn(Me.MonthList, 1)
-            Grid.SetRow(Me.YearList, 3)
-            Grid.SetColumn(Me.YearList, 0)
+            Grid.SetRow(Me.ListBox02, 0)
+            Grid.SetColumn(Me.ListBox02, 1)
+            Grid.SetRow(Me.ListBox03, 1)
+            Grid.SetColumn(Me.ListBox03, 0)
+            Grid.SetRow(Me.ListBox04, 1)
+            Grid.SetColumn(Me.ListBox04, 1)
+            Grid.SetRow(Me.ListBox05, 2)
+            Grid.SetColumn(Me.ListBox05, 0)
+            Grid.SetRow(Me.ListBox06, 2)
+            Grid.SetColumn(Me.ListBox06, 1)
+            Grid.SetRow(Me.ListBox07, 3)
+            Grid.SetColumn(Me.ListBox07, 0)
             ' The second panel gets the same two-by-four shape with its own new definitions, and
             ' its items follow the same k \ 2, k Mod 2 placement.
             Me.ContentGrid().ColumnDefinitions.Clear()
@@ -279,7 +279,7 @@ Partial Public Class PivotWeek
             ' The label in the eighth cell of each panel is the one whose text depends on
             ' orientation. It shows the Monday to Thursday texts in portrait and the Friday,
             ' Saturday, Sunday and week title texts in landscape.
-            Me.TodayLabel().Text = _mondayText
+            Me.GridTitel91.Text = _mondayText
             Me.ActionLabel().Text = _tuesdayText
             Me._weekThreeHeader.Text = _wednesdayText
             Me.weekFourHeader.Text = _thursdayText
@@ -287,14 +287,14 @@ Partial Public Class PivotWeek
             ' Portrait and landscape show complementary sets. Each of these 32 elements is set in
             ' both branches, 16 visible and 16 collapsed each time, so none keeps a visibility
             ' left over from the other orientation.
-            Me.HighlightBar().Visibility = Windows.Visibility.Visible
-            Me.AccentBar().Visibility = Windows.Visibility.Visible
-            Me.DividerBar().Visibility = Windows.Visibility.Visible
-            Me.MarkerBar.Visibility = Windows.Visibility.Visible
-            Me.SeparatorBar().Visibility = Windows.Visibility.Collapsed
-            Me.ShadeBar().Visibility = Windows.Visibility.Collapsed
-            Me.BorderBar().Visibility = Windows.Visibility.Collapsed
-            Me.TrackBar.Visibility = Windows.Visibility.Collapsed
+            Me.rectBalken1Vertp.Visibility = Windows.Visibility.Visible
+            Me.rectBalken1Hor1p.Visibility = Windows.Visibility.Visible
+            Me.rectBalken1Hor2p.Visibility = Windows.Visibility.Visible
+            Me.rectBalken1Hor3p.Visibility = Windows.Visibility.Visible
+            Me.rectBalken1Vertl.Visibility = Windows.Visibility.Collapsed
+            Me.rectBalken1Hor1l.Visibility = Windows.Visibility.Collapsed
+            Me.rectBalken1Hor2l.Visibility = Windows.Visibility.Collapsed
+            Me.rectBalken1Hor3l.Visibility = Windows.Visibility.Collapsed
             Me.BackdropBar().Visibility = Windows.Visibility.Visible
             Me.ProgressBar().Visibility = Windows.Visibility.Visible
             Me.LegendBar().Visibility = Windows.Visibility.Visible
@@ -363,14 +363,14 @@ Partial Public Class PivotWeek
 
             ' This branch sets visibility before rebuilding the grids, while the portrait branch
             ' does it after. Both branches finish in the same state.
-            Me.HighlightBar().Visibility = Windows.Visibility.Collapsed
-            Me.AccentBar().Visibility = Windows.Visibility.Collapsed
-            Me.DividerBar().Visibility = Windows.Visibility.Collapsed
-            Me.MarkerBar.Visibility = Windows.Visibility.Collapsed
-            Me.SeparatorBar().Visibility = Windows.Visibility.Visible
-            Me.ShadeBar().Visibility = Windows.Visibility.Visible
-            Me.BorderBar().Visibility = Windows.Visibility.Visible
-            Me.TrackBar.Visibility = Windows.Visibility.Visible
+            Me.rectBalken1Vertp.Visibility = Windows.Visibility.Collapsed
+            Me.rectBalken1Hor1p.Visibility = Windows.Visibility.Collapsed
+            Me.rectBalken1Hor2p.Visibility = Windows.Visibility.Collapsed
+            Me.rectBalken1Hor3p.Visibility = Windows.Visibility.Collapsed
+            Me.rectBalken1Vertl.Visibility = Windows.Visibility.Visible
+            Me.rectBalken1Hor1l.Visibility = Windows.Visibility.Visible
+            Me.rectBalken1Hor2l.Visibility = Windows.Visibility.Visible
+            Me.rectBalken1Hor3l.Visibility = Windows.Visibility.Visible
             Me.BackdropBar().Visibility = Windows.Visibility.Collapsed
             Me.ProgressBar().Visibility = Windows.Visibility.Collapsed
             Me.LegendBar().Visibility = Windows.Visibility.Collapsed
@@ -443,32 +443,32 @@ Partial Public Class PivotWeek
             Grid.SetColumn(Me.TagesTitel01, 0)
             Grid.SetRow(Me.TagesTitel02, 0)
             Grid.SetColumn(Me.TagesTitel02, 1)
-            Grid.SetRow(Me.HeaderLabel, 0)
-            Grid.SetColumn(Me.HeaderLabel, 2)
-            Grid.SetRow(Me.TitleLabel, 0)
-            Grid.SetColumn(Me.TitleLabel, 3)
-            Grid.SetRow(Me.DateLabel, 1)
-            Grid.SetColumn(Me.DateLabel, 0)
-            Grid.SetRow(Me.SummaryLabel, 1)
-            Grid.SetColumn(Me.SummaryLabel, 1)
-            Grid.SetRow(Me.CountLabel, 1)
-            Grid.SetColumn(Me.CountLabel, 2)
-            Grid.SetRow(Me.TodayLabel, 1)
-            Grid.SetColumn(Me.TodayLabel, 3)
+            Grid.SetRow(Me.TagesTitel03, 0)
+            Grid.SetColumn(Me.TagesTitel03, 2)
+            Grid.SetRow(Me.TagesTitel04, 0)
+            Grid.SetColumn(Me.TagesTitel04, 3)
+            Grid.SetRow(Me.TagesTitel05, 1)
+            Grid.SetColumn(Me.TagesTitel05, 0)
+            Grid.SetRow(Me.TagesTitel06, 1)
+            Grid.SetColumn(Me.TagesTitel06, 1)
+            Grid.SetRow(Me.TagesTitel07, 1)
+            Grid.SetColumn(Me.TagesTitel07, 2)
+            Grid.SetRow(Me.GridTitel91, 1)
+            Grid.SetColumn(Me.GridTitel91, 3)
             Grid.SetRow(Me.ListBox01, 0)
             Grid.SetColumn(Me.ListBox01, 0)
-            Grid.SetRow(Me.PrimaryList, 0)
-            Grid.SetColumn(Me.PrimaryList, 1)
-            Grid.SetRow(Me.ContentList, 0)
-            Grid.SetColumn(Me.ContentList, 2)
-            Grid.SetRow(Me.DayList, 0)
-            Grid.SetColumn(Me.DayList, 3)
-            Grid.SetRow(Me.WeekList, 1)
-            Grid.SetColumn(Me.WeekList, 0)
-            Grid.SetRow(Me.MonthList, 1)
-            Grid.SetColumn(Me.MonthList, 1)
-            Grid.SetRow(Me.YearList, 1)
-            Grid.SetColumn(Me.YearList, 2)
+            Grid.SetRow(Me.ListBox02, 0)
+            Grid.SetColumn(Me.ListBox02, 1)
+            Grid.SetRow(Me.ListBox03, 0)
+            Grid.SetColumn(Me.ListBox03, 2)
+            Grid.SetRow(Me.ListBox04, 0)
+            Grid.SetColumn(Me.ListBox04, 3)
+            Grid.SetRow(Me.ListBox05, 1)
+            Grid.SetColumn(Me.ListBox05, 0)
+            Grid.SetRow(Me.ListBox06, 1)
+            Grid.SetColumn(Me.ListBox06, 1)
+            Grid.SetRow(Me.ListBox07, 1)
+            Grid.SetColumn(Me.ListBox07, 2)
             ' The second panel gets the same four-by-two shape with its own definitions, and its
             ' items follow the same k \ 4, k Mod 4 placement.
             Me.ContentGrid().ColumnDefinitions.Clear()
@@ -589,7 +589,7 @@ Partial Public Class PivotWeek
 
             ' These are the same four labels as in portrait, now given the landscape texts.
             ' Without this step they would keep the texts set by the last portrait pass.
-            Me.TodayLabel().Text = _fridayText
+            Me.GridTitel91.Text = _fridayText
             Me.ActionLabel().Text = _saturdayText
             Me._weekThreeHeader.Text = _sundayText
             Me.weekFourHeader.Text = _weekTitle

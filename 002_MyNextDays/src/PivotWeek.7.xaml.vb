@@ -32,7 +32,7 @@ Partial Public Class PivotWeek
             If _contentRowsToggled = False Then
                 ContentPanel1.Height = _initialHeight
                 ContentPanel1.Width = _contentWidth
-                HighlightBar.Height = _initialHeight
+                rectBalken1Vertp.Height = _initialHeight
                 For Each rd As RowDefinition In ContentPanel1.RowDefinitions
                     rd.Height = New GridLength(_initialRowHeight)
                 Next
@@ -40,7 +40,7 @@ Partial Public Class PivotWeek
             Else
                 ContentPanel1.Height = _collapsedHeight
                 ContentPanel1.Width = _contentWidth
-                HighlightBar.Height = _collapsedHeight
+                rectBalken1Vertp.Height = _collapsedHeight
                 For Each rd As RowDefinition In ContentPanel1.RowDefinitions
                     ' The collapsed row height is a fixed value rather than a field. Four rows of
                     ' 168 request 672 pixels in total, so the rows' sum does not follow
@@ -56,9 +56,9 @@ Partial Public Class PivotWeek
             If _contentAltRowsToggled = False Then
                 ContentPanel1.Height = _expandedHeight
                 ContentPanel1.Width = _altContentWidth
-                ShadeBar.Height = _expandedHeight
-                BorderBar.Height = _expandedHeight
-                AccentBar.Height = _expandedHeight
+                rectBalken1Hor1l.Height = _expandedHeight
+                rectBalken1Hor2l.Height = _expandedHeight
+                rectBalken1Hor1p.Height = _expandedHeight
                 For Each rd As RowDefinition In ContentPanel1.RowDefinitions
                     rd.Height = New GridLength(_middleRowHeight)
                 Next
@@ -66,9 +66,9 @@ Partial Public Class PivotWeek
             Else
                 ContentPanel1.Height = _compactHeight
                 ContentPanel1.Width = _altContentWidth
-                ShadeBar.Height = _compactHeight
-                BorderBar.Height = _compactHeight
-                AccentBar.Height = _compactHeight
+                rectBalken1Hor1l.Height = _compactHeight
+                rectBalken1Hor2l.Height = _compactHeight
+                rectBalken1Hor1p.Height = _compactHeight
                 For Each rd As RowDefinition In ContentPanel1.RowDefinitions
                     rd.Height = New GridLength(_lastRowHeight)
                 Next

@@ -209,12 +209,12 @@ Partial Public Class PivotWeek
         ' Tags 1 to 28 give each list a distinct number. Adding or reordering lists means keeping
         ' these numbers unique.
         ListBox01.Tag = 1
-        PrimaryList.Tag = 2
-        ContentList.Tag = 3
-        DayList.Tag = 4
-        WeekList.Tag = 5
-        MonthList.Tag = 6
-        YearList.Tag = 7
+        ListBox02.Tag = 2
+        ListBox03.Tag = 3
+        ListBox04.Tag = 4
+        ListBox05.Tag = 5
+        ListBox06.Tag = 6
+        ListBox07.Tag = 7
         ScrollList.Tag = 8
         SwipeList.Tag = 9
         FilterList.Tag = 10

@@ -9,24 +9,24 @@ Partial Public Class PivotWeek
     ''' The colour bars are also WithEvents, so taps and holds on a bar can be handled the same way
     ''' as on the lists and labels.
     ''' </summary>
-    Friend WithEvents DayPivot As Microsoft.Phone.Controls.PivotItem
-    Friend WithEvents ContentGrid As System.Windows.Controls.Grid
-    Friend WithEvents HintLabel As System.Windows.Controls.TextBlock
-    Friend WithEvents ScrollList As System.Windows.Controls.ListBox
-    Friend WithEvents NoteLabel As System.Windows.Controls.TextBlock
-    Friend WithEvents SwipeList As System.Windows.Controls.ListBox
-    Friend WithEvents RangeLabel As System.Windows.Controls.TextBlock
-    Friend WithEvents FilterList As System.Windows.Controls.ListBox
-    Friend WithEvents StatusLabel As System.Windows.Controls.TextBlock
-    Friend WithEvents SortList As System.Windows.Controls.ListBox
-    Friend WithEvents FooterLabel As System.Windows.Controls.TextBlock
-    Friend WithEvents GroupList As System.Windows.Controls.ListBox
-    Friend WithEvents ErrorLabel As System.Windows.Controls.TextBlock
-    Friend WithEvents ViewList As System.Windows.Controls.ListBox
-    Friend WithEvents ReminderLabel As System.Windows.Controls.TextBlock
-    Friend WithEvents ChoiceList As System.Windows.Controls.ListBox
-    Friend WithEvents ActionLabel As System.Windows.Controls.TextBlock
-    Friend WithEvents BackdropBar As System.Windows.Shapes.Rectangle
-    Friend WithEvents ProgressBar As System.Windows.Shapes.Rectangle
-    Friend WithEvents LegendBar As System.Windows.Shapes.Rectangle
+    Friend WithEvents _weekTwoItem As Microsoft.Phone.Controls.PivotItem
+    Friend WithEvents _weekTwoContent As System.Windows.Controls.Grid
+    Friend WithEvents _weekTwoDay1Title As System.Windows.Controls.TextBlock
+    Friend WithEvents _weekTwoDay1List As System.Windows.Controls.ListBox
+    Friend WithEvents _weekTwoDay2Title As System.Windows.Controls.TextBlock
+    Friend WithEvents _weekTwoDay2List As System.Windows.Controls.ListBox
+    Friend WithEvents _weekTwoDay3Title As System.Windows.Controls.TextBlock
+    Friend WithEvents _weekTwoDay3List As System.Windows.Controls.ListBox
+    Friend WithEvents _weekTwoDay4Title As System.Windows.Controls.TextBlock
+    Friend WithEvents _weekTwoDay4List As System.Windows.Controls.ListBox
+    Friend WithEvents _weekTwoDay5Title As System.Windows.Controls.TextBlock
+    Friend WithEvents _weekTwoDay5List As System.Windows.Controls.ListBox
+    Friend WithEvents _weekTwoDay6Title As System.Windows.Controls.TextBlock
+    Friend WithEvents _weekTwoDay6List As System.Windows.Controls.ListBox
+    Friend WithEvents _weekTwoDay7Title As System.Windows.Controls.TextBlock
+    Friend WithEvents _weekTwoDay7List As System.Windows.Controls.ListBox
+    Friend WithEvents _weekTwoHeader As System.Windows.Controls.TextBlock
+    Friend WithEvents _weekTwoBarVertPrimary As System.Windows.Shapes.Rectangle
+    Friend WithEvents _weekTwoBarHor1Primary As System.Windows.Shapes.Rectangle
+    Friend WithEvents _weekTwoBarHor2Primary As System.Windows.Shapes.Rectangle
 End Class

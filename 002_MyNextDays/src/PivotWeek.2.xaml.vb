@@ -8,7 +8,7 @@ Partial Public Class PivotWeek
     Inherits Microsoft.Phone.Controls.PhoneApplicationPage
 
     ''' <summary>
-    ''' The four items form a ring in the order myPivotItem1, DayPivot, _weekThreeItem,
+    ''' The four items form a ring in the order myPivotItem1, _weekTwoItem, _weekThreeItem,
     ''' _weekFourItem. The selected item shows curWeek, the next two show curWeek + 1 and + 2, and the one
     ''' before shows curWeek - 1, so a swipe either way reaches an item that already has its header.
     ''' Items with other names change nothing.
@@ -28,7 +28,7 @@ Partial Public Class PivotWeek
                 myPivotItem1.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
                 DateAdSt = (MainPage.curWeek + 1) * 7 - 1
                 NeueWoNu = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
-                DayPivot().Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
+                _weekTwoItem.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
                 DateAdSt = (MainPage.curWeek + 2) * 7 - 1
                 NeueWoNu = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
                 _weekThreeItem.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
@@ -37,11 +37,11 @@ Partial Public Class PivotWeek
                 DateAdSt = (MainPage.curWeek - 1) * 7 - 1
                 NeueWoNu = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
                 _weekFourItem.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
-            ' Same ring as P1Woche, turned by one so DayPivot shows curWeek.
+            ' Same ring as P1Woche, turned by one so _weekTwoItem shows curWeek.
             Case "Ppluss1"
                 Dim DateAdSt As Integer = MainPage.curWeek * 7 - 1
                 Dim NeueWoNu As Integer = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
-                DayPivot().Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
+                _weekTwoItem.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
                 DateAdSt = (MainPage.curWeek + 1) * 7 - 1
                 NeueWoNu = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
                 _weekThreeItem.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
@@ -63,7 +63,7 @@ Partial Public Class PivotWeek
                 myPivotItem1.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
                 DateAdSt = (MainPage.curWeek - 1) * 7 - 1
                 NeueWoNu = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
-                DayPivot().Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
+                _weekTwoItem.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
             Case "PMinus1"
                 Dim DateAdSt As Integer = MainPage.curWeek * 7 - 1
                 Dim NeueWoNu As Integer = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
@@ -73,7 +73,7 @@ Partial Public Class PivotWeek
                 myPivotItem1.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
                 DateAdSt = (MainPage.curWeek + 2) * 7 - 1
                 NeueWoNu = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
-                DayPivot().Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
+                _weekTwoItem.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)
                 DateAdSt = (MainPage.curWeek - 1) * 7 - 1
                 NeueWoNu = GetIsoWeek(FirstDayOfWeek(MainPage.StartDatum).AddDays(DateAdSt)) - 1
                 _weekThreeItem.Header = NeueWoNu.ToString.Substring(4, 2) & ", " & NeueWoNu.ToString.Substring(0, 4)

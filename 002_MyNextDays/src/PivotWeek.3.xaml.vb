@@ -76,7 +76,7 @@ Partial Public Class PivotWeek
                         lb.Items.Clear()
                     Next
                 Case 1
-                    For Each component In ContentGrid.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
+                    For Each component In _weekTwoContent.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
                         Dim lb As ListBox = CType(component, ListBox)
                         lb.Items.Clear()
                     Next
@@ -111,7 +111,7 @@ Partial Public Class PivotWeek
                             lb.Items.Clear()
                         Next
                     Case 1
-                        For Each component In ContentGrid.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
+                        For Each component In _weekTwoContent.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
                             Dim lb As ListBox = CType(component, ListBox)
                             lb.Items.Clear()
                         Next
@@ -138,7 +138,7 @@ Partial Public Class PivotWeek
                             lb.Items.Clear()
                         Next
                     Case 1
-                        For Each component In ContentGrid.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
+                        For Each component In _weekTwoContent.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
                             Dim lb As ListBox = CType(component, ListBox)
                             lb.Items.Clear()
                         Next
@@ -659,7 +659,7 @@ Partial Public Class PivotWeek
                         Exit For
                     End If
                 Next
-            ' Page 1 repeats the steps of page 0 against ContentGrid, with i1 as its counter
+            ' Page 1 repeats the steps of page 0 against _weekTwoContent, with i1 as its counter
             ' and list box tags offset by 7. The rules noted on page 0 hold here too.
             Case 1
                 Dim days() As Boolean
@@ -667,7 +667,7 @@ Partial Public Class PivotWeek
                 Dim myStart As Double
                 Dim istHeute As Boolean
 
-                For Each component In ContentGrid.Children.Where(AddressOf IsTextBlock).Select(AddressOf AsUIElement)
+                For Each component In _weekTwoContent.Children.Where(AddressOf IsTextBlock).Select(AddressOf AsUIElement)
                     i1 = i1 + 1
                     Dim lblTag As TextBlock = CType(component, TextBlock)
                     If i1 <= 7 Then
@@ -693,13 +693,13 @@ Partial Public Class PivotWeek
                     End If
                 Next
                 'Farben der Tage einstellen
-                HintLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35210)), Brush) '1
-                NoteLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35246)), Brush) '2
-                RangeLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35282)), Brush) '3
-                StatusLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35318)), Brush) '4
-                FooterLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35354)), Brush) '5
-                ErrorLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35390)), Brush) '6
-                ReminderLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35426)), Brush) '7
+                _weekTwoDay1Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35210)), Brush) '1
+                _weekTwoDay2Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35246)), Brush) '2
+                _weekTwoDay3Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35282)), Brush) '3
+                _weekTwoDay4Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35318)), Brush) '4
+                _weekTwoDay5Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35354)), Brush) '5
+                _weekTwoDay6Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35390)), Brush) '6
+                _weekTwoDay7Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35426)), Brush) '7
 
                 i0 = MainPage.curWeek * 7
                 ' As on page 0, i1 holds the week's first-day offset only because the heading
@@ -714,19 +714,19 @@ Partial Public Class PivotWeek
                 If istHeute Then
                     Select Case day
                         Case DayOfWeek.Monday
-                            HintLabel().Foreground = MainPage.colormagenta
+                            _weekTwoDay1Title.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Tuesday
-                            NoteLabel().Foreground = MainPage.colormagenta
+                            _weekTwoDay2Title.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Wednesday
-                            RangeLabel().Foreground = MainPage.colormagenta
+                            _weekTwoDay3Title.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Thursday
-                            StatusLabel().Foreground = MainPage.colormagenta
+                            _weekTwoDay4Title.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Friday
-                            FooterLabel().Foreground = MainPage.colormagenta
+                            _weekTwoDay5Title.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Saturday
-                            ErrorLabel().Foreground = MainPage.colormagenta
+                            _weekTwoDay6Title.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Sunday
-                            ReminderLabel().Foreground = MainPage.colormagenta
+                            _weekTwoDay7Title.Foreground = MainPage.colormagenta
                     End Select
                 End If
 
@@ -823,7 +823,7 @@ Partial Public Class PivotWeek
                                     dum_varItem = dum_varItem & ResourceVault.ReadEmbeddedString(35542) & _monthLabel
                                 End If
 
-                                For Each dayListBox As ListBox In ContentGrid.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
+                                For Each dayListBox As ListBox In _weekTwoContent.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
                                     ' Subtracting 7 maps this page's tags onto columns 1..7,
                                     ' so its list boxes must carry tags 8 to 14.
                                     i0 = Integer.Parse(CStr(dayListBox.Tag)) - 7

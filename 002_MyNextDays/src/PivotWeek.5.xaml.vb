@@ -36,15 +36,15 @@ Partial Public Class PivotWeek
                 Me.rectBalken1Vertp.Height = _initialHeight
             End If
 
-            ' Same rule for the second panel, whose bar is BackdropBar.
+            ' Same rule for the second panel, whose bar is _weekTwoBarVertPrimary.
             If (Not _isRefreshing) Then
-                Me.ContentGrid().Height = _collapsedHeight
-                Me.ContentGrid().Width = _contentWidth
-                Me.BackdropBar().Height = _collapsedHeight
+                Me._weekTwoContent.Height = _collapsedHeight
+                Me._weekTwoContent.Width = _contentWidth
+                Me._weekTwoBarVertPrimary.Height = _collapsedHeight
             Else
-                Me.ContentGrid().Height = _initialHeight
-                Me.ContentGrid().Width = _contentWidth
-                Me.BackdropBar().Height = _initialHeight
+                Me._weekTwoContent.Height = _initialHeight
+                Me._weekTwoContent.Width = _contentWidth
+                Me._weekTwoBarVertPrimary.Height = _initialHeight
             End If
 
             ' Same rule for the third panel, whose bar is _weekThreeBarVertPrimary.
@@ -159,44 +159,44 @@ Partial Public Class PivotWeek
             Grid.SetColumn(Me.ListBox07, 0)
             ' The second panel gets the same two-by-four shape with its own new definitions, and
             ' its items follow the same k \ 2, k Mod 2 placement.
-            Me.ContentGrid().ColumnDefinitions.Clear()
-            Me.ContentGrid().ColumnDefinitions.Add(cd3)
-            Me.ContentGrid().ColumnDefinitions.Add(cd4)
-            Me.ContentGrid().RowDefinitions.Clear()
-            Me.ContentGrid().RowDefinitions.Add(rd5)
-            Me.ContentGrid().RowDefinitions.Add(rd6)
-            Me.ContentGrid().RowDefinitions.Add(rd7)
-            Me.ContentGrid().RowDefinitions.Add(rd8)
-            Grid.SetRow(Me.HintLabel, 0)
-            Grid.SetColumn(Me.HintLabel, 0)
-            Grid.SetRow(Me.NoteLabel, 0)
-            Grid.SetColumn(Me.NoteLabel, 1)
-            Grid.SetRow(Me.RangeLabel, 1)
-            Grid.SetColumn(Me.RangeLabel, 0)
-            Grid.SetRow(Me.StatusLabel, 1)
-            Grid.SetColumn(Me.StatusLabel, 1)
-            Grid.SetRow(Me.FooterLabel, 2)
-            Grid.SetColumn(Me.FooterLabel, 0)
-            Grid.SetRow(Me.ErrorLabel, 2)
-            Grid.SetColumn(Me.ErrorLabel, 1)
-            Grid.SetRow(Me.ReminderLabel, 3)
-            Grid.SetColumn(Me.ReminderLabel, 0)
-            Grid.SetRow(Me.ActionLabel, 3)
-            Grid.SetColumn(Me.ActionLabel, 1)
-            Grid.SetRow(Me.ScrollList, 0)
-            Grid.SetColumn(Me.ScrollList, 0)
-            Grid.SetRow(Me.SwipeList, 0)
-            Grid.SetColumn(Me.SwipeList, 1)
-            Grid.SetRow(Me.FilterList, 1)
-            Grid.SetColumn(Me.FilterList, 0)
-            Grid.SetRow(Me.SortList, 1)
-            Grid.SetColumn(Me.SortList, 1)
-            Grid.SetRow(Me.GroupList, 2)
-            Grid.SetColumn(Me.GroupList, 0)
-            Grid.SetRow(Me.ViewList, 2)
-            Grid.SetColumn(Me.ViewList, 1)
-            Grid.SetRow(Me.ChoiceList, 3)
-            Grid.SetColumn(Me.ChoiceList, 0)
+            Me._weekTwoContent.ColumnDefinitions.Clear()
+            Me._weekTwoContent.ColumnDefinitions.Add(cd3)
+            Me._weekTwoContent.ColumnDefinitions.Add(cd4)
+            Me._weekTwoContent.RowDefinitions.Clear()
+            Me._weekTwoContent.RowDefinitions.Add(rd5)
+            Me._weekTwoContent.RowDefinitions.Add(rd6)
+            Me._weekTwoContent.RowDefinitions.Add(rd7)
+            Me._weekTwoContent.RowDefinitions.Add(rd8)
+            Grid.SetRow(Me._weekTwoDay1Title, 0)
+            Grid.SetColumn(Me._weekTwoDay1Title, 0)
+            Grid.SetRow(Me._weekTwoDay2Title, 0)
+            Grid.SetColumn(Me._weekTwoDay2Title, 1)
+            Grid.SetRow(Me._weekTwoDay3Title, 1)
+            Grid.SetColumn(Me._weekTwoDay3Title, 0)
+            Grid.SetRow(Me._weekTwoDay4Title, 1)
+            Grid.SetColumn(Me._weekTwoDay4Title, 1)
+            Grid.SetRow(Me._weekTwoDay5Title, 2)
+            Grid.SetColumn(Me._weekTwoDay5Title, 0)
+            Grid.SetRow(Me._weekTwoDay6Title, 2)
+            Grid.SetColumn(Me._weekTwoDay6Title, 1)
+            Grid.SetRow(Me._weekTwoDay7Title, 3)
+            Grid.SetColumn(Me._weekTwoDay7Title, 0)
+            Grid.SetRow(Me._weekTwoHeader, 3)
+            Grid.SetColumn(Me._weekTwoHeader, 1)
+            Grid.SetRow(Me._weekTwoDay1List, 0)
+            Grid.SetColumn(Me._weekTwoDay1List, 0)
+            Grid.SetRow(Me._weekTwoDay2List, 0)
+            Grid.SetColumn(Me._weekTwoDay2List, 1)
+            Grid.SetRow(Me._weekTwoDay3List, 1)
+            Grid.SetColumn(Me._weekTwoDay3List, 0)
+            Grid.SetRow(Me._weekTwoDay4List, 1)
+            Grid.SetColumn(Me._weekTwoDay4List, 1)
+            Grid.SetRow(Me._weekTwoDay5List, 2)
+            Grid.SetColumn(Me._weekTwoDay5List, 0)
+            Grid.SetRow(Me._weekTwoDay6List, 2)
+            Grid.SetColumn(Me._weekTwoDay6List, 1)
+            Grid.SetRow(Me._weekTwoDay7List, 3)
+            Grid.SetColumn(Me._weekTwoDay7List, 0)
             Me._weekThreeContent.ColumnDefinitions.Clear()
             Me._weekThreeContent.ColumnDefinitions.Add(cd5)
             Me._weekThreeContent.ColumnDefinitions.Add(cd6)
@@ -280,7 +280,7 @@ Partial Public Class PivotWeek
             ' orientation. It shows the Monday to Thursday texts in portrait and the Friday,
             ' Saturday, Sunday and week title texts in landscape.
             Me.GridTitel91.Text = _mondayText
-            Me.ActionLabel().Text = _tuesdayText
+            Me._weekTwoHeader.Text = _tuesdayText
             Me._weekThreeHeader.Text = _wednesdayText
             Me.weekFourHeader.Text = _thursdayText
 
@@ -295,9 +295,9 @@ Partial Public Class PivotWeek
             Me.rectBalken1Hor1l.Visibility = Windows.Visibility.Collapsed
             Me.rectBalken1Hor2l.Visibility = Windows.Visibility.Collapsed
             Me.rectBalken1Hor3l.Visibility = Windows.Visibility.Collapsed
-            Me.BackdropBar().Visibility = Windows.Visibility.Visible
-            Me.ProgressBar().Visibility = Windows.Visibility.Visible
-            Me.LegendBar().Visibility = Windows.Visibility.Visible
+            Me._weekTwoBarVertPrimary.Visibility = Windows.Visibility.Visible
+            Me._weekTwoBarHor1Primary.Visibility = Windows.Visibility.Visible
+            Me._weekTwoBarHor2Primary.Visibility = Windows.Visibility.Visible
             Me._weekTwoBarHor3Primary.Visibility = Windows.Visibility.Visible
             Me._weekTwoBarVertLight.Visibility = Windows.Visibility.Collapsed
             Me._weekTwoBarHor1Light.Visibility = Windows.Visibility.Collapsed
@@ -338,11 +338,11 @@ Partial Public Class PivotWeek
             End If
 
             If (Not _isSelectionChanged) Then
-                Me.ContentGrid().Height = _compactHeight
-                Me.ContentGrid().Width = _altContentWidth
+                Me._weekTwoContent.Height = _compactHeight
+                Me._weekTwoContent.Width = _altContentWidth
             Else
-                Me.ContentGrid().Height = _expandedHeight
-                Me.ContentGrid().Width = _altContentWidth
+                Me._weekTwoContent.Height = _expandedHeight
+                Me._weekTwoContent.Width = _altContentWidth
             End If
 
             If (Not _isEditMode) Then
@@ -371,9 +371,9 @@ Partial Public Class PivotWeek
             Me.rectBalken1Hor1l.Visibility = Windows.Visibility.Visible
             Me.rectBalken1Hor2l.Visibility = Windows.Visibility.Visible
             Me.rectBalken1Hor3l.Visibility = Windows.Visibility.Visible
-            Me.BackdropBar().Visibility = Windows.Visibility.Collapsed
-            Me.ProgressBar().Visibility = Windows.Visibility.Collapsed
-            Me.LegendBar().Visibility = Windows.Visibility.Collapsed
+            Me._weekTwoBarVertPrimary.Visibility = Windows.Visibility.Collapsed
+            Me._weekTwoBarHor1Primary.Visibility = Windows.Visibility.Collapsed
+            Me._weekTwoBarHor2Primary.Visibility = Windows.Visibility.Collapsed
             Me._weekTwoBarHor3Primary.Visibility = Windows.Visibility.Collapsed
             Me._weekTwoBarVertLight.Visibility = Windows.Visibility.Visible
             Me._weekTwoBarHor1Light.Visibility = Windows.Visibility.Visible
@@ -471,44 +471,44 @@ Partial Public Class PivotWeek
             Grid.SetColumn(Me.ListBox07, 2)
             ' The second panel gets the same four-by-two shape with its own definitions, and its
             ' items follow the same k \ 4, k Mod 4 placement.
-            Me.ContentGrid().ColumnDefinitions.Clear()
-            Me.ContentGrid().ColumnDefinitions.Add(cd5)
-            Me.ContentGrid().ColumnDefinitions.Add(cd6)
-            Me.ContentGrid().ColumnDefinitions.Add(cd7)
-            Me.ContentGrid().ColumnDefinitions.Add(cd8)
-            Me.ContentGrid().RowDefinitions.Clear()
-            Me.ContentGrid().RowDefinitions.Add(rd3)
-            Me.ContentGrid().RowDefinitions.Add(rd4)
-            Grid.SetRow(Me.HintLabel, 0)
-            Grid.SetColumn(Me.HintLabel, 0)
-            Grid.SetRow(Me.NoteLabel, 0)
-            Grid.SetColumn(Me.NoteLabel, 1)
-            Grid.SetRow(Me.RangeLabel, 0)
-            Grid.SetColumn(Me.RangeLabel, 2)
-            Grid.SetRow(Me.StatusLabel, 0)
-            Grid.SetColumn(Me.StatusLabel, 3)
-            Grid.SetRow(Me.FooterLabel, 1)
-            Grid.SetColumn(Me.FooterLabel, 0)
-            Grid.SetRow(Me.ErrorLabel, 1)
-            Grid.SetColumn(Me.ErrorLabel, 1)
-            Grid.SetRow(Me.ReminderLabel, 1)
-            Grid.SetColumn(Me.ReminderLabel, 2)
-            Grid.SetRow(Me.ActionLabel, 1)
-            Grid.SetColumn(Me.ActionLabel, 3)
-            Grid.SetRow(Me.ScrollList, 0)
-            Grid.SetColumn(Me.ScrollList, 0)
-            Grid.SetRow(Me.SwipeList, 0)
-            Grid.SetColumn(Me.SwipeList, 1)
-            Grid.SetRow(Me.FilterList, 0)
-            Grid.SetColumn(Me.FilterList, 2)
-            Grid.SetRow(Me.SortList, 0)
-            Grid.SetColumn(Me.SortList, 3)
-            Grid.SetRow(Me.GroupList, 1)
-            Grid.SetColumn(Me.GroupList, 0)
-            Grid.SetRow(Me.ViewList, 1)
-            Grid.SetColumn(Me.ViewList, 1)
-            Grid.SetRow(Me.ChoiceList, 1)
-            Grid.SetColumn(Me.ChoiceList, 2)
+            Me._weekTwoContent.ColumnDefinitions.Clear()
+            Me._weekTwoContent.ColumnDefinitions.Add(cd5)
+            Me._weekTwoContent.ColumnDefinitions.Add(cd6)
+            Me._weekTwoContent.ColumnDefinitions.Add(cd7)
+            Me._weekTwoContent.ColumnDefinitions.Add(cd8)
+            Me._weekTwoContent.RowDefinitions.Clear()
+            Me._weekTwoContent.RowDefinitions.Add(rd3)
+            Me._weekTwoContent.RowDefinitions.Add(rd4)
+            Grid.SetRow(Me._weekTwoDay1Title, 0)
+            Grid.SetColumn(Me._weekTwoDay1Title, 0)
+            Grid.SetRow(Me._weekTwoDay2Title, 0)
+            Grid.SetColumn(Me._weekTwoDay2Title, 1)
+            Grid.SetRow(Me._weekTwoDay3Title, 0)
+            Grid.SetColumn(Me._weekTwoDay3Title, 2)
+            Grid.SetRow(Me._weekTwoDay4Title, 0)
+            Grid.SetColumn(Me._weekTwoDay4Title, 3)
+            Grid.SetRow(Me._weekTwoDay5Title, 1)
+            Grid.SetColumn(Me._weekTwoDay5Title, 0)
+            Grid.SetRow(Me._weekTwoDay6Title, 1)
+            Grid.SetColumn(Me._weekTwoDay6Title, 1)
+            Grid.SetRow(Me._weekTwoDay7Title, 1)
+            Grid.SetColumn(Me._weekTwoDay7Title, 2)
+            Grid.SetRow(Me._weekTwoHeader, 1)
+            Grid.SetColumn(Me._weekTwoHeader, 3)
+            Grid.SetRow(Me._weekTwoDay1List, 0)
+            Grid.SetColumn(Me._weekTwoDay1List, 0)
+            Grid.SetRow(Me._weekTwoDay2List, 0)
+            Grid.SetColumn(Me._weekTwoDay2List, 1)
+            Grid.SetRow(Me._weekTwoDay3List, 0)
+            Grid.SetColumn(Me._weekTwoDay3List, 2)
+            Grid.SetRow(Me._weekTwoDay4List, 0)
+            Grid.SetColumn(Me._weekTwoDay4List, 3)
+            Grid.SetRow(Me._weekTwoDay5List, 1)
+            Grid.SetColumn(Me._weekTwoDay5List, 0)
+            Grid.SetRow(Me._weekTwoDay6List, 1)
+            Grid.SetColumn(Me._weekTwoDay6List, 1)
+            Grid.SetRow(Me._weekTwoDay7List, 1)
+            Grid.SetColumn(Me._weekTwoDay7List, 2)
             Me._weekThreeContent.ColumnDefinitions.Clear()
             Me._weekThreeContent.ColumnDefinitions.Add(cd9)
             Me._weekThreeContent.ColumnDefinitions.Add(cd10)
@@ -590,7 +590,7 @@ Partial Public Class PivotWeek
             ' These are the same four labels as in portrait, now given the landscape texts.
             ' Without this step they would keep the texts set by the last portrait pass.
             Me.GridTitel91.Text = _fridayText
-            Me.ActionLabel().Text = _saturdayText
+            Me._weekTwoHeader.Text = _saturdayText
             Me._weekThreeHeader.Text = _sundayText
             Me.weekFourHeader.Text = _weekTitle
         End If

@@ -78,12 +78,12 @@ Partial Public Class PivotWeek
     End Sub
 
     ''' <summary>
-    ''' Same toggle as ToggleContentRowLayout, applied to ContentGrid. BackdropBar follows the first
+    ''' Same toggle as ToggleContentRowLayout, applied to _weekTwoContent. _weekTwoBarVertPrimary follows the first
     ''' layout; _weekTwoBarHor1Light, _weekTwoBarHor2Light and _weekTwoBarHor3Light follow the alternate one.
     ''' </summary>
     Private Sub ToggleMainRowLayout(ByVal e As Object, ByVal o As System.Windows.Input.GestureEventArgs)
         If _layoutPhase = 0 Then
-            ContentGrid.RowDefinitions.Clear()
+            _weekTwoContent.RowDefinitions.Clear()
             Dim rowDef1 As RowDefinition
             Dim rowDef2 As RowDefinition
             Dim rowDef3 As RowDefinition
@@ -92,46 +92,46 @@ Partial Public Class PivotWeek
             rowDef2 = New RowDefinition()
             rowDef3 = New RowDefinition()
             rowDef4 = New RowDefinition()
-            ContentGrid.RowDefinitions.Add(rowDef1)
-            ContentGrid.RowDefinitions.Add(rowDef2)
-            ContentGrid.RowDefinitions.Add(rowDef3)
-            ContentGrid.RowDefinitions.Add(rowDef4)
+            _weekTwoContent.RowDefinitions.Add(rowDef1)
+            _weekTwoContent.RowDefinitions.Add(rowDef2)
+            _weekTwoContent.RowDefinitions.Add(rowDef3)
+            _weekTwoContent.RowDefinitions.Add(rowDef4)
 
             If _isRefreshing = False Then
-                ContentGrid.Height = _initialHeight
-                ContentGrid.Width = _contentWidth
-                BackdropBar.Height = _initialHeight
-                For Each rd As RowDefinition In ContentGrid.RowDefinitions
+                _weekTwoContent.Height = _initialHeight
+                _weekTwoContent.Width = _contentWidth
+                _weekTwoBarVertPrimary.Height = _initialHeight
+                For Each rd As RowDefinition In _weekTwoContent.RowDefinitions
                     rd.Height = New GridLength(_initialRowHeight)
                 Next
                 _isRefreshing = True
             Else
-                ContentGrid.Height = _collapsedHeight
-                ContentGrid.Width = _contentWidth
-                BackdropBar.Height = _collapsedHeight
-                For Each rd As RowDefinition In ContentGrid.RowDefinitions
+                _weekTwoContent.Height = _collapsedHeight
+                _weekTwoContent.Width = _contentWidth
+                _weekTwoBarVertPrimary.Height = _collapsedHeight
+                For Each rd As RowDefinition In _weekTwoContent.RowDefinitions
                     rd.Height = New GridLength(168)
                 Next
                 _isRefreshing = False
             End If
         Else
             If _isSelectionChanged = False Then
-                ContentGrid.Height = _expandedHeight
-                ContentGrid.Width = _altContentWidth
+                _weekTwoContent.Height = _expandedHeight
+                _weekTwoContent.Width = _altContentWidth
                 _weekTwoBarHor1Light.Height = _expandedHeight
                 _weekTwoBarHor2Light.Height = _expandedHeight
                 _weekTwoBarHor3Light.Height = _expandedHeight
-                For Each rd As RowDefinition In ContentGrid.RowDefinitions
+                For Each rd As RowDefinition In _weekTwoContent.RowDefinitions
                     rd.Height = New GridLength(_middleRowHeight)
                 Next
                 _isSelectionChanged = True
             Else
-                ContentGrid.Height = _compactHeight
-                ContentGrid.Width = _altContentWidth
+                _weekTwoContent.Height = _compactHeight
+                _weekTwoContent.Width = _altContentWidth
                 _weekTwoBarHor1Light.Height = _compactHeight
                 _weekTwoBarHor2Light.Height = _compactHeight
                 _weekTwoBarHor3Light.Height = _compactHeight
-                For Each rd As RowDefinition In ContentGrid.RowDefinitions
+                For Each rd As RowDefinition In _weekTwoContent.RowDefinitions
                     rd.Height = New GridLength(_lastRowHeight)
                 Next
                 _isSelectionChanged = False

@@ -314,7 +314,7 @@ Partial Public Class PivotWeek
             Me.weekFourBarVertPrimary.Visibility = Windows.Visibility.Visible
             Me.weekFourBarHor1Primary.Visibility = Windows.Visibility.Visible
             Me.weekFourBarHor2Primary.Visibility = Windows.Visibility.Visible
-            Me.ThursdayMarker.Visibility = Windows.Visibility.Visible
+            Me.weekFourBarHor3Primary.Visibility = Windows.Visibility.Visible
             Me.weekFourBarVertLight.Visibility = Windows.Visibility.Collapsed
             Me.weekFourBarHor1Light.Visibility = Windows.Visibility.Collapsed
             Me.weekFourBarHor2Light.Visibility = Windows.Visibility.Collapsed
@@ -390,7 +390,7 @@ Partial Public Class PivotWeek
             Me.weekFourBarVertPrimary.Visibility = Windows.Visibility.Collapsed
             Me.weekFourBarHor1Primary.Visibility = Windows.Visibility.Collapsed
             Me.weekFourBarHor2Primary.Visibility = Windows.Visibility.Collapsed
-            Me.ThursdayMarker.Visibility = Windows.Visibility.Collapsed
+            Me.weekFourBarHor3Primary.Visibility = Windows.Visibility.Collapsed
             Me.weekFourBarVertLight.Visibility = Windows.Visibility.Visible
             Me.weekFourBarHor1Light.Visibility = Windows.Visibility.Visible
             Me.weekFourBarHor2Light.Visibility = Windows.Visibility.Visible

@@ -19,7 +19,7 @@ Partial Public Class PivotWeek
     Friend WithEvents weekFourBarVertPrimary As System.Windows.Shapes.Rectangle
     Friend WithEvents weekFourBarHor1Primary As System.Windows.Shapes.Rectangle
     Friend WithEvents weekFourBarHor2Primary As System.Windows.Shapes.Rectangle
-    Friend WithEvents ThursdayMarker As System.Windows.Shapes.Rectangle
+    Friend WithEvents weekFourBarHor3Primary As System.Windows.Shapes.Rectangle
     Friend WithEvents weekFourBarVertLight As System.Windows.Shapes.Rectangle
     Friend WithEvents weekFourBarHor1Light As System.Windows.Shapes.Rectangle
     Friend WithEvents weekFourBarHor2Light As System.Windows.Shapes.Rectangle
@@ -132,7 +132,7 @@ Partial Public Class PivotWeek
         Me.weekFourBarVertPrimary = CType(Me.FindName(Localization.ResourceVault.ReadEmbeddedString(40842)), System.Windows.Shapes.Rectangle)
         Me.weekFourBarHor1Primary = CType(Me.FindName(Localization.ResourceVault.ReadEmbeddedString(40878)), System.Windows.Shapes.Rectangle)
         Me.weekFourBarHor2Primary = CType(Me.FindName(Localization.ResourceVault.ReadEmbeddedString(40914)), System.Windows.Shapes.Rectangle)
-        Me.ThursdayMarker = CType(Me.FindName(Localization.ResourceVault.ReadEmbeddedString(40950)), System.Windows.Shapes.Rectangle)
+        Me.weekFourBarHor3Primary = CType(Me.FindName(Localization.ResourceVault.ReadEmbeddedString(40950)), System.Windows.Shapes.Rectangle)
         Me.weekFourBarVertLight = CType(Me.FindName(Localization.ResourceVault.ReadEmbeddedString(40986)), System.Windows.Shapes.Rectangle)
         Me.weekFourBarHor1Light = CType(Me.FindName(Localization.ResourceVault.ReadEmbeddedString(41022)), System.Windows.Shapes.Rectangle)
         Me.weekFourBarHor2Light = CType(Me.FindName(Localization.ResourceVault.ReadEmbeddedString(41058)), System.Windows.Shapes.Rectangle)

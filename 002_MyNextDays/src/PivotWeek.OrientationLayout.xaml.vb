@@ -277,12 +277,12 @@ Partial Public Class PivotWeek
 
 
             ' The label in the eighth cell of each panel is the one whose text depends on
-            ' orientation. It shows the Monday to Thursday texts in portrait and the Friday,
-            ' Saturday, Sunday and week title texts in landscape.
-            Me.GridTitel91.Text = _mondayText
-            Me._weekTwoHeader.Text = _tuesdayText
-            Me._weekThreeHeader.Text = _wednesdayText
-            Me.weekFourHeader.Text = _thursdayText
+            ' orientation. It shows each week's portrait header text in portrait and its
+            ' landscape header text in landscape.
+            Me.GridTitel91.Text = _weekOnePortraitHeaderText
+            Me._weekTwoHeader.Text = _weekTwoPortraitHeaderText
+            Me._weekThreeHeader.Text = _weekThreePortraitHeaderText
+            Me.weekFourHeader.Text = _weekFourPortraitHeaderText
 
             ' Portrait and landscape show complementary sets. Each of these 32 elements is set in
             ' both branches, 16 visible and 16 collapsed each time, so none keeps a visibility
@@ -589,10 +589,10 @@ Partial Public Class PivotWeek
 
             ' These are the same four labels as in portrait, now given the landscape texts.
             ' Without this step they would keep the texts set by the last portrait pass.
-            Me.GridTitel91.Text = _fridayText
-            Me._weekTwoHeader.Text = _saturdayText
-            Me._weekThreeHeader.Text = _sundayText
-            Me.weekFourHeader.Text = _weekTitle
+            Me.GridTitel91.Text = _weekOneLandscapeHeaderText
+            Me._weekTwoHeader.Text = _weekTwoLandscapeHeaderText
+            Me._weekThreeHeader.Text = _weekThreeLandscapeHeaderText
+            Me.weekFourHeader.Text = _weekFourLandscapeHeaderText
         End If
     End Sub
 

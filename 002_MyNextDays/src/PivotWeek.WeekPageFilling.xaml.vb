@@ -191,21 +191,21 @@ Partial Public Class PivotWeek
                         i0 = MainPage.curWeek * 7 - 1
                         Dim datstart As String = StartDatum.AddDays(i).ToString(ResourceVault.ReadEmbeddedString(34678), CultureInfo.CurrentCulture)
                         Dim datend As String = StartDatum.AddDays(i0).ToString(ResourceVault.ReadEmbeddedString(34684), CultureInfo.CurrentCulture)
-                        _mondayText = _cultureTitle & ResourceVault.ReadEmbeddedString(34690) & datstart & ResourceVault.ReadEmbeddedString(34698) & datend
-                        _fridayText = _cultureTitle & ResourceVault.ReadEmbeddedString(34708) & datstart & ResourceVault.ReadEmbeddedString(34716) & datend
+                        _weekOnePortraitHeaderText = _cultureTitle & ResourceVault.ReadEmbeddedString(34690) & datstart & ResourceVault.ReadEmbeddedString(34698) & datend
+                        _weekOneLandscapeHeaderText = _cultureTitle & ResourceVault.ReadEmbeddedString(34708) & datstart & ResourceVault.ReadEmbeddedString(34716) & datend
                         ' The week number is taken from the week's last day, minus one.
                         ' Substring(4, 2) keeps the fifth and sixth characters of its text, so
                         ' the number must print with at least six characters or Substring
                         ' throws.
                         Dim week As Integer = GetIsoWeek(StartDatum.AddDays(i0)) - 1
-                        _mondayText = _mondayText & ResourceVault.ReadEmbeddedString(34736) & week.ToString.Substring(4, 2)
-                        _fridayText = _fridayText & ResourceVault.ReadEmbeddedString(34748) & week.ToString.Substring(4, 2)
+                        _weekOnePortraitHeaderText = _weekOnePortraitHeaderText & ResourceVault.ReadEmbeddedString(34736) & week.ToString.Substring(4, 2)
+                        _weekOneLandscapeHeaderText = _weekOneLandscapeHeaderText & ResourceVault.ReadEmbeddedString(34748) & week.ToString.Substring(4, 2)
                         ' Both headings are built every time, and _layoutPhase only picks
                         ' which one is shown.
                         If _layoutPhase = 0 Then
-                            lblTag.Text = _mondayText
+                            lblTag.Text = _weekOnePortraitHeaderText
                         Else
-                            lblTag.Text = _fridayText
+                            lblTag.Text = _weekOneLandscapeHeaderText
                         End If
                     End If
                 Next
@@ -680,15 +680,15 @@ Partial Public Class PivotWeek
                         i0 = MainPage.curWeek * 7 - 1
                         Dim datstart As String = StartDatum.AddDays(i1).ToString(ResourceVault.ReadEmbeddedString(35128), CultureInfo.CurrentCulture)
                         Dim datend As String = StartDatum.AddDays(i0).ToString(ResourceVault.ReadEmbeddedString(35134), CultureInfo.CurrentCulture)
-                        _tuesdayText = _cultureTitle & ResourceVault.ReadEmbeddedString(35140) & datstart & ResourceVault.ReadEmbeddedString(35148) & datend
-                        _saturdayText = _cultureTitle & ResourceVault.ReadEmbeddedString(35158) & datstart & ResourceVault.ReadEmbeddedString(35166) & datend
+                        _weekTwoPortraitHeaderText = _cultureTitle & ResourceVault.ReadEmbeddedString(35140) & datstart & ResourceVault.ReadEmbeddedString(35148) & datend
+                        _weekTwoLandscapeHeaderText = _cultureTitle & ResourceVault.ReadEmbeddedString(35158) & datstart & ResourceVault.ReadEmbeddedString(35166) & datend
                         Dim week As Integer = GetIsoWeek(StartDatum.AddDays(i0)) - 1
-                        _tuesdayText = _tuesdayText & ResourceVault.ReadEmbeddedString(35186) & week.ToString.Substring(4, 2)
-                        _saturdayText = _saturdayText & ResourceVault.ReadEmbeddedString(35198) & week.ToString.Substring(4, 2)
+                        _weekTwoPortraitHeaderText = _weekTwoPortraitHeaderText & ResourceVault.ReadEmbeddedString(35186) & week.ToString.Substring(4, 2)
+                        _weekTwoLandscapeHeaderText = _weekTwoLandscapeHeaderText & ResourceVault.ReadEmbeddedString(35198) & week.ToString.Substring(4, 2)
                         If _layoutPhase = 0 Then
-                            lblTag.Text = _tuesdayText
+                            lblTag.Text = _weekTwoPortraitHeaderText
                         Else
-                            lblTag.Text = _saturdayText
+                            lblTag.Text = _weekTwoLandscapeHeaderText
                         End If
                     End If
                 Next
@@ -1063,15 +1063,15 @@ Partial Public Class PivotWeek
                         i0 = MainPage.curWeek * 7 - 1
                         Dim datstart As String = StartDatum.AddDays(i2).ToString(ResourceVault.ReadEmbeddedString(35578), CultureInfo.CurrentCulture)
                         Dim datend As String = StartDatum.AddDays(i0).ToString(ResourceVault.ReadEmbeddedString(35584), CultureInfo.CurrentCulture)
-                        _wednesdayText = _cultureTitle & ResourceVault.ReadEmbeddedString(35590) & datstart & ResourceVault.ReadEmbeddedString(35598) & datend
-                        _sundayText = _cultureTitle & ResourceVault.ReadEmbeddedString(35608) & datstart & ResourceVault.ReadEmbeddedString(35616) & datend
+                        _weekThreePortraitHeaderText = _cultureTitle & ResourceVault.ReadEmbeddedString(35590) & datstart & ResourceVault.ReadEmbeddedString(35598) & datend
+                        _weekThreeLandscapeHeaderText = _cultureTitle & ResourceVault.ReadEmbeddedString(35608) & datstart & ResourceVault.ReadEmbeddedString(35616) & datend
                         Dim week As Integer = GetIsoWeek(StartDatum.AddDays(i0)) - 1
-                        _wednesdayText = _wednesdayText & ResourceVault.ReadEmbeddedString(35636) & week.ToString.Substring(4, 2)
-                        _sundayText = _sundayText & ResourceVault.ReadEmbeddedString(35648) & week.ToString.Substring(4, 2)
+                        _weekThreePortraitHeaderText = _weekThreePortraitHeaderText & ResourceVault.ReadEmbeddedString(35636) & week.ToString.Substring(4, 2)
+                        _weekThreeLandscapeHeaderText = _weekThreeLandscapeHeaderText & ResourceVault.ReadEmbeddedString(35648) & week.ToString.Substring(4, 2)
                         If _layoutPhase = 0 Then
-                            lblTag.Text = _wednesdayText
+                            lblTag.Text = _weekThreePortraitHeaderText
                         Else
-                            lblTag.Text = _sundayText
+                            lblTag.Text = _weekThreeLandscapeHeaderText
                         End If
                     End If
                 Next
@@ -1437,15 +1437,15 @@ Partial Public Class PivotWeek
 
                         Dim datstart As String = StartDatum.AddDays(i3).ToString(ResourceVault.ReadEmbeddedString(36028), CultureInfo.CurrentCulture)
                         Dim datend As String = StartDatum.AddDays(i0).ToString(ResourceVault.ReadEmbeddedString(36034), CultureInfo.CurrentCulture)
-                        _thursdayText = _cultureTitle & ResourceVault.ReadEmbeddedString(36040) & datstart & ResourceVault.ReadEmbeddedString(36048) & datend
-                        _weekTitle = _cultureTitle & ResourceVault.ReadEmbeddedString(36058) & datstart & ResourceVault.ReadEmbeddedString(36066) & datend
+                        _weekFourPortraitHeaderText = _cultureTitle & ResourceVault.ReadEmbeddedString(36040) & datstart & ResourceVault.ReadEmbeddedString(36048) & datend
+                        _weekFourLandscapeHeaderText = _cultureTitle & ResourceVault.ReadEmbeddedString(36058) & datstart & ResourceVault.ReadEmbeddedString(36066) & datend
                         Dim week As Integer = GetIsoWeek(StartDatum.AddDays(i0)) - 1
-                        _thursdayText = _thursdayText & ResourceVault.ReadEmbeddedString(36086) & week.ToString.Substring(4, 2)
-                        _weekTitle = _weekTitle & ResourceVault.ReadEmbeddedString(36098) & week.ToString.Substring(4, 2)
+                        _weekFourPortraitHeaderText = _weekFourPortraitHeaderText & ResourceVault.ReadEmbeddedString(36086) & week.ToString.Substring(4, 2)
+                        _weekFourLandscapeHeaderText = _weekFourLandscapeHeaderText & ResourceVault.ReadEmbeddedString(36098) & week.ToString.Substring(4, 2)
                         If _layoutPhase = 0 Then
-                            lblTag.Text = _thursdayText
+                            lblTag.Text = _weekFourPortraitHeaderText
                         Else
-                            lblTag.Text = _weekTitle
+                            lblTag.Text = _weekFourLandscapeHeaderText
                         End If
                     End If
                 Next

@@ -11,14 +11,14 @@ Partial Public Class PivotWeek
     Inherits Microsoft.Phone.Controls.PhoneApplicationPage
 
     Private _pivotIndex As Integer
-    Private _mondayText As String = Nothing
-    Private _tuesdayText As String = Nothing
-    Private _wednesdayText As String = Nothing
-    Private _thursdayText As String = Nothing
-    Private _fridayText As String = Nothing
-    Private _saturdayText As String = Nothing
-    Private _sundayText As String = Nothing
-    Private _weekTitle As String = Nothing
+    Private _weekOnePortraitHeaderText As String = Nothing
+    Private _weekTwoPortraitHeaderText As String = Nothing
+    Private _weekThreePortraitHeaderText As String = Nothing
+    Private _weekFourPortraitHeaderText As String = Nothing
+    Private _weekOneLandscapeHeaderText As String = Nothing
+    Private _weekTwoLandscapeHeaderText As String = Nothing
+    Private _weekThreeLandscapeHeaderText As String = Nothing
+    Private _weekFourLandscapeHeaderText As String = Nothing
     Private _layoutPhase As Integer = 0
     Private _dateFormat As String = "0"
     Private _monthLabel As String

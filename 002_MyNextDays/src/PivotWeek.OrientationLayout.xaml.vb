@@ -26,7 +26,7 @@ Partial Public Class PivotWeek
             ' Each panel has its own flag. When the flag is False, the panel and its bar take
             ' _collapsedHeight; when it is True, they take _initialHeight. The width is
             ' _contentWidth either way. The bar height is kept equal to its panel's height.
-            If (Not _contentRowsToggled) Then
+            If (Not _weekOnePortraitExpanded) Then
                 Me.ContentPanel1.Height = _collapsedHeight
                 Me.ContentPanel1.Width = _contentWidth
                 Me.rectBalken1Vertp.Height = _collapsedHeight
@@ -37,7 +37,7 @@ Partial Public Class PivotWeek
             End If
 
             ' Same rule for the second panel, whose bar is _weekTwoBarVertPrimary.
-            If (Not _isRefreshing) Then
+            If (Not _weekTwoPortraitExpanded) Then
                 Me._weekTwoContent.Height = _collapsedHeight
                 Me._weekTwoContent.Width = _contentWidth
                 Me._weekTwoBarVertPrimary.Height = _collapsedHeight
@@ -48,7 +48,7 @@ Partial Public Class PivotWeek
             End If
 
             ' Same rule for the third panel, whose bar is _weekThreeBarVertPrimary.
-            If (Not _isNavigating) Then
+            If (Not _weekThreePortraitExpanded) Then
                 Me._weekThreeContent.Height = _collapsedHeight
                 Me._weekThreeContent.Width = _contentWidth
                 Me._weekThreeBarVertPrimary.Height = _collapsedHeight
@@ -59,7 +59,7 @@ Partial Public Class PivotWeek
             End If
 
             ' Same rule for the fourth panel, whose bar is weekFourBarVertPrimary.
-            If (Not _isDirty) Then
+            If (Not _weekFourPortraitExpanded) Then
                 Me._weekFourContent.Height = _collapsedHeight
                 Me._weekFourContent.Width = _contentWidth
                 Me.weekFourBarVertPrimary.Height = _collapsedHeight
@@ -329,7 +329,7 @@ Partial Public Class PivotWeek
             ' _expandedHeight, with _altContentWidth either way. No bar height is set here. The
             ' four bars sized in the portrait branch are all collapsed below, so their heights
             ' from portrait do not show.
-            If (Not _contentAltRowsToggled) Then
+            If (Not _weekOneLandscapeExpanded) Then
                 Me.ContentPanel1.Height = _compactHeight
                 Me.ContentPanel1.Width = _altContentWidth
             Else
@@ -337,7 +337,7 @@ Partial Public Class PivotWeek
                 Me.ContentPanel1.Width = _altContentWidth
             End If
 
-            If (Not _isSelectionChanged) Then
+            If (Not _weekTwoLandscapeExpanded) Then
                 Me._weekTwoContent.Height = _compactHeight
                 Me._weekTwoContent.Width = _altContentWidth
             Else
@@ -345,7 +345,7 @@ Partial Public Class PivotWeek
                 Me._weekTwoContent.Width = _altContentWidth
             End If
 
-            If (Not _isEditMode) Then
+            If (Not _weekThreeLandscapeExpanded) Then
                 Me._weekThreeContent.Height = _compactHeight
                 Me._weekThreeContent.Width = _altContentWidth
             Else
@@ -353,7 +353,7 @@ Partial Public Class PivotWeek
                 Me._weekThreeContent.Width = _altContentWidth
             End If
 
-            If (Not _isFirstLoad) Then
+            If (Not _weekFourLandscapeExpanded) Then
                 Me._weekFourContent.Height = _compactHeight
                 Me._weekFourContent.Width = _altContentWidth
             Else

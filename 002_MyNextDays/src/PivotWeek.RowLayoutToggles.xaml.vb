@@ -29,14 +29,14 @@ Partial Public Class PivotWeek
 
             ' Width is the same in both branches, so a tap changes only heights. The width changes
             ' only when _layoutPhase changes.
-            If _contentRowsToggled = False Then
+            If _weekOnePortraitExpanded = False Then
                 ContentPanel1.Height = _initialHeight
                 ContentPanel1.Width = _contentWidth
                 rectBalken1Vertp.Height = _initialHeight
                 For Each rd As RowDefinition In ContentPanel1.RowDefinitions
                     rd.Height = New GridLength(_initialRowHeight)
                 Next
-                _contentRowsToggled = True
+                _weekOnePortraitExpanded = True
             Else
                 ContentPanel1.Height = _collapsedHeight
                 ContentPanel1.Width = _contentWidth
@@ -47,13 +47,13 @@ Partial Public Class PivotWeek
                     ' _collapsedHeight.
                     rd.Height = New GridLength(168)
                 Next
-                _contentRowsToggled = False
+                _weekOnePortraitExpanded = False
             End If
         Else
             ' The alternate layout does not rebuild rows. It resizes whatever rows the grid holds:
             ' the four from an earlier first-layout tap, or those from XAML. With no rows the loop
             ' does nothing, and only the panel and bars resize.
-            If _contentAltRowsToggled = False Then
+            If _weekOneLandscapeExpanded = False Then
                 ContentPanel1.Height = _expandedHeight
                 ContentPanel1.Width = _altContentWidth
                 rectBalken1Hor1l.Height = _expandedHeight
@@ -62,7 +62,7 @@ Partial Public Class PivotWeek
                 For Each rd As RowDefinition In ContentPanel1.RowDefinitions
                     rd.Height = New GridLength(_middleRowHeight)
                 Next
-                _contentAltRowsToggled = True
+                _weekOneLandscapeExpanded = True
             Else
                 ContentPanel1.Height = _compactHeight
                 ContentPanel1.Width = _altContentWidth
@@ -72,7 +72,7 @@ Partial Public Class PivotWeek
                 For Each rd As RowDefinition In ContentPanel1.RowDefinitions
                     rd.Height = New GridLength(_lastRowHeight)
                 Next
-                _contentAltRowsToggled = False
+                _weekOneLandscapeExpanded = False
             End If
         End If
     End Sub
@@ -97,14 +97,14 @@ Partial Public Class PivotWeek
             _weekTwoContent.RowDefinitions.Add(rowDef3)
             _weekTwoContent.RowDefinitions.Add(rowDef4)
 
-            If _isRefreshing = False Then
+            If _weekTwoPortraitExpanded = False Then
                 _weekTwoContent.Height = _initialHeight
                 _weekTwoContent.Width = _contentWidth
                 _weekTwoBarVertPrimary.Height = _initialHeight
                 For Each rd As RowDefinition In _weekTwoContent.RowDefinitions
                     rd.Height = New GridLength(_initialRowHeight)
                 Next
-                _isRefreshing = True
+                _weekTwoPortraitExpanded = True
             Else
                 _weekTwoContent.Height = _collapsedHeight
                 _weekTwoContent.Width = _contentWidth
@@ -112,10 +112,10 @@ Partial Public Class PivotWeek
                 For Each rd As RowDefinition In _weekTwoContent.RowDefinitions
                     rd.Height = New GridLength(168)
                 Next
-                _isRefreshing = False
+                _weekTwoPortraitExpanded = False
             End If
         Else
-            If _isSelectionChanged = False Then
+            If _weekTwoLandscapeExpanded = False Then
                 _weekTwoContent.Height = _expandedHeight
                 _weekTwoContent.Width = _altContentWidth
                 _weekTwoBarHor1Light.Height = _expandedHeight
@@ -124,7 +124,7 @@ Partial Public Class PivotWeek
                 For Each rd As RowDefinition In _weekTwoContent.RowDefinitions
                     rd.Height = New GridLength(_middleRowHeight)
                 Next
-                _isSelectionChanged = True
+                _weekTwoLandscapeExpanded = True
             Else
                 _weekTwoContent.Height = _compactHeight
                 _weekTwoContent.Width = _altContentWidth
@@ -134,7 +134,7 @@ Partial Public Class PivotWeek
                 For Each rd As RowDefinition In _weekTwoContent.RowDefinitions
                     rd.Height = New GridLength(_lastRowHeight)
                 Next
-                _isSelectionChanged = False
+                _weekTwoLandscapeExpanded = False
             End If
         End If
 
@@ -161,14 +161,14 @@ Partial Public Class PivotWeek
             _weekThreeContent.RowDefinitions.Add(rowDef3)
             _weekThreeContent.RowDefinitions.Add(rowDef4)
 
-            If _isNavigating = False Then
+            If _weekThreePortraitExpanded = False Then
                 _weekThreeContent.Height = _initialHeight
                 _weekThreeContent.Width = _contentWidth
                 _weekThreeBarVertPrimary.Height = _initialHeight
                 For Each rd As RowDefinition In _weekThreeContent.RowDefinitions
                     rd.Height = New GridLength(_initialRowHeight)
                 Next
-                _isNavigating = True
+                _weekThreePortraitExpanded = True
             Else
                 _weekThreeContent.Height = _collapsedHeight
                 _weekThreeContent.Width = _contentWidth
@@ -176,10 +176,10 @@ Partial Public Class PivotWeek
                 For Each rd As RowDefinition In _weekThreeContent.RowDefinitions
                     rd.Height = New GridLength(168)
                 Next
-                _isNavigating = False
+                _weekThreePortraitExpanded = False
             End If
         Else
-            If _isEditMode = False Then
+            If _weekThreeLandscapeExpanded = False Then
                 _weekThreeContent.Height = _expandedHeight
                 _weekThreeContent.Width = _altContentWidth
                 _weekThreeBarHor1Light.Height = _expandedHeight
@@ -188,7 +188,7 @@ Partial Public Class PivotWeek
                 For Each rd As RowDefinition In _weekThreeContent.RowDefinitions
                     rd.Height = New GridLength(_middleRowHeight)
                 Next
-                _isEditMode = True
+                _weekThreeLandscapeExpanded = True
             Else
                 _weekThreeContent.Height = _compactHeight
                 _weekThreeContent.Width = _altContentWidth
@@ -198,7 +198,7 @@ Partial Public Class PivotWeek
                 For Each rd As RowDefinition In _weekThreeContent.RowDefinitions
                     rd.Height = New GridLength(_lastRowHeight)
                 Next
-                _isEditMode = False
+                _weekThreeLandscapeExpanded = False
             End If
         End If
 
@@ -224,14 +224,14 @@ Partial Public Class PivotWeek
             _weekFourContent.RowDefinitions.Add(rowDef3)
             _weekFourContent.RowDefinitions.Add(rowDef4)
 
-            If _isDirty = False Then
+            If _weekFourPortraitExpanded = False Then
                 _weekFourContent.Height = _initialHeight
                 _weekFourContent.Width = _contentWidth
                 weekFourBarVertPrimary.Height = _initialHeight
                 For Each rd As RowDefinition In _weekFourContent.RowDefinitions
                     rd.Height = New GridLength(_initialRowHeight)
                 Next
-                _isDirty = True
+                _weekFourPortraitExpanded = True
             Else
                 _weekFourContent.Height = _collapsedHeight
                 _weekFourContent.Width = _contentWidth
@@ -239,10 +239,10 @@ Partial Public Class PivotWeek
                 For Each rd As RowDefinition In _weekFourContent.RowDefinitions
                     rd.Height = New GridLength(168)
                 Next
-                _isDirty = False
+                _weekFourPortraitExpanded = False
             End If
         Else
-            If _isFirstLoad = False Then
+            If _weekFourLandscapeExpanded = False Then
                 _weekFourContent.Height = _expandedHeight
                 _weekFourContent.Width = _altContentWidth
                 weekFourBarHor1Light.Height = _expandedHeight
@@ -251,7 +251,7 @@ Partial Public Class PivotWeek
                 For Each rd As RowDefinition In _weekFourContent.RowDefinitions
                     rd.Height = New GridLength(_middleRowHeight)
                 Next
-                _isFirstLoad = True
+                _weekFourLandscapeExpanded = True
             Else
                 _weekFourContent.Height = _compactHeight
                 _weekFourContent.Width = _altContentWidth
@@ -261,7 +261,7 @@ Partial Public Class PivotWeek
                 For Each rd As RowDefinition In _weekFourContent.RowDefinitions
                     rd.Height = New GridLength(_lastRowHeight)
                 Next
-                _isFirstLoad = False
+                _weekFourLandscapeExpanded = False
             End If
         End If
 

@@ -23,14 +23,14 @@ Partial Public Class PivotWeek
     Private _dateFormat As String = "0"
     Private _monthLabel As String
     Private _isDataLoaded As Boolean
-    Private _contentRowsToggled As Boolean = False
-    Private _contentAltRowsToggled As Boolean = False
-    Private _isRefreshing As Boolean = False
-    Private _isSelectionChanged As Boolean = False
-    Private _isNavigating As Boolean = False
-    Private _isEditMode As Boolean = False
-    Private _isDirty As Boolean = False
-    Private _isFirstLoad As Boolean = False
+    Private _weekOnePortraitExpanded As Boolean = False
+    Private _weekOneLandscapeExpanded As Boolean = False
+    Private _weekTwoPortraitExpanded As Boolean = False
+    Private _weekTwoLandscapeExpanded As Boolean = False
+    Private _weekThreePortraitExpanded As Boolean = False
+    Private _weekThreeLandscapeExpanded As Boolean = False
+    Private _weekFourPortraitExpanded As Boolean = False
+    Private _weekFourLandscapeExpanded As Boolean = False
     Private _listHeight1 As Integer = 460
     Private _listHeight2 As Integer = 360
     Private _headerHeight As Integer = 168

@@ -290,12 +290,12 @@ Partial Public Class PivotWeek
                             End If
                         Next
                     End If
-                    ' A private appointment never shows its subject; _dateFormat is shown in
-                    ' its place. _monthLabel carries this text into every layout below.
+                    ' A private appointment never shows its subject; _privateSubjectText is shown in
+                    ' its place. _subjectText carries this text into every layout below.
                     If ersterTermin.IsPrivate Then
-                        _monthLabel = _dateFormat
+                        _subjectText = _privateSubjectText
                     Else
-                        _monthLabel = ersterTermin.Subject
+                        _subjectText = ersterTermin.Subject
                     End If
 
                     ' An appointment is kept if it starts no later than the day after the week
@@ -339,7 +339,7 @@ Partial Public Class PivotWeek
                                     ' appointment lasting exactly one day also comes here and
                                     ' shows only in its start column.
                                     If deltaTo = 1 And ersterTermin.IsAllDayEvent Or _isDataLoaded Then
-                                        dum_varItem = ResourceVault.ReadEmbeddedString(35012) & _monthLabel
+                                        dum_varItem = ResourceVault.ReadEmbeddedString(35012) & _subjectText
                                         ' FromDate and ToDate are whole numbers, so converting
                                         ' them to the Integer loop variable loses nothing.
                                         For jjj = FromDate To ToDate - 1
@@ -398,7 +398,7 @@ Partial Public Class PivotWeek
                                     ' dum_varItem adds the label after it.
                                     dum_varItem = ersterTermin.StartTime.ToString(ResourceVault.ReadEmbeddedString(35074)) & ResourceVault.ReadEmbeddedString(35080) & ersterTermin.EndTime.ToString(ResourceVault.ReadEmbeddedString(35086))
                                     endtxt = dum_varItem
-                                    dum_varItem = dum_varItem & ResourceVault.ReadEmbeddedString(35092) & _monthLabel
+                                    dum_varItem = dum_varItem & ResourceVault.ReadEmbeddedString(35092) & _subjectText
                                 End If
 
                                 ' Each list box's Tag must be numeric text giving its column,
@@ -456,7 +456,7 @@ Partial Public Class PivotWeek
                                             End With
 
                                             With txtBlockText
-                                                .Text = _monthLabel
+                                                .Text = _subjectText
                                                 .TextWrapping = TextWrapping.Wrap
                                                 .FontSize = MainPage.Weekfontsize
                                             End With
@@ -531,7 +531,7 @@ Partial Public Class PivotWeek
                                             itemGrid.Children.Add(txtBlockText2)
 
                                             With txtBlockText1
-                                                .Text = _monthLabel
+                                                .Text = _subjectText
                                                 .TextWrapping = TextWrapping.Wrap
                                                 .FontSize = MainPage.Weekfontsize
                                             End With
@@ -594,7 +594,7 @@ Partial Public Class PivotWeek
                                             itemGrid.Children.Add(txtBlockText2)
 
                                             With txtBlockText1
-                                                .Text = _monthLabel
+                                                .Text = _subjectText
                                                 .TextWrapping = TextWrapping.Wrap
                                                 .FontSize = MainPage.Weekfontsize
                                             End With
@@ -753,9 +753,9 @@ Partial Public Class PivotWeek
                         Next
                     End If
                     If ersterTermin.IsPrivate Then
-                        _monthLabel = _dateFormat
+                        _subjectText = _privateSubjectText
                     Else
-                        _monthLabel = ersterTermin.Subject
+                        _subjectText = ersterTermin.Subject
                     End If
 
                     If FromDate <= myStart + 7 Then
@@ -784,7 +784,7 @@ Partial Public Class PivotWeek
                                     ' This reads as (deltaTo = 1 And IsAllDayEvent) Or
                                     ' _isDataLoaded, the same as on page 0.
                                     If deltaTo = 1 And ersterTermin.IsAllDayEvent Or _isDataLoaded Then
-                                        dum_varItem = ResourceVault.ReadEmbeddedString(35462) & _monthLabel
+                                        dum_varItem = ResourceVault.ReadEmbeddedString(35462) & _subjectText
                                         For jjj = FromDate To ToDate - 1
                                             i1 = CInt(jjj - myStart + 1)
                                             If i1 > 0 And i1 <= 7 Then
@@ -820,7 +820,7 @@ Partial Public Class PivotWeek
                                     days(CInt(FromDate - myStart + 1)) = True
                                     dum_varItem = ersterTermin.StartTime.ToString(ResourceVault.ReadEmbeddedString(35524)) & ResourceVault.ReadEmbeddedString(35530) & ersterTermin.EndTime.ToString(ResourceVault.ReadEmbeddedString(35536))
                                     endtxt = dum_varItem
-                                    dum_varItem = dum_varItem & ResourceVault.ReadEmbeddedString(35542) & _monthLabel
+                                    dum_varItem = dum_varItem & ResourceVault.ReadEmbeddedString(35542) & _subjectText
                                 End If
 
                                 For Each dayListBox As ListBox In _weekTwoContent.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
@@ -863,7 +863,7 @@ Partial Public Class PivotWeek
                                             End With
 
                                             With txtBlockText
-                                                .Text = _monthLabel
+                                                .Text = _subjectText
                                                 .TextWrapping = TextWrapping.Wrap
                                                 .FontSize = MainPage.Weekfontsize
                                             End With
@@ -926,7 +926,7 @@ Partial Public Class PivotWeek
                                             itemGrid.Children.Add(txtBlockText2)
 
                                             With txtBlockText1
-                                                .Text = _monthLabel
+                                                .Text = _subjectText
                                                 .TextWrapping = TextWrapping.Wrap
                                                 .FontSize = MainPage.Weekfontsize
                                             End With
@@ -989,7 +989,7 @@ Partial Public Class PivotWeek
                                             itemGrid.Children.Add(txtBlockText2)
 
                                             With txtBlockText1
-                                                .Text = _monthLabel
+                                                .Text = _subjectText
                                                 .TextWrapping = TextWrapping.Wrap
                                                 .FontSize = MainPage.Weekfontsize
                                             End With
@@ -1136,9 +1136,9 @@ Partial Public Class PivotWeek
                         Next
                     End If
                     If ersterTermin.IsPrivate Then
-                        _monthLabel = _dateFormat
+                        _subjectText = _privateSubjectText
                     Else
-                        _monthLabel = ersterTermin.Subject
+                        _subjectText = ersterTermin.Subject
                     End If
 
                     If FromDate <= myStart + 7 Then
@@ -1159,7 +1159,7 @@ Partial Public Class PivotWeek
                                     ' This reads as (deltaTo = 1 And IsAllDayEvent) Or
                                     ' _isDataLoaded.
                                     If deltaTo = 1 And ersterTermin.IsAllDayEvent Or _isDataLoaded Then
-                                        dum_varItem = ResourceVault.ReadEmbeddedString(35912) & _monthLabel
+                                        dum_varItem = ResourceVault.ReadEmbeddedString(35912) & _subjectText
                                         For jjj = FromDate To ToDate - 1
                                             i2 = CInt(jjj - myStart + 1)
                                             If i2 > 0 And i2 <= 7 Then
@@ -1195,7 +1195,7 @@ Partial Public Class PivotWeek
                                     days(CInt(FromDate - myStart + 1)) = True
                                     dum_varItem = ersterTermin.StartTime.ToString(ResourceVault.ReadEmbeddedString(35974)) & ResourceVault.ReadEmbeddedString(35980) & ersterTermin.EndTime.ToString(ResourceVault.ReadEmbeddedString(35986))
                                     endtxt = dum_varItem
-                                    dum_varItem = dum_varItem & ResourceVault.ReadEmbeddedString(35992) & _monthLabel
+                                    dum_varItem = dum_varItem & ResourceVault.ReadEmbeddedString(35992) & _subjectText
                                 End If
 
                                 For Each dayListBox As ListBox In _weekThreeContent.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
@@ -1235,7 +1235,7 @@ Partial Public Class PivotWeek
                                             End With
 
                                             With txtBlockText
-                                                .Text = _monthLabel
+                                                .Text = _subjectText
                                                 .TextWrapping = TextWrapping.Wrap
                                                 .FontSize = MainPage.Weekfontsize
                                             End With
@@ -1297,7 +1297,7 @@ Partial Public Class PivotWeek
                                             itemGrid.Children.Add(txtBlockText2)
 
                                             With txtBlockText1
-                                                .Text = _monthLabel
+                                                .Text = _subjectText
                                                 .TextWrapping = TextWrapping.Wrap
                                                 .FontSize = MainPage.Weekfontsize
                                             End With
@@ -1360,7 +1360,7 @@ Partial Public Class PivotWeek
 
 
                                             With txtBlockText1
-                                                .Text = _monthLabel
+                                                .Text = _subjectText
                                                 .TextWrapping = TextWrapping.Wrap
                                                 .FontSize = MainPage.Weekfontsize
                                             End With
@@ -1511,9 +1511,9 @@ Partial Public Class PivotWeek
                         Next
                     End If
                     If ersterTermin.IsPrivate Then
-                        _monthLabel = _dateFormat
+                        _subjectText = _privateSubjectText
                     Else
-                        _monthLabel = ersterTermin.Subject
+                        _subjectText = ersterTermin.Subject
                     End If
 
                     If FromDate <= myStart + 7 Then
@@ -1537,7 +1537,7 @@ Partial Public Class PivotWeek
                                     ' This reads as (deltaTo = 1 And IsAllDayEvent) Or
                                     ' _isDataLoaded.
                                     If deltaTo = 1 And ersterTermin.IsAllDayEvent Or _isDataLoaded Then
-                                        dum_varItem = ResourceVault.ReadEmbeddedString(36362) & _monthLabel
+                                        dum_varItem = ResourceVault.ReadEmbeddedString(36362) & _subjectText
                                         For jjj = FromDate To ToDate - 1
                                             i3 = CInt(jjj - myStart + 1)
                                             If i3 > 0 And i3 <= 7 Then
@@ -1573,7 +1573,7 @@ Partial Public Class PivotWeek
                                     days(CInt(FromDate - myStart + 1)) = True
                                     dum_varItem = ersterTermin.StartTime.ToString(ResourceVault.ReadEmbeddedString(36424)) & ResourceVault.ReadEmbeddedString(36430) & ersterTermin.EndTime.ToString(ResourceVault.ReadEmbeddedString(36436))
                                     endtxt = dum_varItem
-                                    dum_varItem = dum_varItem & ResourceVault.ReadEmbeddedString(36442) & _monthLabel
+                                    dum_varItem = dum_varItem & ResourceVault.ReadEmbeddedString(36442) & _subjectText
                                 End If
 
                                 For Each dayListBox As ListBox In _weekFourContent.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
@@ -1614,7 +1614,7 @@ Partial Public Class PivotWeek
                                             End With
 
                                             With txtBlockText
-                                                .Text = _monthLabel
+                                                .Text = _subjectText
                                                 .TextWrapping = TextWrapping.Wrap
                                                 .FontSize = MainPage.Weekfontsize
                                             End With
@@ -1677,7 +1677,7 @@ Partial Public Class PivotWeek
                                             itemGrid.Children.Add(txtBlockText2)
 
                                             With txtBlockText1
-                                                .Text = _monthLabel
+                                                .Text = _subjectText
                                                 .TextWrapping = TextWrapping.Wrap
                                                 .FontSize = MainPage.Weekfontsize
                                             End With
@@ -1741,7 +1741,7 @@ Partial Public Class PivotWeek
                                             itemGrid.Children.Add(txtBlockText2)
 
                                             With txtBlockText1
-                                                .Text = _monthLabel
+                                                .Text = _subjectText
                                                 .TextWrapping = TextWrapping.Wrap
                                                 .FontSize = MainPage.Weekfontsize
                                             End With

@@ -20,8 +20,8 @@ Partial Public Class PivotWeek
     Private _weekThreeLandscapeHeaderText As String = Nothing
     Private _weekFourLandscapeHeaderText As String = Nothing
     Private _layoutPhase As Integer = 0
-    Private _dateFormat As String = "0"
-    Private _monthLabel As String
+    Private _privateSubjectText As String = "0"
+    Private _subjectText As String
     Private _isDataLoaded As Boolean
     Private _weekOnePortraitExpanded As Boolean = False
     Private _weekOneLandscapeExpanded As Boolean = False
@@ -169,12 +169,12 @@ Partial Public Class PivotWeek
                 _cultureTitle = "(kw)  "
                 _cultureSubtitle = "-----------
 "
-                _dateFormat = "
+                _privateSubjectText = "
 
 "
             Case "it-IT"
                 _cultureTitle = "(wk)  "
-                _dateFormat = "
+                _privateSubjectText = "
 "
                 _cultureSubtitle = "----------
 "
@@ -182,21 +182,21 @@ Partial Public Class PivotWeek
                 _cultureTitle = "(sn)  "
                 _cultureSubtitle = "-----------
 "
-                _dateFormat = "
+                _privateSubjectText = "
 
 "
             Case "da-DK"
                 _cultureTitle = "(wk)  "
                 _cultureSubtitle = "-----------
 "
-                _dateFormat = "
+                _privateSubjectText = "
 
 "
             Case Else
                 _cultureTitle = "(wk)  "
                 _cultureSubtitle = "----------
 "
-                _dateFormat = "
+                _privateSubjectText = "
 "
         End Select
 

@@ -11,26 +11,26 @@ Partial Public Class PivotWeek
     Inherits Microsoft.Phone.Controls.PhoneApplicationPage
 
     Private _pivotIndex As Integer
-    Private _mondayText As String = Nothing
-    Private _tuesdayText As String = Nothing
-    Private _wednesdayText As String = Nothing
-    Private _thursdayText As String = Nothing
-    Private _fridayText As String = Nothing
-    Private _saturdayText As String = Nothing
-    Private _sundayText As String = Nothing
-    Private _weekTitle As String = Nothing
+    Private _weekOnePortraitHeaderText As String = Nothing
+    Private _weekTwoPortraitHeaderText As String = Nothing
+    Private _weekThreePortraitHeaderText As String = Nothing
+    Private _weekFourPortraitHeaderText As String = Nothing
+    Private _weekOneLandscapeHeaderText As String = Nothing
+    Private _weekTwoLandscapeHeaderText As String = Nothing
+    Private _weekThreeLandscapeHeaderText As String = Nothing
+    Private _weekFourLandscapeHeaderText As String = Nothing
     Private _layoutPhase As Integer = 0
-    Private _dateFormat As String = "0"
-    Private _monthLabel As String
+    Private _privateSubjectText As String = "0"
+    Private _subjectText As String
     Private _isDataLoaded As Boolean
-    Private _contentRowsToggled As Boolean = False
-    Private _contentAltRowsToggled As Boolean = False
-    Private _isRefreshing As Boolean = False
-    Private _isSelectionChanged As Boolean = False
-    Private _isNavigating As Boolean = False
-    Private _isEditMode As Boolean = False
-    Private _isDirty As Boolean = False
-    Private _isFirstLoad As Boolean = False
+    Private _weekOnePortraitExpanded As Boolean = False
+    Private _weekOneLandscapeExpanded As Boolean = False
+    Private _weekTwoPortraitExpanded As Boolean = False
+    Private _weekTwoLandscapeExpanded As Boolean = False
+    Private _weekThreePortraitExpanded As Boolean = False
+    Private _weekThreeLandscapeExpanded As Boolean = False
+    Private _weekFourPortraitExpanded As Boolean = False
+    Private _weekFourLandscapeExpanded As Boolean = False
     Private _listHeight1 As Integer = 460
     Private _listHeight2 As Integer = 360
     Private _headerHeight As Integer = 168
@@ -169,12 +169,12 @@ Partial Public Class PivotWeek
                 _cultureTitle = "(kw)  "
                 _cultureSubtitle = "-----------
 "
-                _dateFormat = "
+                _privateSubjectText = "
 
 "
             Case "it-IT"
                 _cultureTitle = "(wk)  "
-                _dateFormat = "
+                _privateSubjectText = "
 "
                 _cultureSubtitle = "----------
 "
@@ -182,21 +182,21 @@ Partial Public Class PivotWeek
                 _cultureTitle = "(sn)  "
                 _cultureSubtitle = "-----------
 "
-                _dateFormat = "
+                _privateSubjectText = "
 
 "
             Case "da-DK"
                 _cultureTitle = "(wk)  "
                 _cultureSubtitle = "-----------
 "
-                _dateFormat = "
+                _privateSubjectText = "
 
 "
             Case Else
                 _cultureTitle = "(wk)  "
                 _cultureSubtitle = "----------
 "
-                _dateFormat = "
+                _privateSubjectText = "
 "
         End Select
 
@@ -209,19 +209,19 @@ Partial Public Class PivotWeek
         ' Tags 1 to 28 give each list a distinct number. Adding or reordering lists means keeping
         ' these numbers unique.
         ListBox01.Tag = 1
-        PrimaryList.Tag = 2
-        ContentList.Tag = 3
-        DayList.Tag = 4
-        WeekList.Tag = 5
-        MonthList.Tag = 6
-        YearList.Tag = 7
-        ScrollList.Tag = 8
-        SwipeList.Tag = 9
-        FilterList.Tag = 10
-        SortList.Tag = 11
-        GroupList.Tag = 12
-        ViewList.Tag = 13
-        ChoiceList.Tag = 14
+        ListBox02.Tag = 2
+        ListBox03.Tag = 3
+        ListBox04.Tag = 4
+        ListBox05.Tag = 5
+        ListBox06.Tag = 6
+        ListBox07.Tag = 7
+        _weekTwoDay1List.Tag = 8
+        _weekTwoDay2List.Tag = 9
+        _weekTwoDay3List.Tag = 10
+        _weekTwoDay4List.Tag = 11
+        _weekTwoDay5List.Tag = 12
+        _weekTwoDay6List.Tag = 13
+        _weekTwoDay7List.Tag = 14
         _weekThreeDay1List.Tag = 15
         _weekThreeDay2List.Tag = 16
         _weekThreeDay3List.Tag = 17

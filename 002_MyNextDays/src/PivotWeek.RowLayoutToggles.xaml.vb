@@ -29,61 +29,61 @@ Partial Public Class PivotWeek
 
             ' Width is the same in both branches, so a tap changes only heights. The width changes
             ' only when _layoutPhase changes.
-            If _contentRowsToggled = False Then
+            If _weekOnePortraitExpanded = False Then
                 ContentPanel1.Height = _initialHeight
                 ContentPanel1.Width = _contentWidth
-                HighlightBar.Height = _initialHeight
+                rectBalken1Vertp.Height = _initialHeight
                 For Each rd As RowDefinition In ContentPanel1.RowDefinitions
                     rd.Height = New GridLength(_initialRowHeight)
                 Next
-                _contentRowsToggled = True
+                _weekOnePortraitExpanded = True
             Else
                 ContentPanel1.Height = _collapsedHeight
                 ContentPanel1.Width = _contentWidth
-                HighlightBar.Height = _collapsedHeight
+                rectBalken1Vertp.Height = _collapsedHeight
                 For Each rd As RowDefinition In ContentPanel1.RowDefinitions
                     ' The collapsed row height is a fixed value rather than a field. Four rows of
                     ' 168 request 672 pixels in total, so the rows' sum does not follow
                     ' _collapsedHeight.
                     rd.Height = New GridLength(168)
                 Next
-                _contentRowsToggled = False
+                _weekOnePortraitExpanded = False
             End If
         Else
             ' The alternate layout does not rebuild rows. It resizes whatever rows the grid holds:
             ' the four from an earlier first-layout tap, or those from XAML. With no rows the loop
             ' does nothing, and only the panel and bars resize.
-            If _contentAltRowsToggled = False Then
+            If _weekOneLandscapeExpanded = False Then
                 ContentPanel1.Height = _expandedHeight
                 ContentPanel1.Width = _altContentWidth
-                ShadeBar.Height = _expandedHeight
-                BorderBar.Height = _expandedHeight
-                AccentBar.Height = _expandedHeight
+                rectBalken1Hor1l.Height = _expandedHeight
+                rectBalken1Hor2l.Height = _expandedHeight
+                rectBalken1Hor1p.Height = _expandedHeight
                 For Each rd As RowDefinition In ContentPanel1.RowDefinitions
                     rd.Height = New GridLength(_middleRowHeight)
                 Next
-                _contentAltRowsToggled = True
+                _weekOneLandscapeExpanded = True
             Else
                 ContentPanel1.Height = _compactHeight
                 ContentPanel1.Width = _altContentWidth
-                ShadeBar.Height = _compactHeight
-                BorderBar.Height = _compactHeight
-                AccentBar.Height = _compactHeight
+                rectBalken1Hor1l.Height = _compactHeight
+                rectBalken1Hor2l.Height = _compactHeight
+                rectBalken1Hor1p.Height = _compactHeight
                 For Each rd As RowDefinition In ContentPanel1.RowDefinitions
                     rd.Height = New GridLength(_lastRowHeight)
                 Next
-                _contentAltRowsToggled = False
+                _weekOneLandscapeExpanded = False
             End If
         End If
     End Sub
 
     ''' <summary>
-    ''' Same toggle as ToggleContentRowLayout, applied to ContentGrid. BackdropBar follows the first
+    ''' Same toggle as ToggleContentRowLayout, applied to _weekTwoContent. _weekTwoBarVertPrimary follows the first
     ''' layout; _weekTwoBarHor1Light, _weekTwoBarHor2Light and _weekTwoBarHor3Light follow the alternate one.
     ''' </summary>
     Private Sub ToggleMainRowLayout(ByVal e As Object, ByVal o As System.Windows.Input.GestureEventArgs)
         If _layoutPhase = 0 Then
-            ContentGrid.RowDefinitions.Clear()
+            _weekTwoContent.RowDefinitions.Clear()
             Dim rowDef1 As RowDefinition
             Dim rowDef2 As RowDefinition
             Dim rowDef3 As RowDefinition
@@ -92,49 +92,49 @@ Partial Public Class PivotWeek
             rowDef2 = New RowDefinition()
             rowDef3 = New RowDefinition()
             rowDef4 = New RowDefinition()
-            ContentGrid.RowDefinitions.Add(rowDef1)
-            ContentGrid.RowDefinitions.Add(rowDef2)
-            ContentGrid.RowDefinitions.Add(rowDef3)
-            ContentGrid.RowDefinitions.Add(rowDef4)
+            _weekTwoContent.RowDefinitions.Add(rowDef1)
+            _weekTwoContent.RowDefinitions.Add(rowDef2)
+            _weekTwoContent.RowDefinitions.Add(rowDef3)
+            _weekTwoContent.RowDefinitions.Add(rowDef4)
 
-            If _isRefreshing = False Then
-                ContentGrid.Height = _initialHeight
-                ContentGrid.Width = _contentWidth
-                BackdropBar.Height = _initialHeight
-                For Each rd As RowDefinition In ContentGrid.RowDefinitions
+            If _weekTwoPortraitExpanded = False Then
+                _weekTwoContent.Height = _initialHeight
+                _weekTwoContent.Width = _contentWidth
+                _weekTwoBarVertPrimary.Height = _initialHeight
+                For Each rd As RowDefinition In _weekTwoContent.RowDefinitions
                     rd.Height = New GridLength(_initialRowHeight)
                 Next
-                _isRefreshing = True
+                _weekTwoPortraitExpanded = True
             Else
-                ContentGrid.Height = _collapsedHeight
-                ContentGrid.Width = _contentWidth
-                BackdropBar.Height = _collapsedHeight
-                For Each rd As RowDefinition In ContentGrid.RowDefinitions
+                _weekTwoContent.Height = _collapsedHeight
+                _weekTwoContent.Width = _contentWidth
+                _weekTwoBarVertPrimary.Height = _collapsedHeight
+                For Each rd As RowDefinition In _weekTwoContent.RowDefinitions
                     rd.Height = New GridLength(168)
                 Next
-                _isRefreshing = False
+                _weekTwoPortraitExpanded = False
             End If
         Else
-            If _isSelectionChanged = False Then
-                ContentGrid.Height = _expandedHeight
-                ContentGrid.Width = _altContentWidth
+            If _weekTwoLandscapeExpanded = False Then
+                _weekTwoContent.Height = _expandedHeight
+                _weekTwoContent.Width = _altContentWidth
                 _weekTwoBarHor1Light.Height = _expandedHeight
                 _weekTwoBarHor2Light.Height = _expandedHeight
                 _weekTwoBarHor3Light.Height = _expandedHeight
-                For Each rd As RowDefinition In ContentGrid.RowDefinitions
+                For Each rd As RowDefinition In _weekTwoContent.RowDefinitions
                     rd.Height = New GridLength(_middleRowHeight)
                 Next
-                _isSelectionChanged = True
+                _weekTwoLandscapeExpanded = True
             Else
-                ContentGrid.Height = _compactHeight
-                ContentGrid.Width = _altContentWidth
+                _weekTwoContent.Height = _compactHeight
+                _weekTwoContent.Width = _altContentWidth
                 _weekTwoBarHor1Light.Height = _compactHeight
                 _weekTwoBarHor2Light.Height = _compactHeight
                 _weekTwoBarHor3Light.Height = _compactHeight
-                For Each rd As RowDefinition In ContentGrid.RowDefinitions
+                For Each rd As RowDefinition In _weekTwoContent.RowDefinitions
                     rd.Height = New GridLength(_lastRowHeight)
                 Next
-                _isSelectionChanged = False
+                _weekTwoLandscapeExpanded = False
             End If
         End If
 
@@ -161,14 +161,14 @@ Partial Public Class PivotWeek
             _weekThreeContent.RowDefinitions.Add(rowDef3)
             _weekThreeContent.RowDefinitions.Add(rowDef4)
 
-            If _isNavigating = False Then
+            If _weekThreePortraitExpanded = False Then
                 _weekThreeContent.Height = _initialHeight
                 _weekThreeContent.Width = _contentWidth
                 _weekThreeBarVertPrimary.Height = _initialHeight
                 For Each rd As RowDefinition In _weekThreeContent.RowDefinitions
                     rd.Height = New GridLength(_initialRowHeight)
                 Next
-                _isNavigating = True
+                _weekThreePortraitExpanded = True
             Else
                 _weekThreeContent.Height = _collapsedHeight
                 _weekThreeContent.Width = _contentWidth
@@ -176,10 +176,10 @@ Partial Public Class PivotWeek
                 For Each rd As RowDefinition In _weekThreeContent.RowDefinitions
                     rd.Height = New GridLength(168)
                 Next
-                _isNavigating = False
+                _weekThreePortraitExpanded = False
             End If
         Else
-            If _isEditMode = False Then
+            If _weekThreeLandscapeExpanded = False Then
                 _weekThreeContent.Height = _expandedHeight
                 _weekThreeContent.Width = _altContentWidth
                 _weekThreeBarHor1Light.Height = _expandedHeight
@@ -188,7 +188,7 @@ Partial Public Class PivotWeek
                 For Each rd As RowDefinition In _weekThreeContent.RowDefinitions
                     rd.Height = New GridLength(_middleRowHeight)
                 Next
-                _isEditMode = True
+                _weekThreeLandscapeExpanded = True
             Else
                 _weekThreeContent.Height = _compactHeight
                 _weekThreeContent.Width = _altContentWidth
@@ -198,7 +198,7 @@ Partial Public Class PivotWeek
                 For Each rd As RowDefinition In _weekThreeContent.RowDefinitions
                     rd.Height = New GridLength(_lastRowHeight)
                 Next
-                _isEditMode = False
+                _weekThreeLandscapeExpanded = False
             End If
         End If
 
@@ -224,14 +224,14 @@ Partial Public Class PivotWeek
             _weekFourContent.RowDefinitions.Add(rowDef3)
             _weekFourContent.RowDefinitions.Add(rowDef4)
 
-            If _isDirty = False Then
+            If _weekFourPortraitExpanded = False Then
                 _weekFourContent.Height = _initialHeight
                 _weekFourContent.Width = _contentWidth
                 weekFourBarVertPrimary.Height = _initialHeight
                 For Each rd As RowDefinition In _weekFourContent.RowDefinitions
                     rd.Height = New GridLength(_initialRowHeight)
                 Next
-                _isDirty = True
+                _weekFourPortraitExpanded = True
             Else
                 _weekFourContent.Height = _collapsedHeight
                 _weekFourContent.Width = _contentWidth
@@ -239,10 +239,10 @@ Partial Public Class PivotWeek
                 For Each rd As RowDefinition In _weekFourContent.RowDefinitions
                     rd.Height = New GridLength(168)
                 Next
-                _isDirty = False
+                _weekFourPortraitExpanded = False
             End If
         Else
-            If _isFirstLoad = False Then
+            If _weekFourLandscapeExpanded = False Then
                 _weekFourContent.Height = _expandedHeight
                 _weekFourContent.Width = _altContentWidth
                 weekFourBarHor1Light.Height = _expandedHeight
@@ -251,7 +251,7 @@ Partial Public Class PivotWeek
                 For Each rd As RowDefinition In _weekFourContent.RowDefinitions
                     rd.Height = New GridLength(_middleRowHeight)
                 Next
-                _isFirstLoad = True
+                _weekFourLandscapeExpanded = True
             Else
                 _weekFourContent.Height = _compactHeight
                 _weekFourContent.Width = _altContentWidth
@@ -261,7 +261,7 @@ Partial Public Class PivotWeek
                 For Each rd As RowDefinition In _weekFourContent.RowDefinitions
                     rd.Height = New GridLength(_lastRowHeight)
                 Next
-                _isFirstLoad = False
+                _weekFourLandscapeExpanded = False
             End If
         End If
 

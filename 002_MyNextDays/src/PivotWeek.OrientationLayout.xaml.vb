@@ -26,29 +26,29 @@ Partial Public Class PivotWeek
             ' Each panel has its own flag. When the flag is False, the panel and its bar take
             ' _collapsedHeight; when it is True, they take _initialHeight. The width is
             ' _contentWidth either way. The bar height is kept equal to its panel's height.
-            If (Not _contentRowsToggled) Then
+            If (Not _weekOnePortraitExpanded) Then
                 Me.ContentPanel1.Height = _collapsedHeight
                 Me.ContentPanel1.Width = _contentWidth
-                Me.HighlightBar().Height = _collapsedHeight
+                Me.rectBalken1Vertp.Height = _collapsedHeight
             Else
                 Me.ContentPanel1.Height = _initialHeight
                 Me.ContentPanel1.Width = _contentWidth
-                Me.HighlightBar().Height = _initialHeight
+                Me.rectBalken1Vertp.Height = _initialHeight
             End If
 
-            ' Same rule for the second panel, whose bar is BackdropBar.
-            If (Not _isRefreshing) Then
-                Me.ContentGrid().Height = _collapsedHeight
-                Me.ContentGrid().Width = _contentWidth
-                Me.BackdropBar().Height = _collapsedHeight
+            ' Same rule for the second panel, whose bar is _weekTwoBarVertPrimary.
+            If (Not _weekTwoPortraitExpanded) Then
+                Me._weekTwoContent.Height = _collapsedHeight
+                Me._weekTwoContent.Width = _contentWidth
+                Me._weekTwoBarVertPrimary.Height = _collapsedHeight
             Else
-                Me.ContentGrid().Height = _initialHeight
-                Me.ContentGrid().Width = _contentWidth
-                Me.BackdropBar().Height = _initialHeight
+                Me._weekTwoContent.Height = _initialHeight
+                Me._weekTwoContent.Width = _contentWidth
+                Me._weekTwoBarVertPrimary.Height = _initialHeight
             End If
 
             ' Same rule for the third panel, whose bar is _weekThreeBarVertPrimary.
-            If (Not _isNavigating) Then
+            If (Not _weekThreePortraitExpanded) Then
                 Me._weekThreeContent.Height = _collapsedHeight
                 Me._weekThreeContent.Width = _contentWidth
                 Me._weekThreeBarVertPrimary.Height = _collapsedHeight
@@ -59,7 +59,7 @@ Partial Public Class PivotWeek
             End If
 
             ' Same rule for the fourth panel, whose bar is weekFourBarVertPrimary.
-            If (Not _isDirty) Then
+            If (Not _weekFourPortraitExpanded) Then
                 Me._weekFourContent.Height = _collapsedHeight
                 Me._weekFourContent.Width = _contentWidth
                 Me.weekFourBarVertPrimary.Height = _collapsedHeight
@@ -128,75 +128,75 @@ Partial Public Class PivotWeek
             Grid.SetColumn(Me.TagesTitel01, 0)
             Grid.SetRow(Me.TagesTitel02, 0)
             Grid.SetColumn(Me.TagesTitel02, 1)
-            Grid.SetRow(Me.HeaderLabel, 1)
-            Grid.SetColumn(Me.HeaderLabel, 0)
-            Grid.SetRow(Me.TitleLabel, 1)
-            Grid.SetColumn(Me.TitleLabel, 1)
-            Grid.SetRow(Me.DateLabel, 2)
-            Grid.SetColumn(Me.DateLabel, 0)
-            Grid.SetRow(Me.SummaryLabel, 2)
-            Grid.SetColumn(Me.SummaryLabel, 1)
-            Grid.SetRow(Me.CountLabel, 3)
-            Grid.SetColumn(Me.CountLabel, 0)
-            Grid.SetRow(Me.TodayLabel, 3)
-            Grid.SetColumn(Me.TodayLabel, 1)
+            Grid.SetRow(Me.TagesTitel03, 1)
+            Grid.SetColumn(Me.TagesTitel03, 0)
+            Grid.SetRow(Me.TagesTitel04, 1)
+            Grid.SetColumn(Me.TagesTitel04, 1)
+            Grid.SetRow(Me.TagesTitel05, 2)
+            Grid.SetColumn(Me.TagesTitel05, 0)
+            Grid.SetRow(Me.TagesTitel06, 2)
+            Grid.SetColumn(Me.TagesTitel06, 1)
+            Grid.SetRow(Me.TagesTitel07, 3)
+            Grid.SetColumn(Me.TagesTitel07, 0)
+            Grid.SetRow(Me.GridTitel91, 3)
+            Grid.SetColumn(Me.GridTitel91, 1)
             ' Every element is placed again because its Grid.Row and Grid.Column keep the values
             ' from the previous orientation. A landscape column of 2 or 3 left unchanged would be
             ' clamped into the last of the two portrait columns instead of the intended cell.
             Grid.SetRow(Me.ListBox01, 0)
             Grid.SetColumn(Me.ListBox01, 0)
-            Grid.SetRow(Me.PrimaryList, 0)
-            Grid.SetColumn(Me.PrimaryList, 1)
-            Grid.SetRow(Me.ContentList, 1)
-            Grid.SetColumn(Me.ContentList, 0)
-            Grid.SetRow(Me.DayList, 1)
-            Grid.SetColumn(Me.DayList, 1)
-            Grid.SetRow(Me.WeekList, 2)
-            Grid.SetColumn(Me.WeekList, 0)
-            Grid.SetRow(Me.MonthList, 2)
-            Grid.SetColumn(Me.MonthList, 1)
-            Grid.SetRow(Me.YearList, 3)
-            Grid.SetColumn(Me.YearList, 0)
+            Grid.SetRow(Me.ListBox02, 0)
+            Grid.SetColumn(Me.ListBox02, 1)
+            Grid.SetRow(Me.ListBox03, 1)
+            Grid.SetColumn(Me.ListBox03, 0)
+            Grid.SetRow(Me.ListBox04, 1)
+            Grid.SetColumn(Me.ListBox04, 1)
+            Grid.SetRow(Me.ListBox05, 2)
+            Grid.SetColumn(Me.ListBox05, 0)
+            Grid.SetRow(Me.ListBox06, 2)
+            Grid.SetColumn(Me.ListBox06, 1)
+            Grid.SetRow(Me.ListBox07, 3)
+            Grid.SetColumn(Me.ListBox07, 0)
             ' The second panel gets the same two-by-four shape with its own new definitions, and
             ' its items follow the same k \ 2, k Mod 2 placement.
-            Me.ContentGrid().ColumnDefinitions.Clear()
-            Me.ContentGrid().ColumnDefinitions.Add(cd3)
-            Me.ContentGrid().ColumnDefinitions.Add(cd4)
-            Me.ContentGrid().RowDefinitions.Clear()
-            Me.ContentGrid().RowDefinitions.Add(rd5)
-            Me.ContentGrid().RowDefinitions.Add(rd6)
-            Me.ContentGrid().RowDefinitions.Add(rd7)
-            Me.ContentGrid().RowDefinitions.Add(rd8)
-            Grid.SetRow(Me.HintLabel, 0)
-            Grid.SetColumn(Me.HintLabel, 0)
-            Grid.SetRow(Me.NoteLabel, 0)
-            Grid.SetColumn(Me.NoteLabel, 1)
-            Grid.SetRow(Me.RangeLabel, 1)
-            Grid.SetColumn(Me.RangeLabel, 0)
-            Grid.SetRow(Me.StatusLabel, 1)
-            Grid.SetColumn(Me.StatusLabel, 1)
-            Grid.SetRow(Me.FooterLabel, 2)
-            Grid.SetColumn(Me.FooterLabel, 0)
-            Grid.SetRow(Me.ErrorLabel, 2)
-            Grid.SetColumn(Me.ErrorLabel, 1)
-            Grid.SetRow(Me.ReminderLabel, 3)
-            Grid.SetColumn(Me.ReminderLabel, 0)
-            Grid.SetRow(Me.ActionLabel, 3)
-            Grid.SetColumn(Me.ActionLabel, 1)
-            Grid.SetRow(Me.ScrollList, 0)
-            Grid.SetColumn(Me.ScrollList, 0)
-            Grid.SetRow(Me.SwipeList, 0)
-            Grid.SetColumn(Me.SwipeList, 1)
-            Grid.SetRow(Me.FilterList, 1)
-            Grid.SetColumn(Me.FilterList, 0)
-            Grid.SetRow(Me.SortList, 1)
-            Grid.SetColumn(Me.SortList, 1)
-            Grid.SetRow(Me.GroupList, 2)
-            Grid.SetColumn(Me.GroupList, 0)
-            Grid.SetRow(Me.ViewList, 2)
-            Grid.SetColumn(Me.ViewList, 1)
-            Grid.SetRow(Me.ChoiceList, 3)
-            Grid.SetColumn(Me.ChoiceList, 0)
+            Me._weekTwoContent.ColumnDefinitions.Clear()
+            Me._weekTwoContent.ColumnDefinitions.Add(cd3)
+            Me._weekTwoContent.ColumnDefinitions.Add(cd4)
+            Me._weekTwoContent.RowDefinitions.Clear()
+            Me._weekTwoContent.RowDefinitions.Add(rd5)
+            Me._weekTwoContent.RowDefinitions.Add(rd6)
+            Me._weekTwoContent.RowDefinitions.Add(rd7)
+            Me._weekTwoContent.RowDefinitions.Add(rd8)
+            Grid.SetRow(Me._weekTwoDay1Title, 0)
+            Grid.SetColumn(Me._weekTwoDay1Title, 0)
+            Grid.SetRow(Me._weekTwoDay2Title, 0)
+            Grid.SetColumn(Me._weekTwoDay2Title, 1)
+            Grid.SetRow(Me._weekTwoDay3Title, 1)
+            Grid.SetColumn(Me._weekTwoDay3Title, 0)
+            Grid.SetRow(Me._weekTwoDay4Title, 1)
+            Grid.SetColumn(Me._weekTwoDay4Title, 1)
+            Grid.SetRow(Me._weekTwoDay5Title, 2)
+            Grid.SetColumn(Me._weekTwoDay5Title, 0)
+            Grid.SetRow(Me._weekTwoDay6Title, 2)
+            Grid.SetColumn(Me._weekTwoDay6Title, 1)
+            Grid.SetRow(Me._weekTwoDay7Title, 3)
+            Grid.SetColumn(Me._weekTwoDay7Title, 0)
+            Grid.SetRow(Me._weekTwoHeader, 3)
+            Grid.SetColumn(Me._weekTwoHeader, 1)
+            Grid.SetRow(Me._weekTwoDay1List, 0)
+            Grid.SetColumn(Me._weekTwoDay1List, 0)
+            Grid.SetRow(Me._weekTwoDay2List, 0)
+            Grid.SetColumn(Me._weekTwoDay2List, 1)
+            Grid.SetRow(Me._weekTwoDay3List, 1)
+            Grid.SetColumn(Me._weekTwoDay3List, 0)
+            Grid.SetRow(Me._weekTwoDay4List, 1)
+            Grid.SetColumn(Me._weekTwoDay4List, 1)
+            Grid.SetRow(Me._weekTwoDay5List, 2)
+            Grid.SetColumn(Me._weekTwoDay5List, 0)
+            Grid.SetRow(Me._weekTwoDay6List, 2)
+            Grid.SetColumn(Me._weekTwoDay6List, 1)
+            Grid.SetRow(Me._weekTwoDay7List, 3)
+            Grid.SetColumn(Me._weekTwoDay7List, 0)
             Me._weekThreeContent.ColumnDefinitions.Clear()
             Me._weekThreeContent.ColumnDefinitions.Add(cd5)
             Me._weekThreeContent.ColumnDefinitions.Add(cd6)
@@ -277,27 +277,27 @@ Partial Public Class PivotWeek
 
 
             ' The label in the eighth cell of each panel is the one whose text depends on
-            ' orientation. It shows the Monday to Thursday texts in portrait and the Friday,
-            ' Saturday, Sunday and week title texts in landscape.
-            Me.TodayLabel().Text = _mondayText
-            Me.ActionLabel().Text = _tuesdayText
-            Me._weekThreeHeader.Text = _wednesdayText
-            Me.weekFourHeader.Text = _thursdayText
+            ' orientation. It shows each week's portrait header text in portrait and its
+            ' landscape header text in landscape.
+            Me.GridTitel91.Text = _weekOnePortraitHeaderText
+            Me._weekTwoHeader.Text = _weekTwoPortraitHeaderText
+            Me._weekThreeHeader.Text = _weekThreePortraitHeaderText
+            Me.weekFourHeader.Text = _weekFourPortraitHeaderText
 
             ' Portrait and landscape show complementary sets. Each of these 32 elements is set in
             ' both branches, 16 visible and 16 collapsed each time, so none keeps a visibility
             ' left over from the other orientation.
-            Me.HighlightBar().Visibility = Windows.Visibility.Visible
-            Me.AccentBar().Visibility = Windows.Visibility.Visible
-            Me.DividerBar().Visibility = Windows.Visibility.Visible
-            Me.MarkerBar.Visibility = Windows.Visibility.Visible
-            Me.SeparatorBar().Visibility = Windows.Visibility.Collapsed
-            Me.ShadeBar().Visibility = Windows.Visibility.Collapsed
-            Me.BorderBar().Visibility = Windows.Visibility.Collapsed
-            Me.TrackBar.Visibility = Windows.Visibility.Collapsed
-            Me.BackdropBar().Visibility = Windows.Visibility.Visible
-            Me.ProgressBar().Visibility = Windows.Visibility.Visible
-            Me.LegendBar().Visibility = Windows.Visibility.Visible
+            Me.rectBalken1Vertp.Visibility = Windows.Visibility.Visible
+            Me.rectBalken1Hor1p.Visibility = Windows.Visibility.Visible
+            Me.rectBalken1Hor2p.Visibility = Windows.Visibility.Visible
+            Me.rectBalken1Hor3p.Visibility = Windows.Visibility.Visible
+            Me.rectBalken1Vertl.Visibility = Windows.Visibility.Collapsed
+            Me.rectBalken1Hor1l.Visibility = Windows.Visibility.Collapsed
+            Me.rectBalken1Hor2l.Visibility = Windows.Visibility.Collapsed
+            Me.rectBalken1Hor3l.Visibility = Windows.Visibility.Collapsed
+            Me._weekTwoBarVertPrimary.Visibility = Windows.Visibility.Visible
+            Me._weekTwoBarHor1Primary.Visibility = Windows.Visibility.Visible
+            Me._weekTwoBarHor2Primary.Visibility = Windows.Visibility.Visible
             Me._weekTwoBarHor3Primary.Visibility = Windows.Visibility.Visible
             Me._weekTwoBarVertLight.Visibility = Windows.Visibility.Collapsed
             Me._weekTwoBarHor1Light.Visibility = Windows.Visibility.Collapsed
@@ -314,7 +314,7 @@ Partial Public Class PivotWeek
             Me.weekFourBarVertPrimary.Visibility = Windows.Visibility.Visible
             Me.weekFourBarHor1Primary.Visibility = Windows.Visibility.Visible
             Me.weekFourBarHor2Primary.Visibility = Windows.Visibility.Visible
-            Me.ThursdayMarker.Visibility = Windows.Visibility.Visible
+            Me.weekFourBarHor3Primary.Visibility = Windows.Visibility.Visible
             Me.weekFourBarVertLight.Visibility = Windows.Visibility.Collapsed
             Me.weekFourBarHor1Light.Visibility = Windows.Visibility.Collapsed
             Me.weekFourBarHor2Light.Visibility = Windows.Visibility.Collapsed
@@ -329,7 +329,7 @@ Partial Public Class PivotWeek
             ' _expandedHeight, with _altContentWidth either way. No bar height is set here. The
             ' four bars sized in the portrait branch are all collapsed below, so their heights
             ' from portrait do not show.
-            If (Not _contentAltRowsToggled) Then
+            If (Not _weekOneLandscapeExpanded) Then
                 Me.ContentPanel1.Height = _compactHeight
                 Me.ContentPanel1.Width = _altContentWidth
             Else
@@ -337,15 +337,15 @@ Partial Public Class PivotWeek
                 Me.ContentPanel1.Width = _altContentWidth
             End If
 
-            If (Not _isSelectionChanged) Then
-                Me.ContentGrid().Height = _compactHeight
-                Me.ContentGrid().Width = _altContentWidth
+            If (Not _weekTwoLandscapeExpanded) Then
+                Me._weekTwoContent.Height = _compactHeight
+                Me._weekTwoContent.Width = _altContentWidth
             Else
-                Me.ContentGrid().Height = _expandedHeight
-                Me.ContentGrid().Width = _altContentWidth
+                Me._weekTwoContent.Height = _expandedHeight
+                Me._weekTwoContent.Width = _altContentWidth
             End If
 
-            If (Not _isEditMode) Then
+            If (Not _weekThreeLandscapeExpanded) Then
                 Me._weekThreeContent.Height = _compactHeight
                 Me._weekThreeContent.Width = _altContentWidth
             Else
@@ -353,7 +353,7 @@ Partial Public Class PivotWeek
                 Me._weekThreeContent.Width = _altContentWidth
             End If
 
-            If (Not _isFirstLoad) Then
+            If (Not _weekFourLandscapeExpanded) Then
                 Me._weekFourContent.Height = _compactHeight
                 Me._weekFourContent.Width = _altContentWidth
             Else
@@ -363,17 +363,17 @@ Partial Public Class PivotWeek
 
             ' This branch sets visibility before rebuilding the grids, while the portrait branch
             ' does it after. Both branches finish in the same state.
-            Me.HighlightBar().Visibility = Windows.Visibility.Collapsed
-            Me.AccentBar().Visibility = Windows.Visibility.Collapsed
-            Me.DividerBar().Visibility = Windows.Visibility.Collapsed
-            Me.MarkerBar.Visibility = Windows.Visibility.Collapsed
-            Me.SeparatorBar().Visibility = Windows.Visibility.Visible
-            Me.ShadeBar().Visibility = Windows.Visibility.Visible
-            Me.BorderBar().Visibility = Windows.Visibility.Visible
-            Me.TrackBar.Visibility = Windows.Visibility.Visible
-            Me.BackdropBar().Visibility = Windows.Visibility.Collapsed
-            Me.ProgressBar().Visibility = Windows.Visibility.Collapsed
-            Me.LegendBar().Visibility = Windows.Visibility.Collapsed
+            Me.rectBalken1Vertp.Visibility = Windows.Visibility.Collapsed
+            Me.rectBalken1Hor1p.Visibility = Windows.Visibility.Collapsed
+            Me.rectBalken1Hor2p.Visibility = Windows.Visibility.Collapsed
+            Me.rectBalken1Hor3p.Visibility = Windows.Visibility.Collapsed
+            Me.rectBalken1Vertl.Visibility = Windows.Visibility.Visible
+            Me.rectBalken1Hor1l.Visibility = Windows.Visibility.Visible
+            Me.rectBalken1Hor2l.Visibility = Windows.Visibility.Visible
+            Me.rectBalken1Hor3l.Visibility = Windows.Visibility.Visible
+            Me._weekTwoBarVertPrimary.Visibility = Windows.Visibility.Collapsed
+            Me._weekTwoBarHor1Primary.Visibility = Windows.Visibility.Collapsed
+            Me._weekTwoBarHor2Primary.Visibility = Windows.Visibility.Collapsed
             Me._weekTwoBarHor3Primary.Visibility = Windows.Visibility.Collapsed
             Me._weekTwoBarVertLight.Visibility = Windows.Visibility.Visible
             Me._weekTwoBarHor1Light.Visibility = Windows.Visibility.Visible
@@ -390,7 +390,7 @@ Partial Public Class PivotWeek
             Me.weekFourBarVertPrimary.Visibility = Windows.Visibility.Collapsed
             Me.weekFourBarHor1Primary.Visibility = Windows.Visibility.Collapsed
             Me.weekFourBarHor2Primary.Visibility = Windows.Visibility.Collapsed
-            Me.ThursdayMarker.Visibility = Windows.Visibility.Collapsed
+            Me.weekFourBarHor3Primary.Visibility = Windows.Visibility.Collapsed
             Me.weekFourBarVertLight.Visibility = Windows.Visibility.Visible
             Me.weekFourBarHor1Light.Visibility = Windows.Visibility.Visible
             Me.weekFourBarHor2Light.Visibility = Windows.Visibility.Visible
@@ -443,72 +443,72 @@ Partial Public Class PivotWeek
             Grid.SetColumn(Me.TagesTitel01, 0)
             Grid.SetRow(Me.TagesTitel02, 0)
             Grid.SetColumn(Me.TagesTitel02, 1)
-            Grid.SetRow(Me.HeaderLabel, 0)
-            Grid.SetColumn(Me.HeaderLabel, 2)
-            Grid.SetRow(Me.TitleLabel, 0)
-            Grid.SetColumn(Me.TitleLabel, 3)
-            Grid.SetRow(Me.DateLabel, 1)
-            Grid.SetColumn(Me.DateLabel, 0)
-            Grid.SetRow(Me.SummaryLabel, 1)
-            Grid.SetColumn(Me.SummaryLabel, 1)
-            Grid.SetRow(Me.CountLabel, 1)
-            Grid.SetColumn(Me.CountLabel, 2)
-            Grid.SetRow(Me.TodayLabel, 1)
-            Grid.SetColumn(Me.TodayLabel, 3)
+            Grid.SetRow(Me.TagesTitel03, 0)
+            Grid.SetColumn(Me.TagesTitel03, 2)
+            Grid.SetRow(Me.TagesTitel04, 0)
+            Grid.SetColumn(Me.TagesTitel04, 3)
+            Grid.SetRow(Me.TagesTitel05, 1)
+            Grid.SetColumn(Me.TagesTitel05, 0)
+            Grid.SetRow(Me.TagesTitel06, 1)
+            Grid.SetColumn(Me.TagesTitel06, 1)
+            Grid.SetRow(Me.TagesTitel07, 1)
+            Grid.SetColumn(Me.TagesTitel07, 2)
+            Grid.SetRow(Me.GridTitel91, 1)
+            Grid.SetColumn(Me.GridTitel91, 3)
             Grid.SetRow(Me.ListBox01, 0)
             Grid.SetColumn(Me.ListBox01, 0)
-            Grid.SetRow(Me.PrimaryList, 0)
-            Grid.SetColumn(Me.PrimaryList, 1)
-            Grid.SetRow(Me.ContentList, 0)
-            Grid.SetColumn(Me.ContentList, 2)
-            Grid.SetRow(Me.DayList, 0)
-            Grid.SetColumn(Me.DayList, 3)
-            Grid.SetRow(Me.WeekList, 1)
-            Grid.SetColumn(Me.WeekList, 0)
-            Grid.SetRow(Me.MonthList, 1)
-            Grid.SetColumn(Me.MonthList, 1)
-            Grid.SetRow(Me.YearList, 1)
-            Grid.SetColumn(Me.YearList, 2)
+            Grid.SetRow(Me.ListBox02, 0)
+            Grid.SetColumn(Me.ListBox02, 1)
+            Grid.SetRow(Me.ListBox03, 0)
+            Grid.SetColumn(Me.ListBox03, 2)
+            Grid.SetRow(Me.ListBox04, 0)
+            Grid.SetColumn(Me.ListBox04, 3)
+            Grid.SetRow(Me.ListBox05, 1)
+            Grid.SetColumn(Me.ListBox05, 0)
+            Grid.SetRow(Me.ListBox06, 1)
+            Grid.SetColumn(Me.ListBox06, 1)
+            Grid.SetRow(Me.ListBox07, 1)
+            Grid.SetColumn(Me.ListBox07, 2)
             ' The second panel gets the same four-by-two shape with its own definitions, and its
             ' items follow the same k \ 4, k Mod 4 placement.
-            Me.ContentGrid().ColumnDefinitions.Clear()
-            Me.ContentGrid().ColumnDefinitions.Add(cd5)
-            Me.ContentGrid().ColumnDefinitions.Add(cd6)
-            Me.ContentGrid().ColumnDefinitions.Add(cd7)
-            Me.ContentGrid().ColumnDefinitions.Add(cd8)
-            Me.ContentGrid().RowDefinitions.Clear()
-            Me.ContentGrid().RowDefinitions.Add(rd3)
-            Me.ContentGrid().RowDefinitions.Add(rd4)
-            Grid.SetRow(Me.HintLabel, 0)
-            Grid.SetColumn(Me.HintLabel, 0)
-            Grid.SetRow(Me.NoteLabel, 0)
-            Grid.SetColumn(Me.NoteLabel, 1)
-            Grid.SetRow(Me.RangeLabel, 0)
-            Grid.SetColumn(Me.RangeLabel, 2)
-            Grid.SetRow(Me.StatusLabel, 0)
-            Grid.SetColumn(Me.StatusLabel, 3)
-            Grid.SetRow(Me.FooterLabel, 1)
-            Grid.SetColumn(Me.FooterLabel, 0)
-            Grid.SetRow(Me.ErrorLabel, 1)
-            Grid.SetColumn(Me.ErrorLabel, 1)
-            Grid.SetRow(Me.ReminderLabel, 1)
-            Grid.SetColumn(Me.ReminderLabel, 2)
-            Grid.SetRow(Me.ActionLabel, 1)
-            Grid.SetColumn(Me.ActionLabel, 3)
-            Grid.SetRow(Me.ScrollList, 0)
-            Grid.SetColumn(Me.ScrollList, 0)
-            Grid.SetRow(Me.SwipeList, 0)
-            Grid.SetColumn(Me.SwipeList, 1)
-            Grid.SetRow(Me.FilterList, 0)
-            Grid.SetColumn(Me.FilterList, 2)
-            Grid.SetRow(Me.SortList, 0)
-            Grid.SetColumn(Me.SortList, 3)
-            Grid.SetRow(Me.GroupList, 1)
-            Grid.SetColumn(Me.GroupList, 0)
-            Grid.SetRow(Me.ViewList, 1)
-            Grid.SetColumn(Me.ViewList, 1)
-            Grid.SetRow(Me.ChoiceList, 1)
-            Grid.SetColumn(Me.ChoiceList, 2)
+            Me._weekTwoContent.ColumnDefinitions.Clear()
+            Me._weekTwoContent.ColumnDefinitions.Add(cd5)
+            Me._weekTwoContent.ColumnDefinitions.Add(cd6)
+            Me._weekTwoContent.ColumnDefinitions.Add(cd7)
+            Me._weekTwoContent.ColumnDefinitions.Add(cd8)
+            Me._weekTwoContent.RowDefinitions.Clear()
+            Me._weekTwoContent.RowDefinitions.Add(rd3)
+            Me._weekTwoContent.RowDefinitions.Add(rd4)
+            Grid.SetRow(Me._weekTwoDay1Title, 0)
+            Grid.SetColumn(Me._weekTwoDay1Title, 0)
+            Grid.SetRow(Me._weekTwoDay2Title, 0)
+            Grid.SetColumn(Me._weekTwoDay2Title, 1)
+            Grid.SetRow(Me._weekTwoDay3Title, 0)
+            Grid.SetColumn(Me._weekTwoDay3Title, 2)
+            Grid.SetRow(Me._weekTwoDay4Title, 0)
+            Grid.SetColumn(Me._weekTwoDay4Title, 3)
+            Grid.SetRow(Me._weekTwoDay5Title, 1)
+            Grid.SetColumn(Me._weekTwoDay5Title, 0)
+            Grid.SetRow(Me._weekTwoDay6Title, 1)
+            Grid.SetColumn(Me._weekTwoDay6Title, 1)
+            Grid.SetRow(Me._weekTwoDay7Title, 1)
+            Grid.SetColumn(Me._weekTwoDay7Title, 2)
+            Grid.SetRow(Me._weekTwoHeader, 1)
+            Grid.SetColumn(Me._weekTwoHeader, 3)
+            Grid.SetRow(Me._weekTwoDay1List, 0)
+            Grid.SetColumn(Me._weekTwoDay1List, 0)
+            Grid.SetRow(Me._weekTwoDay2List, 0)
+            Grid.SetColumn(Me._weekTwoDay2List, 1)
+            Grid.SetRow(Me._weekTwoDay3List, 0)
+            Grid.SetColumn(Me._weekTwoDay3List, 2)
+            Grid.SetRow(Me._weekTwoDay4List, 0)
+            Grid.SetColumn(Me._weekTwoDay4List, 3)
+            Grid.SetRow(Me._weekTwoDay5List, 1)
+            Grid.SetColumn(Me._weekTwoDay5List, 0)
+            Grid.SetRow(Me._weekTwoDay6List, 1)
+            Grid.SetColumn(Me._weekTwoDay6List, 1)
+            Grid.SetRow(Me._weekTwoDay7List, 1)
+            Grid.SetColumn(Me._weekTwoDay7List, 2)
             Me._weekThreeContent.ColumnDefinitions.Clear()
             Me._weekThreeContent.ColumnDefinitions.Add(cd9)
             Me._weekThreeContent.ColumnDefinitions.Add(cd10)
@@ -589,10 +589,10 @@ Partial Public Class PivotWeek
 
             ' These are the same four labels as in portrait, now given the landscape texts.
             ' Without this step they would keep the texts set by the last portrait pass.
-            Me.TodayLabel().Text = _fridayText
-            Me.ActionLabel().Text = _saturdayText
-            Me._weekThreeHeader.Text = _sundayText
-            Me.weekFourHeader.Text = _weekTitle
+            Me.GridTitel91.Text = _weekOneLandscapeHeaderText
+            Me._weekTwoHeader.Text = _weekTwoLandscapeHeaderText
+            Me._weekThreeHeader.Text = _weekThreeLandscapeHeaderText
+            Me.weekFourHeader.Text = _weekFourLandscapeHeaderText
         End If
     End Sub
 

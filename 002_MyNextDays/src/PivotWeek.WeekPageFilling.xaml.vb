@@ -76,7 +76,7 @@ Partial Public Class PivotWeek
                         lb.Items.Clear()
                     Next
                 Case 1
-                    For Each component In ContentGrid.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
+                    For Each component In _weekTwoContent.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
                         Dim lb As ListBox = CType(component, ListBox)
                         lb.Items.Clear()
                     Next
@@ -111,7 +111,7 @@ Partial Public Class PivotWeek
                             lb.Items.Clear()
                         Next
                     Case 1
-                        For Each component In ContentGrid.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
+                        For Each component In _weekTwoContent.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
                             Dim lb As ListBox = CType(component, ListBox)
                             lb.Items.Clear()
                         Next
@@ -138,7 +138,7 @@ Partial Public Class PivotWeek
                             lb.Items.Clear()
                         Next
                     Case 1
-                        For Each component In ContentGrid.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
+                        For Each component In _weekTwoContent.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
                             Dim lb As ListBox = CType(component, ListBox)
                             lb.Items.Clear()
                         Next
@@ -191,21 +191,21 @@ Partial Public Class PivotWeek
                         i0 = MainPage.curWeek * 7 - 1
                         Dim datstart As String = StartDatum.AddDays(i).ToString(ResourceVault.ReadEmbeddedString(34678), CultureInfo.CurrentCulture)
                         Dim datend As String = StartDatum.AddDays(i0).ToString(ResourceVault.ReadEmbeddedString(34684), CultureInfo.CurrentCulture)
-                        _mondayText = _cultureTitle & ResourceVault.ReadEmbeddedString(34690) & datstart & ResourceVault.ReadEmbeddedString(34698) & datend
-                        _fridayText = _cultureTitle & ResourceVault.ReadEmbeddedString(34708) & datstart & ResourceVault.ReadEmbeddedString(34716) & datend
+                        _weekOnePortraitHeaderText = _cultureTitle & ResourceVault.ReadEmbeddedString(34690) & datstart & ResourceVault.ReadEmbeddedString(34698) & datend
+                        _weekOneLandscapeHeaderText = _cultureTitle & ResourceVault.ReadEmbeddedString(34708) & datstart & ResourceVault.ReadEmbeddedString(34716) & datend
                         ' The week number is taken from the week's last day, minus one.
                         ' Substring(4, 2) keeps the fifth and sixth characters of its text, so
                         ' the number must print with at least six characters or Substring
                         ' throws.
                         Dim week As Integer = GetIsoWeek(StartDatum.AddDays(i0)) - 1
-                        _mondayText = _mondayText & ResourceVault.ReadEmbeddedString(34736) & week.ToString.Substring(4, 2)
-                        _fridayText = _fridayText & ResourceVault.ReadEmbeddedString(34748) & week.ToString.Substring(4, 2)
+                        _weekOnePortraitHeaderText = _weekOnePortraitHeaderText & ResourceVault.ReadEmbeddedString(34736) & week.ToString.Substring(4, 2)
+                        _weekOneLandscapeHeaderText = _weekOneLandscapeHeaderText & ResourceVault.ReadEmbeddedString(34748) & week.ToString.Substring(4, 2)
                         ' Both headings are built every time, and _layoutPhase only picks
                         ' which one is shown.
                         If _layoutPhase = 0 Then
-                            lblTag.Text = _mondayText
+                            lblTag.Text = _weekOnePortraitHeaderText
                         Else
-                            lblTag.Text = _fridayText
+                            lblTag.Text = _weekOneLandscapeHeaderText
                         End If
                     End If
                 Next
@@ -213,11 +213,11 @@ Partial Public Class PivotWeek
                 'Farben der Tage einstellen
                 TagesTitel01.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34760)), Brush) '1
                 TagesTitel02.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34796)), Brush) '2
-                HeaderLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34832)), Brush) '3
-                TitleLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34868)), Brush) '4
-                DateLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34904)), Brush) '5
-                SummaryLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34940)), Brush) '6
-                CountLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34976)), Brush) '7
+                TagesTitel03.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34832)), Brush) '3
+                TagesTitel04.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34868)), Brush) '4
+                TagesTitel05.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34904)), Brush) '5
+                TagesTitel06.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34940)), Brush) '6
+                TagesTitel07.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(34976)), Brush) '7
 
                 ' All seven titles were just reset to their theme brushes, which clears any
                 ' highlight left from an earlier week before today is marked again. The lower
@@ -241,15 +241,15 @@ Partial Public Class PivotWeek
                         Case DayOfWeek.Tuesday
                             TagesTitel02.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Wednesday
-                            HeaderLabel().Foreground = MainPage.colormagenta
+                            TagesTitel03.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Thursday
-                            TitleLabel().Foreground = MainPage.colormagenta
+                            TagesTitel04.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Friday
-                            DateLabel().Foreground = MainPage.colormagenta
+                            TagesTitel05.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Saturday
-                            SummaryLabel().Foreground = MainPage.colormagenta
+                            TagesTitel06.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Sunday
-                            CountLabel().Foreground = MainPage.colormagenta
+                            TagesTitel07.Foreground = MainPage.colormagenta
                     End Select
                 End If
 
@@ -290,12 +290,12 @@ Partial Public Class PivotWeek
                             End If
                         Next
                     End If
-                    ' A private appointment never shows its subject; _dateFormat is shown in
-                    ' its place. _monthLabel carries this text into every layout below.
+                    ' A private appointment never shows its subject; _privateSubjectText is shown in
+                    ' its place. _subjectText carries this text into every layout below.
                     If ersterTermin.IsPrivate Then
-                        _monthLabel = _dateFormat
+                        _subjectText = _privateSubjectText
                     Else
-                        _monthLabel = ersterTermin.Subject
+                        _subjectText = ersterTermin.Subject
                     End If
 
                     ' An appointment is kept if it starts no later than the day after the week
@@ -339,7 +339,7 @@ Partial Public Class PivotWeek
                                     ' appointment lasting exactly one day also comes here and
                                     ' shows only in its start column.
                                     If deltaTo = 1 And ersterTermin.IsAllDayEvent Or _isDataLoaded Then
-                                        dum_varItem = ResourceVault.ReadEmbeddedString(35012) & _monthLabel
+                                        dum_varItem = ResourceVault.ReadEmbeddedString(35012) & _subjectText
                                         ' FromDate and ToDate are whole numbers, so converting
                                         ' them to the Integer loop variable loses nothing.
                                         For jjj = FromDate To ToDate - 1
@@ -398,7 +398,7 @@ Partial Public Class PivotWeek
                                     ' dum_varItem adds the label after it.
                                     dum_varItem = ersterTermin.StartTime.ToString(ResourceVault.ReadEmbeddedString(35074)) & ResourceVault.ReadEmbeddedString(35080) & ersterTermin.EndTime.ToString(ResourceVault.ReadEmbeddedString(35086))
                                     endtxt = dum_varItem
-                                    dum_varItem = dum_varItem & ResourceVault.ReadEmbeddedString(35092) & _monthLabel
+                                    dum_varItem = dum_varItem & ResourceVault.ReadEmbeddedString(35092) & _subjectText
                                 End If
 
                                 ' Each list box's Tag must be numeric text giving its column,
@@ -456,7 +456,7 @@ Partial Public Class PivotWeek
                                             End With
 
                                             With txtBlockText
-                                                .Text = _monthLabel
+                                                .Text = _subjectText
                                                 .TextWrapping = TextWrapping.Wrap
                                                 .FontSize = MainPage.Weekfontsize
                                             End With
@@ -531,7 +531,7 @@ Partial Public Class PivotWeek
                                             itemGrid.Children.Add(txtBlockText2)
 
                                             With txtBlockText1
-                                                .Text = _monthLabel
+                                                .Text = _subjectText
                                                 .TextWrapping = TextWrapping.Wrap
                                                 .FontSize = MainPage.Weekfontsize
                                             End With
@@ -594,7 +594,7 @@ Partial Public Class PivotWeek
                                             itemGrid.Children.Add(txtBlockText2)
 
                                             With txtBlockText1
-                                                .Text = _monthLabel
+                                                .Text = _subjectText
                                                 .TextWrapping = TextWrapping.Wrap
                                                 .FontSize = MainPage.Weekfontsize
                                             End With
@@ -659,7 +659,7 @@ Partial Public Class PivotWeek
                         Exit For
                     End If
                 Next
-            ' Page 1 repeats the steps of page 0 against ContentGrid, with i1 as its counter
+            ' Page 1 repeats the steps of page 0 against _weekTwoContent, with i1 as its counter
             ' and list box tags offset by 7. The rules noted on page 0 hold here too.
             Case 1
                 Dim days() As Boolean
@@ -667,7 +667,7 @@ Partial Public Class PivotWeek
                 Dim myStart As Double
                 Dim istHeute As Boolean
 
-                For Each component In ContentGrid.Children.Where(AddressOf IsTextBlock).Select(AddressOf AsUIElement)
+                For Each component In _weekTwoContent.Children.Where(AddressOf IsTextBlock).Select(AddressOf AsUIElement)
                     i1 = i1 + 1
                     Dim lblTag As TextBlock = CType(component, TextBlock)
                     If i1 <= 7 Then
@@ -680,26 +680,26 @@ Partial Public Class PivotWeek
                         i0 = MainPage.curWeek * 7 - 1
                         Dim datstart As String = StartDatum.AddDays(i1).ToString(ResourceVault.ReadEmbeddedString(35128), CultureInfo.CurrentCulture)
                         Dim datend As String = StartDatum.AddDays(i0).ToString(ResourceVault.ReadEmbeddedString(35134), CultureInfo.CurrentCulture)
-                        _tuesdayText = _cultureTitle & ResourceVault.ReadEmbeddedString(35140) & datstart & ResourceVault.ReadEmbeddedString(35148) & datend
-                        _saturdayText = _cultureTitle & ResourceVault.ReadEmbeddedString(35158) & datstart & ResourceVault.ReadEmbeddedString(35166) & datend
+                        _weekTwoPortraitHeaderText = _cultureTitle & ResourceVault.ReadEmbeddedString(35140) & datstart & ResourceVault.ReadEmbeddedString(35148) & datend
+                        _weekTwoLandscapeHeaderText = _cultureTitle & ResourceVault.ReadEmbeddedString(35158) & datstart & ResourceVault.ReadEmbeddedString(35166) & datend
                         Dim week As Integer = GetIsoWeek(StartDatum.AddDays(i0)) - 1
-                        _tuesdayText = _tuesdayText & ResourceVault.ReadEmbeddedString(35186) & week.ToString.Substring(4, 2)
-                        _saturdayText = _saturdayText & ResourceVault.ReadEmbeddedString(35198) & week.ToString.Substring(4, 2)
+                        _weekTwoPortraitHeaderText = _weekTwoPortraitHeaderText & ResourceVault.ReadEmbeddedString(35186) & week.ToString.Substring(4, 2)
+                        _weekTwoLandscapeHeaderText = _weekTwoLandscapeHeaderText & ResourceVault.ReadEmbeddedString(35198) & week.ToString.Substring(4, 2)
                         If _layoutPhase = 0 Then
-                            lblTag.Text = _tuesdayText
+                            lblTag.Text = _weekTwoPortraitHeaderText
                         Else
-                            lblTag.Text = _saturdayText
+                            lblTag.Text = _weekTwoLandscapeHeaderText
                         End If
                     End If
                 Next
                 'Farben der Tage einstellen
-                HintLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35210)), Brush) '1
-                NoteLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35246)), Brush) '2
-                RangeLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35282)), Brush) '3
-                StatusLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35318)), Brush) '4
-                FooterLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35354)), Brush) '5
-                ErrorLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35390)), Brush) '6
-                ReminderLabel().Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35426)), Brush) '7
+                _weekTwoDay1Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35210)), Brush) '1
+                _weekTwoDay2Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35246)), Brush) '2
+                _weekTwoDay3Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35282)), Brush) '3
+                _weekTwoDay4Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35318)), Brush) '4
+                _weekTwoDay5Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35354)), Brush) '5
+                _weekTwoDay6Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35390)), Brush) '6
+                _weekTwoDay7Title.Foreground = CType(Application.Current.Resources(ResourceVault.ReadEmbeddedString(35426)), Brush) '7
 
                 i0 = MainPage.curWeek * 7
                 ' As on page 0, i1 holds the week's first-day offset only because the heading
@@ -714,19 +714,19 @@ Partial Public Class PivotWeek
                 If istHeute Then
                     Select Case day
                         Case DayOfWeek.Monday
-                            HintLabel().Foreground = MainPage.colormagenta
+                            _weekTwoDay1Title.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Tuesday
-                            NoteLabel().Foreground = MainPage.colormagenta
+                            _weekTwoDay2Title.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Wednesday
-                            RangeLabel().Foreground = MainPage.colormagenta
+                            _weekTwoDay3Title.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Thursday
-                            StatusLabel().Foreground = MainPage.colormagenta
+                            _weekTwoDay4Title.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Friday
-                            FooterLabel().Foreground = MainPage.colormagenta
+                            _weekTwoDay5Title.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Saturday
-                            ErrorLabel().Foreground = MainPage.colormagenta
+                            _weekTwoDay6Title.Foreground = MainPage.colormagenta
                         Case DayOfWeek.Sunday
-                            ReminderLabel().Foreground = MainPage.colormagenta
+                            _weekTwoDay7Title.Foreground = MainPage.colormagenta
                     End Select
                 End If
 
@@ -753,9 +753,9 @@ Partial Public Class PivotWeek
                         Next
                     End If
                     If ersterTermin.IsPrivate Then
-                        _monthLabel = _dateFormat
+                        _subjectText = _privateSubjectText
                     Else
-                        _monthLabel = ersterTermin.Subject
+                        _subjectText = ersterTermin.Subject
                     End If
 
                     If FromDate <= myStart + 7 Then
@@ -784,7 +784,7 @@ Partial Public Class PivotWeek
                                     ' This reads as (deltaTo = 1 And IsAllDayEvent) Or
                                     ' _isDataLoaded, the same as on page 0.
                                     If deltaTo = 1 And ersterTermin.IsAllDayEvent Or _isDataLoaded Then
-                                        dum_varItem = ResourceVault.ReadEmbeddedString(35462) & _monthLabel
+                                        dum_varItem = ResourceVault.ReadEmbeddedString(35462) & _subjectText
                                         For jjj = FromDate To ToDate - 1
                                             i1 = CInt(jjj - myStart + 1)
                                             If i1 > 0 And i1 <= 7 Then
@@ -820,10 +820,10 @@ Partial Public Class PivotWeek
                                     days(CInt(FromDate - myStart + 1)) = True
                                     dum_varItem = ersterTermin.StartTime.ToString(ResourceVault.ReadEmbeddedString(35524)) & ResourceVault.ReadEmbeddedString(35530) & ersterTermin.EndTime.ToString(ResourceVault.ReadEmbeddedString(35536))
                                     endtxt = dum_varItem
-                                    dum_varItem = dum_varItem & ResourceVault.ReadEmbeddedString(35542) & _monthLabel
+                                    dum_varItem = dum_varItem & ResourceVault.ReadEmbeddedString(35542) & _subjectText
                                 End If
 
-                                For Each dayListBox As ListBox In ContentGrid.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
+                                For Each dayListBox As ListBox In _weekTwoContent.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
                                     ' Subtracting 7 maps this page's tags onto columns 1..7,
                                     ' so its list boxes must carry tags 8 to 14.
                                     i0 = Integer.Parse(CStr(dayListBox.Tag)) - 7
@@ -863,7 +863,7 @@ Partial Public Class PivotWeek
                                             End With
 
                                             With txtBlockText
-                                                .Text = _monthLabel
+                                                .Text = _subjectText
                                                 .TextWrapping = TextWrapping.Wrap
                                                 .FontSize = MainPage.Weekfontsize
                                             End With
@@ -926,7 +926,7 @@ Partial Public Class PivotWeek
                                             itemGrid.Children.Add(txtBlockText2)
 
                                             With txtBlockText1
-                                                .Text = _monthLabel
+                                                .Text = _subjectText
                                                 .TextWrapping = TextWrapping.Wrap
                                                 .FontSize = MainPage.Weekfontsize
                                             End With
@@ -989,7 +989,7 @@ Partial Public Class PivotWeek
                                             itemGrid.Children.Add(txtBlockText2)
 
                                             With txtBlockText1
-                                                .Text = _monthLabel
+                                                .Text = _subjectText
                                                 .TextWrapping = TextWrapping.Wrap
                                                 .FontSize = MainPage.Weekfontsize
                                             End With
@@ -1063,15 +1063,15 @@ Partial Public Class PivotWeek
                         i0 = MainPage.curWeek * 7 - 1
                         Dim datstart As String = StartDatum.AddDays(i2).ToString(ResourceVault.ReadEmbeddedString(35578), CultureInfo.CurrentCulture)
                         Dim datend As String = StartDatum.AddDays(i0).ToString(ResourceVault.ReadEmbeddedString(35584), CultureInfo.CurrentCulture)
-                        _wednesdayText = _cultureTitle & ResourceVault.ReadEmbeddedString(35590) & datstart & ResourceVault.ReadEmbeddedString(35598) & datend
-                        _sundayText = _cultureTitle & ResourceVault.ReadEmbeddedString(35608) & datstart & ResourceVault.ReadEmbeddedString(35616) & datend
+                        _weekThreePortraitHeaderText = _cultureTitle & ResourceVault.ReadEmbeddedString(35590) & datstart & ResourceVault.ReadEmbeddedString(35598) & datend
+                        _weekThreeLandscapeHeaderText = _cultureTitle & ResourceVault.ReadEmbeddedString(35608) & datstart & ResourceVault.ReadEmbeddedString(35616) & datend
                         Dim week As Integer = GetIsoWeek(StartDatum.AddDays(i0)) - 1
-                        _wednesdayText = _wednesdayText & ResourceVault.ReadEmbeddedString(35636) & week.ToString.Substring(4, 2)
-                        _sundayText = _sundayText & ResourceVault.ReadEmbeddedString(35648) & week.ToString.Substring(4, 2)
+                        _weekThreePortraitHeaderText = _weekThreePortraitHeaderText & ResourceVault.ReadEmbeddedString(35636) & week.ToString.Substring(4, 2)
+                        _weekThreeLandscapeHeaderText = _weekThreeLandscapeHeaderText & ResourceVault.ReadEmbeddedString(35648) & week.ToString.Substring(4, 2)
                         If _layoutPhase = 0 Then
-                            lblTag.Text = _wednesdayText
+                            lblTag.Text = _weekThreePortraitHeaderText
                         Else
-                            lblTag.Text = _sundayText
+                            lblTag.Text = _weekThreeLandscapeHeaderText
                         End If
                     End If
                 Next
@@ -1136,9 +1136,9 @@ Partial Public Class PivotWeek
                         Next
                     End If
                     If ersterTermin.IsPrivate Then
-                        _monthLabel = _dateFormat
+                        _subjectText = _privateSubjectText
                     Else
-                        _monthLabel = ersterTermin.Subject
+                        _subjectText = ersterTermin.Subject
                     End If
 
                     If FromDate <= myStart + 7 Then
@@ -1159,7 +1159,7 @@ Partial Public Class PivotWeek
                                     ' This reads as (deltaTo = 1 And IsAllDayEvent) Or
                                     ' _isDataLoaded.
                                     If deltaTo = 1 And ersterTermin.IsAllDayEvent Or _isDataLoaded Then
-                                        dum_varItem = ResourceVault.ReadEmbeddedString(35912) & _monthLabel
+                                        dum_varItem = ResourceVault.ReadEmbeddedString(35912) & _subjectText
                                         For jjj = FromDate To ToDate - 1
                                             i2 = CInt(jjj - myStart + 1)
                                             If i2 > 0 And i2 <= 7 Then
@@ -1195,7 +1195,7 @@ Partial Public Class PivotWeek
                                     days(CInt(FromDate - myStart + 1)) = True
                                     dum_varItem = ersterTermin.StartTime.ToString(ResourceVault.ReadEmbeddedString(35974)) & ResourceVault.ReadEmbeddedString(35980) & ersterTermin.EndTime.ToString(ResourceVault.ReadEmbeddedString(35986))
                                     endtxt = dum_varItem
-                                    dum_varItem = dum_varItem & ResourceVault.ReadEmbeddedString(35992) & _monthLabel
+                                    dum_varItem = dum_varItem & ResourceVault.ReadEmbeddedString(35992) & _subjectText
                                 End If
 
                                 For Each dayListBox As ListBox In _weekThreeContent.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
@@ -1235,7 +1235,7 @@ Partial Public Class PivotWeek
                                             End With
 
                                             With txtBlockText
-                                                .Text = _monthLabel
+                                                .Text = _subjectText
                                                 .TextWrapping = TextWrapping.Wrap
                                                 .FontSize = MainPage.Weekfontsize
                                             End With
@@ -1297,7 +1297,7 @@ Partial Public Class PivotWeek
                                             itemGrid.Children.Add(txtBlockText2)
 
                                             With txtBlockText1
-                                                .Text = _monthLabel
+                                                .Text = _subjectText
                                                 .TextWrapping = TextWrapping.Wrap
                                                 .FontSize = MainPage.Weekfontsize
                                             End With
@@ -1360,7 +1360,7 @@ Partial Public Class PivotWeek
 
 
                                             With txtBlockText1
-                                                .Text = _monthLabel
+                                                .Text = _subjectText
                                                 .TextWrapping = TextWrapping.Wrap
                                                 .FontSize = MainPage.Weekfontsize
                                             End With
@@ -1437,15 +1437,15 @@ Partial Public Class PivotWeek
 
                         Dim datstart As String = StartDatum.AddDays(i3).ToString(ResourceVault.ReadEmbeddedString(36028), CultureInfo.CurrentCulture)
                         Dim datend As String = StartDatum.AddDays(i0).ToString(ResourceVault.ReadEmbeddedString(36034), CultureInfo.CurrentCulture)
-                        _thursdayText = _cultureTitle & ResourceVault.ReadEmbeddedString(36040) & datstart & ResourceVault.ReadEmbeddedString(36048) & datend
-                        _weekTitle = _cultureTitle & ResourceVault.ReadEmbeddedString(36058) & datstart & ResourceVault.ReadEmbeddedString(36066) & datend
+                        _weekFourPortraitHeaderText = _cultureTitle & ResourceVault.ReadEmbeddedString(36040) & datstart & ResourceVault.ReadEmbeddedString(36048) & datend
+                        _weekFourLandscapeHeaderText = _cultureTitle & ResourceVault.ReadEmbeddedString(36058) & datstart & ResourceVault.ReadEmbeddedString(36066) & datend
                         Dim week As Integer = GetIsoWeek(StartDatum.AddDays(i0)) - 1
-                        _thursdayText = _thursdayText & ResourceVault.ReadEmbeddedString(36086) & week.ToString.Substring(4, 2)
-                        _weekTitle = _weekTitle & ResourceVault.ReadEmbeddedString(36098) & week.ToString.Substring(4, 2)
+                        _weekFourPortraitHeaderText = _weekFourPortraitHeaderText & ResourceVault.ReadEmbeddedString(36086) & week.ToString.Substring(4, 2)
+                        _weekFourLandscapeHeaderText = _weekFourLandscapeHeaderText & ResourceVault.ReadEmbeddedString(36098) & week.ToString.Substring(4, 2)
                         If _layoutPhase = 0 Then
-                            lblTag.Text = _thursdayText
+                            lblTag.Text = _weekFourPortraitHeaderText
                         Else
-                            lblTag.Text = _weekTitle
+                            lblTag.Text = _weekFourLandscapeHeaderText
                         End If
                     End If
                 Next
@@ -1511,9 +1511,9 @@ Partial Public Class PivotWeek
                         Next
                     End If
                     If ersterTermin.IsPrivate Then
-                        _monthLabel = _dateFormat
+                        _subjectText = _privateSubjectText
                     Else
-                        _monthLabel = ersterTermin.Subject
+                        _subjectText = ersterTermin.Subject
                     End If
 
                     If FromDate <= myStart + 7 Then
@@ -1537,7 +1537,7 @@ Partial Public Class PivotWeek
                                     ' This reads as (deltaTo = 1 And IsAllDayEvent) Or
                                     ' _isDataLoaded.
                                     If deltaTo = 1 And ersterTermin.IsAllDayEvent Or _isDataLoaded Then
-                                        dum_varItem = ResourceVault.ReadEmbeddedString(36362) & _monthLabel
+                                        dum_varItem = ResourceVault.ReadEmbeddedString(36362) & _subjectText
                                         For jjj = FromDate To ToDate - 1
                                             i3 = CInt(jjj - myStart + 1)
                                             If i3 > 0 And i3 <= 7 Then
@@ -1573,7 +1573,7 @@ Partial Public Class PivotWeek
                                     days(CInt(FromDate - myStart + 1)) = True
                                     dum_varItem = ersterTermin.StartTime.ToString(ResourceVault.ReadEmbeddedString(36424)) & ResourceVault.ReadEmbeddedString(36430) & ersterTermin.EndTime.ToString(ResourceVault.ReadEmbeddedString(36436))
                                     endtxt = dum_varItem
-                                    dum_varItem = dum_varItem & ResourceVault.ReadEmbeddedString(36442) & _monthLabel
+                                    dum_varItem = dum_varItem & ResourceVault.ReadEmbeddedString(36442) & _subjectText
                                 End If
 
                                 For Each dayListBox As ListBox In _weekFourContent.Children.Where(AddressOf IsListBox).Select(AddressOf AsUIElement)
@@ -1614,7 +1614,7 @@ Partial Public Class PivotWeek
                                             End With
 
                                             With txtBlockText
-                                                .Text = _monthLabel
+                                                .Text = _subjectText
                                                 .TextWrapping = TextWrapping.Wrap
                                                 .FontSize = MainPage.Weekfontsize
                                             End With
@@ -1677,7 +1677,7 @@ Partial Public Class PivotWeek
                                             itemGrid.Children.Add(txtBlockText2)
 
                                             With txtBlockText1
-                                                .Text = _monthLabel
+                                                .Text = _subjectText
                                                 .TextWrapping = TextWrapping.Wrap
                                                 .FontSize = MainPage.Weekfontsize
                                             End With
@@ -1741,7 +1741,7 @@ Partial Public Class PivotWeek
                                             itemGrid.Children.Add(txtBlockText2)
 
                                             With txtBlockText1
-                                                .Text = _monthLabel
+                                                .Text = _subjectText
                                                 .TextWrapping = TextWrapping.Wrap
                                                 .FontSize = MainPage.Weekfontsize
                                             End With

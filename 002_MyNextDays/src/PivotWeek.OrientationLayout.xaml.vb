@@ -24,16 +24,16 @@ Partial Public Class PivotWeek
             _layoutPhase = 0
 
             ' Each panel has its own flag. When the flag is False, the panel and its bar take
-            ' _collapsedHeight; when it is True, they take _initialHeight. The width is
+            ' _collapsedHeight; when it is True, they take _portraitExpandedHeight. The width is
             ' _contentWidth either way. The bar height is kept equal to its panel's height.
             If (Not _weekOnePortraitExpanded) Then
                 Me.ContentPanel1.Height = _collapsedHeight
                 Me.ContentPanel1.Width = _contentWidth
                 Me.rectBalken1Vertp.Height = _collapsedHeight
             Else
-                Me.ContentPanel1.Height = _initialHeight
+                Me.ContentPanel1.Height = _portraitExpandedHeight
                 Me.ContentPanel1.Width = _contentWidth
-                Me.rectBalken1Vertp.Height = _initialHeight
+                Me.rectBalken1Vertp.Height = _portraitExpandedHeight
             End If
 
             ' Same rule for the second panel, whose bar is _weekTwoBarVertPrimary.
@@ -42,9 +42,9 @@ Partial Public Class PivotWeek
                 Me._weekTwoContent.Width = _contentWidth
                 Me._weekTwoBarVertPrimary.Height = _collapsedHeight
             Else
-                Me._weekTwoContent.Height = _initialHeight
+                Me._weekTwoContent.Height = _portraitExpandedHeight
                 Me._weekTwoContent.Width = _contentWidth
-                Me._weekTwoBarVertPrimary.Height = _initialHeight
+                Me._weekTwoBarVertPrimary.Height = _portraitExpandedHeight
             End If
 
             ' Same rule for the third panel, whose bar is _weekThreeBarVertPrimary.
@@ -53,9 +53,9 @@ Partial Public Class PivotWeek
                 Me._weekThreeContent.Width = _contentWidth
                 Me._weekThreeBarVertPrimary.Height = _collapsedHeight
             Else
-                Me._weekThreeContent.Height = _initialHeight
+                Me._weekThreeContent.Height = _portraitExpandedHeight
                 Me._weekThreeContent.Width = _contentWidth
-                Me._weekThreeBarVertPrimary.Height = _initialHeight
+                Me._weekThreeBarVertPrimary.Height = _portraitExpandedHeight
             End If
 
             ' Same rule for the fourth panel, whose bar is weekFourBarVertPrimary.
@@ -64,9 +64,9 @@ Partial Public Class PivotWeek
                 Me._weekFourContent.Width = _contentWidth
                 Me.weekFourBarVertPrimary.Height = _collapsedHeight
             Else
-                Me._weekFourContent.Height = _initialHeight
+                Me._weekFourContent.Height = _portraitExpandedHeight
                 Me._weekFourContent.Width = _contentWidth
-                Me.weekFourBarVertPrimary.Height = _initialHeight
+                Me.weekFourBarVertPrimary.Height = _portraitExpandedHeight
             End If
 
             '' On attribue sa position dans la grille à chaque élément

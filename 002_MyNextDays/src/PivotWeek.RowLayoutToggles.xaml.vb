@@ -30,11 +30,11 @@ Partial Public Class PivotWeek
             ' Width is the same in both branches, so a tap changes only heights. The width changes
             ' only when _layoutPhase changes.
             If _weekOnePortraitExpanded = False Then
-                ContentPanel1.Height = _initialHeight
+                ContentPanel1.Height = _portraitExpandedHeight
                 ContentPanel1.Width = _contentWidth
-                rectBalken1Vertp.Height = _initialHeight
+                rectBalken1Vertp.Height = _portraitExpandedHeight
                 For Each rd As RowDefinition In ContentPanel1.RowDefinitions
-                    rd.Height = New GridLength(_initialRowHeight)
+                    rd.Height = New GridLength(_portraitExpandedRowHeight)
                 Next
                 _weekOnePortraitExpanded = True
             Else
@@ -60,7 +60,7 @@ Partial Public Class PivotWeek
                 rectBalken1Hor2l.Height = _expandedHeight
                 rectBalken1Hor1p.Height = _expandedHeight
                 For Each rd As RowDefinition In ContentPanel1.RowDefinitions
-                    rd.Height = New GridLength(_middleRowHeight)
+                    rd.Height = New GridLength(_landscapeExpandedRowHeight)
                 Next
                 _weekOneLandscapeExpanded = True
             Else
@@ -70,7 +70,7 @@ Partial Public Class PivotWeek
                 rectBalken1Hor2l.Height = _compactHeight
                 rectBalken1Hor1p.Height = _compactHeight
                 For Each rd As RowDefinition In ContentPanel1.RowDefinitions
-                    rd.Height = New GridLength(_lastRowHeight)
+                    rd.Height = New GridLength(_landscapeCompactRowHeight)
                 Next
                 _weekOneLandscapeExpanded = False
             End If
@@ -98,11 +98,11 @@ Partial Public Class PivotWeek
             _weekTwoContent.RowDefinitions.Add(rowDef4)
 
             If _weekTwoPortraitExpanded = False Then
-                _weekTwoContent.Height = _initialHeight
+                _weekTwoContent.Height = _portraitExpandedHeight
                 _weekTwoContent.Width = _contentWidth
-                _weekTwoBarVertPrimary.Height = _initialHeight
+                _weekTwoBarVertPrimary.Height = _portraitExpandedHeight
                 For Each rd As RowDefinition In _weekTwoContent.RowDefinitions
-                    rd.Height = New GridLength(_initialRowHeight)
+                    rd.Height = New GridLength(_portraitExpandedRowHeight)
                 Next
                 _weekTwoPortraitExpanded = True
             Else
@@ -122,7 +122,7 @@ Partial Public Class PivotWeek
                 _weekTwoBarHor2Light.Height = _expandedHeight
                 _weekTwoBarHor3Light.Height = _expandedHeight
                 For Each rd As RowDefinition In _weekTwoContent.RowDefinitions
-                    rd.Height = New GridLength(_middleRowHeight)
+                    rd.Height = New GridLength(_landscapeExpandedRowHeight)
                 Next
                 _weekTwoLandscapeExpanded = True
             Else
@@ -132,7 +132,7 @@ Partial Public Class PivotWeek
                 _weekTwoBarHor2Light.Height = _compactHeight
                 _weekTwoBarHor3Light.Height = _compactHeight
                 For Each rd As RowDefinition In _weekTwoContent.RowDefinitions
-                    rd.Height = New GridLength(_lastRowHeight)
+                    rd.Height = New GridLength(_landscapeCompactRowHeight)
                 Next
                 _weekTwoLandscapeExpanded = False
             End If
@@ -162,11 +162,11 @@ Partial Public Class PivotWeek
             _weekThreeContent.RowDefinitions.Add(rowDef4)
 
             If _weekThreePortraitExpanded = False Then
-                _weekThreeContent.Height = _initialHeight
+                _weekThreeContent.Height = _portraitExpandedHeight
                 _weekThreeContent.Width = _contentWidth
-                _weekThreeBarVertPrimary.Height = _initialHeight
+                _weekThreeBarVertPrimary.Height = _portraitExpandedHeight
                 For Each rd As RowDefinition In _weekThreeContent.RowDefinitions
-                    rd.Height = New GridLength(_initialRowHeight)
+                    rd.Height = New GridLength(_portraitExpandedRowHeight)
                 Next
                 _weekThreePortraitExpanded = True
             Else
@@ -186,7 +186,7 @@ Partial Public Class PivotWeek
                 _weekThreeBarHor2Light.Height = _expandedHeight
                 _weekThreeBarHor3Light.Height = _expandedHeight
                 For Each rd As RowDefinition In _weekThreeContent.RowDefinitions
-                    rd.Height = New GridLength(_middleRowHeight)
+                    rd.Height = New GridLength(_landscapeExpandedRowHeight)
                 Next
                 _weekThreeLandscapeExpanded = True
             Else
@@ -196,7 +196,7 @@ Partial Public Class PivotWeek
                 _weekThreeBarHor2Light.Height = _compactHeight
                 _weekThreeBarHor3Light.Height = _compactHeight
                 For Each rd As RowDefinition In _weekThreeContent.RowDefinitions
-                    rd.Height = New GridLength(_lastRowHeight)
+                    rd.Height = New GridLength(_landscapeCompactRowHeight)
                 Next
                 _weekThreeLandscapeExpanded = False
             End If
@@ -225,11 +225,11 @@ Partial Public Class PivotWeek
             _weekFourContent.RowDefinitions.Add(rowDef4)
 
             If _weekFourPortraitExpanded = False Then
-                _weekFourContent.Height = _initialHeight
+                _weekFourContent.Height = _portraitExpandedHeight
                 _weekFourContent.Width = _contentWidth
-                weekFourBarVertPrimary.Height = _initialHeight
+                weekFourBarVertPrimary.Height = _portraitExpandedHeight
                 For Each rd As RowDefinition In _weekFourContent.RowDefinitions
-                    rd.Height = New GridLength(_initialRowHeight)
+                    rd.Height = New GridLength(_portraitExpandedRowHeight)
                 Next
                 _weekFourPortraitExpanded = True
             Else
@@ -249,7 +249,7 @@ Partial Public Class PivotWeek
                 weekFourBarHor2Light.Height = _expandedHeight
                 weekFourBarHor3Light.Height = _expandedHeight
                 For Each rd As RowDefinition In _weekFourContent.RowDefinitions
-                    rd.Height = New GridLength(_middleRowHeight)
+                    rd.Height = New GridLength(_landscapeExpandedRowHeight)
                 Next
                 _weekFourLandscapeExpanded = True
             Else
@@ -259,7 +259,7 @@ Partial Public Class PivotWeek
                 weekFourBarHor2Light.Height = _compactHeight
                 weekFourBarHor3Light.Height = _compactHeight
                 For Each rd As RowDefinition In _weekFourContent.RowDefinitions
-                    rd.Height = New GridLength(_lastRowHeight)
+                    rd.Height = New GridLength(_landscapeCompactRowHeight)
                 Next
                 _weekFourLandscapeExpanded = False
             End If

@@ -319,26 +319,26 @@ Partial Public Class PivotWeek
                                 Dim TerminNächstenTag As Boolean = False
                                 If (ersterTermin.EndTime.Date - ersterTermin.StartTime.Date).Days > 0 Then TerminNächstenTag = True
                                 Dim duration = ersterTermin.EndTime - ersterTermin.StartTime
-                                ' _isDataLoaded is a field reused here as a per-appointment
+                                ' _lastsExactlyOneDay is a per-appointment
                                 ' flag. It is reset before every test so no earlier
                                 ' appointment's value carries over.
-                                _isDataLoaded = False
+                                _lastsExactlyOneDay = False
                                 ' True only for a duration of exactly one day with zero hours
                                 ' and minutes, such as Monday 10:00 to Tuesday 10:00. Seconds
                                 ' are not checked.
-                                If duration.Days > 0 AndAlso duration.Days = 1 And duration.Hours = 0 And duration.Minutes = 0 Then _isDataLoaded = True
+                                If duration.Days > 0 AndAlso duration.Days = 1 And duration.Hours = 0 And duration.Minutes = 0 Then _lastsExactlyOneDay = True
                                 ' A timed appointment crossing midnight counts as multi-day
                                 ' here; 22:00 to 01:00 the next day fills two columns.
                                 If deltaTo > 0 Then
                                     ' And binds tighter than Or, so this reads (deltaTo = 1
-                                    ' And IsAllDayEvent) Or _isDataLoaded. A one-day all-day
+                                    ' And IsAllDayEvent) Or _lastsExactlyOneDay. A one-day all-day
                                     ' event runs from midnight to midnight, so its deltaTo is
                                     ' 1. The loop then stops at ToDate - 1 and flags only that
                                     ' event's own day. Example: with FromDate = myStart + 2
                                     ' and ToDate = myStart + 3, only days(3) is set. A timed
                                     ' appointment lasting exactly one day also comes here and
                                     ' shows only in its start column.
-                                    If deltaTo = 1 And ersterTermin.IsAllDayEvent Or _isDataLoaded Then
+                                    If deltaTo = 1 And ersterTermin.IsAllDayEvent Or _lastsExactlyOneDay Then
                                         dum_varItem = ResourceVault.ReadEmbeddedString(35012) & _subjectText
                                         ' FromDate and ToDate are whole numbers, so converting
                                         ' them to the Integer loop variable loses nothing.
@@ -778,12 +778,12 @@ Partial Public Class PivotWeek
                                 Dim TerminNächstenTag As Boolean = False
                                 If (ersterTermin.EndTime.Date - ersterTermin.StartTime.Date).Days > 0 Then TerminNächstenTag = True
                                 Dim duration = ersterTermin.EndTime - ersterTermin.StartTime
-                                _isDataLoaded = False
-                                If duration.Days > 0 AndAlso duration.Days = 1 And duration.Hours = 0 And duration.Minutes = 0 Then _isDataLoaded = True
+                                _lastsExactlyOneDay = False
+                                If duration.Days > 0 AndAlso duration.Days = 1 And duration.Hours = 0 And duration.Minutes = 0 Then _lastsExactlyOneDay = True
                                 If deltaTo > 0 Then
                                     ' This reads as (deltaTo = 1 And IsAllDayEvent) Or
-                                    ' _isDataLoaded, the same as on page 0.
-                                    If deltaTo = 1 And ersterTermin.IsAllDayEvent Or _isDataLoaded Then
+                                    ' _lastsExactlyOneDay, the same as on page 0.
+                                    If deltaTo = 1 And ersterTermin.IsAllDayEvent Or _lastsExactlyOneDay Then
                                         dum_varItem = ResourceVault.ReadEmbeddedString(35462) & _subjectText
                                         For jjj = FromDate To ToDate - 1
                                             i1 = CInt(jjj - myStart + 1)
@@ -1153,12 +1153,12 @@ Partial Public Class PivotWeek
                                 Dim TerminNächstenTag As Boolean = False
                                 If (ersterTermin.EndTime.Date - ersterTermin.StartTime.Date).Days > 0 Then TerminNächstenTag = True
                                 Dim duration = ersterTermin.EndTime - ersterTermin.StartTime
-                                _isDataLoaded = False
-                                If duration.Days > 0 AndAlso duration.Days = 1 And duration.Hours = 0 And duration.Minutes = 0 Then _isDataLoaded = True
+                                _lastsExactlyOneDay = False
+                                If duration.Days > 0 AndAlso duration.Days = 1 And duration.Hours = 0 And duration.Minutes = 0 Then _lastsExactlyOneDay = True
                                 If deltaTo > 0 Then
                                     ' This reads as (deltaTo = 1 And IsAllDayEvent) Or
-                                    ' _isDataLoaded.
-                                    If deltaTo = 1 And ersterTermin.IsAllDayEvent Or _isDataLoaded Then
+                                    ' _lastsExactlyOneDay.
+                                    If deltaTo = 1 And ersterTermin.IsAllDayEvent Or _lastsExactlyOneDay Then
                                         dum_varItem = ResourceVault.ReadEmbeddedString(35912) & _subjectText
                                         For jjj = FromDate To ToDate - 1
                                             i2 = CInt(jjj - myStart + 1)
@@ -1531,12 +1531,12 @@ Partial Public Class PivotWeek
                                 Dim TerminNächstenTag As Boolean = False
                                 If (ersterTermin.EndTime.Date - ersterTermin.StartTime.Date).Days > 0 Then TerminNächstenTag = True
                                 Dim duration = ersterTermin.EndTime - ersterTermin.StartTime
-                                _isDataLoaded = False
-                                If duration.Days > 0 AndAlso duration.Days = 1 And duration.Hours = 0 And duration.Minutes = 0 Then _isDataLoaded = True
+                                _lastsExactlyOneDay = False
+                                If duration.Days > 0 AndAlso duration.Days = 1 And duration.Hours = 0 And duration.Minutes = 0 Then _lastsExactlyOneDay = True
                                 If deltaTo > 0 Then
                                     ' This reads as (deltaTo = 1 And IsAllDayEvent) Or
-                                    ' _isDataLoaded.
-                                    If deltaTo = 1 And ersterTermin.IsAllDayEvent Or _isDataLoaded Then
+                                    ' _lastsExactlyOneDay.
+                                    If deltaTo = 1 And ersterTermin.IsAllDayEvent Or _lastsExactlyOneDay Then
                                         dum_varItem = ResourceVault.ReadEmbeddedString(36362) & _subjectText
                                         For jjj = FromDate To ToDate - 1
                                             i3 = CInt(jjj - myStart + 1)

@@ -22,7 +22,7 @@ Partial Public Class PivotWeek
     Private _layoutPhase As Integer = 0
     Private _privateSubjectText As String = "0"
     Private _subjectText As String
-    Private _isDataLoaded As Boolean
+    Private _lastsExactlyOneDay As Boolean
     Private _weekOnePortraitExpanded As Boolean = False
     Private _weekOneLandscapeExpanded As Boolean = False
     Private _weekTwoPortraitExpanded As Boolean = False
@@ -39,11 +39,11 @@ Partial Public Class PivotWeek
     Private _altContentWidth As Integer = 752
     Private _compactHeight As Integer = 360
     Private _expandedHeight As Integer = 720
-    Private _initialHeight As Integer = 1344
-    Private _initialRowHeight As Integer = 336
+    Private _portraitExpandedHeight As Integer = 1344
+    Private _portraitExpandedRowHeight As Integer = 336
     Private _footerHeight As Integer = 168
-    Private _middleRowHeight As Integer = 360
-    Private _lastRowHeight As Integer = 168
+    Private _landscapeExpandedRowHeight As Integer = 360
+    Private _landscapeCompactRowHeight As Integer = 168
     Private _cultureTitle As String = Nothing
     ''' <summary>
     ''' This default is used only until the constructor runs. Every culture branch overwrites it.
@@ -203,8 +203,8 @@ Partial Public Class PivotWeek
         ' These heights scale with the zoom setting. For a factor of 1.5, 168 becomes 252 and 678
         ' becomes 1017. They replace the field defaults, so changing those defaults has no effect
         ' on these three heights.
-        _initialRowHeight = 168 * MainPage.ZoomFactorWeekView
-        _initialHeight = 678 * MainPage.ZoomFactorWeekView
+        _portraitExpandedRowHeight = 168 * MainPage.ZoomFactorWeekView
+        _portraitExpandedHeight = 678 * MainPage.ZoomFactorWeekView
         _expandedHeight = 360 * MainPage.ZoomFactorWeekView
         ' Tags 1 to 28 give each list a distinct number. Adding or reordering lists means keeping
         ' these numbers unique.

@@ -182,7 +182,7 @@ Partial Public Class PivotWeek
                         ' This is the offset from StartDatum of this block's day; for week 3,
                         ' the fourth block is (3 - 1) * 7 + 4 - 1 = 17.
                         i0 = (MainPage.curWeek - 1) * 7 + i - 1
-                        lblTag.Text = CStr(StartDatum.AddDays(i0).ToString(dateFormat))
+                        lblTag.Text = StartDatum.AddDays(i0).ToString(dateFormat)
                     Else
                         'Kopfdatum für Tag nach Woche erzeugen
                         i = (MainPage.curWeek - 1) * 7
@@ -360,10 +360,10 @@ Partial Public Class PivotWeek
                                             ' The end date shown is the day before EndTime,
                                             ' which matches the ToDate - 1 bound used for
                                             ' all-day events below.
-                                            endtxt = CStr(ersterTermin.EndTime.AddDays(-1).ToString(dateFormat))
+                                            endtxt = ersterTermin.EndTime.AddDays(-1).ToString(dateFormat)
                                             dum_varItem = ResourceVault.ReadEmbeddedString(35022) & endtxt
                                         Else
-                                            endtxt = CStr(ersterTermin.EndTime.ToString(dateFormat))
+                                            endtxt = ersterTermin.EndTime.ToString(dateFormat)
                                             dum_varItem = ResourceVault.ReadEmbeddedString(35034) & endtxt
                                             ' The end time is added only when it is not exactly
                                             ' midnight, so an appointment ending at 00:00 shows
@@ -613,7 +613,7 @@ Partial Public Class PivotWeek
 
                                             lbItem.Content = itemGrid
                                         End If
-                                        CType(lbItem, Control).VerticalContentAlignment = VerticalAlignment.Top
+                                        lbItem.VerticalContentAlignment = VerticalAlignment.Top
                                         ' The item carries its Appointment in Tag.
                                         lbItem.Tag = ersterTermin
 
@@ -672,7 +672,7 @@ Partial Public Class PivotWeek
                     Dim lblTag As TextBlock = CType(component, TextBlock)
                     If i1 <= 7 Then
                         i0 = (MainPage.curWeek - 1) * 7 + i1 - 1
-                        curDatum = CStr(StartDatum.AddDays(i0).ToString(dateFormat))
+                        curDatum = StartDatum.AddDays(i0).ToString(dateFormat)
                         lblTag.Text = curDatum
                     Else
                         'Kopfdatum für Tag nach Woche erzeugen
@@ -793,10 +793,10 @@ Partial Public Class PivotWeek
                                         Next
                                     Else
                                         If ersterTermin.IsAllDayEvent Then
-                                            endtxt = CStr(ersterTermin.EndTime.AddDays(-1).ToString(dateFormat))
+                                            endtxt = ersterTermin.EndTime.AddDays(-1).ToString(dateFormat)
                                             dum_varItem = ResourceVault.ReadEmbeddedString(35472) & endtxt
                                         Else
-                                            endtxt = CStr(ersterTermin.EndTime.ToString(dateFormat))
+                                            endtxt = ersterTermin.EndTime.ToString(dateFormat)
                                             dum_varItem = ResourceVault.ReadEmbeddedString(35484) & endtxt
                                             If ersterTermin.EndTime.Hour > 0 Or ersterTermin.EndTime.Minute > 0 Then
                                                 endtxt = endtxt & ResourceVault.ReadEmbeddedString(35496) & ersterTermin.EndTime.ToString(ResourceVault.ReadEmbeddedString(35504))
@@ -1008,7 +1008,7 @@ Partial Public Class PivotWeek
 
                                             lbItem.Content = itemGrid
                                         End If
-                                        CType(lbItem, Control).VerticalContentAlignment = VerticalAlignment.Top
+                                        lbItem.VerticalContentAlignment = VerticalAlignment.Top
                                         lbItem.Tag = ersterTermin
 
                                         Dim fulldayYesNo As Boolean = False
@@ -1055,7 +1055,7 @@ Partial Public Class PivotWeek
                     Dim lblTag As TextBlock = CType(component, TextBlock)
                     If i2 <= 7 Then
                         i0 = (MainPage.curWeek - 1) * 7 + i2 - 1
-                        curDatum = CStr(StartDatum.AddDays(i0).ToString(dateFormat))
+                        curDatum = StartDatum.AddDays(i0).ToString(dateFormat)
                         lblTag.Text = curDatum
                     Else
                         'Kopfdatum für Tag nach Woche erzeugen
@@ -1168,10 +1168,10 @@ Partial Public Class PivotWeek
                                         Next
                                     Else
                                         If ersterTermin.IsAllDayEvent Then
-                                            endtxt = CStr(ersterTermin.EndTime.AddDays(-1).ToString(dateFormat))
+                                            endtxt = ersterTermin.EndTime.AddDays(-1).ToString(dateFormat)
                                             dum_varItem = ResourceVault.ReadEmbeddedString(35922) & endtxt
                                         Else
-                                            endtxt = CStr(ersterTermin.EndTime.ToString(dateFormat))
+                                            endtxt = ersterTermin.EndTime.ToString(dateFormat)
                                             dum_varItem = ResourceVault.ReadEmbeddedString(35934) & endtxt
                                             If ersterTermin.EndTime.Hour > 0 Or ersterTermin.EndTime.Minute > 0 Then
                                                 endtxt = endtxt & ResourceVault.ReadEmbeddedString(35946) & ersterTermin.EndTime.ToString(ResourceVault.ReadEmbeddedString(35954))
@@ -1379,7 +1379,7 @@ Partial Public Class PivotWeek
 
                                             lbItem.Content = itemGrid
                                         End If
-                                        CType(lbItem, Control).VerticalContentAlignment = VerticalAlignment.Top
+                                        lbItem.VerticalContentAlignment = VerticalAlignment.Top
                                         lbItem.Tag = ersterTermin
 
                                         Dim fulldayYesNo As Boolean = False
@@ -1428,7 +1428,7 @@ Partial Public Class PivotWeek
                     Dim lblTag As TextBlock = CType(component, TextBlock)
                     If i3 <= 7 Then
                         i0 = (MainPage.curWeek - 1) * 7 + i3 - 1
-                        curDatum = CStr(StartDatum.AddDays(i0).ToString(dateFormat))
+                        curDatum = StartDatum.AddDays(i0).ToString(dateFormat)
                         lblTag.Text = curDatum
                     Else
                         'Kopfdatum für Tag nach Woche erzeugen
@@ -1546,10 +1546,10 @@ Partial Public Class PivotWeek
                                         Next
                                     Else
                                         If ersterTermin.IsAllDayEvent Then
-                                            endtxt = CStr(ersterTermin.EndTime.AddDays(-1).ToString(dateFormat))
+                                            endtxt = ersterTermin.EndTime.AddDays(-1).ToString(dateFormat)
                                             dum_varItem = ResourceVault.ReadEmbeddedString(36372) & endtxt
                                         Else
-                                            endtxt = CStr(ersterTermin.EndTime.ToString(dateFormat))
+                                            endtxt = ersterTermin.EndTime.ToString(dateFormat)
                                             dum_varItem = ResourceVault.ReadEmbeddedString(36384) & endtxt
                                             If ersterTermin.EndTime.Hour > 0 Or ersterTermin.EndTime.Minute > 0 Then
                                                 endtxt = endtxt & ResourceVault.ReadEmbeddedString(36396) & ersterTermin.EndTime.ToString(ResourceVault.ReadEmbeddedString(36404))
@@ -1760,7 +1760,7 @@ Partial Public Class PivotWeek
 
                                             lbItem.Content = itemGrid
                                         End If
-                                        CType(lbItem, Control).VerticalContentAlignment = VerticalAlignment.Top
+                                        lbItem.VerticalContentAlignment = VerticalAlignment.Top
                                         lbItem.Tag = ersterTermin
 
                                         Dim fulldayYesNo As Boolean = False

@@ -318,7 +318,7 @@ Partial Public Class PivotWeek
         ' The result packs year and week as year * 100 + week. For 31 Dec 2015, week 1 of 2016
         ' starts on 4 Jan 2016, so the count starts from 29 Dec 2014 instead: 367 days \ 7 + 1 =
         ' 53, which gives 201553.
-        Return CInt(Year * 100 + ((dt - result).Days \ 7 + 1))
+        Return Year * 100 + ((dt - result).Days \ 7 + 1)
     End Function
 
 

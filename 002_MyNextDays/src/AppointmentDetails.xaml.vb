@@ -277,9 +277,9 @@ Partial Public Class AppointmentDetails
 
         ' This holds the seconds of the current time. The full refresh runs only on a tick that
         ' falls in second 0, so about once a minute; the clock text above updates on every tick.
-        Dim stunde As Integer = System.DateTime.Now.Second
+        Dim sekunde As Integer = System.DateTime.Now.Second
 
-        If stunde = 0 Then 'Update event time every minute to ensure a valid remaining time.
+        If sekunde = 0 Then 'Update event time every minute to ensure a valid remaining time.
             ShowTimedata()
         End If
 
@@ -292,13 +292,11 @@ Partial Public Class AppointmentDetails
     Private Sub ShowTimedata() 'Shows appointments time information with the remaining time to the event.
 
         Dim start_till_end_format As String = Nothing 'Is used to add a text as requested "starts at" or "ends at"
-        Dim appt As Appointment = TryCast(MainPage.ListApp, Appointment)
 
         txtRemtime.Visibility = Visibility.Collapsed
 
         Try
-            Dim utagujenix As String 'date to next appointment/event
-            Dim Start_Time() As String
+            Dim dateFormat As String 'date to next appointment/event
 
             ' Both branches run the same search, so the result does not depend on the previous
             ' index.
@@ -373,7 +371,7 @@ Partial Public Class AppointmentDetails
 
             ' The date; the 24-hour time ("HH:mm") is added after it where needed. For a start on
             ' 5 March 2024 at 14:30 the lines below give "Tue. 05.03.2024 14:30".
-            utagujenix = "ddd. dd.MM.yyyy"
+            dateFormat = "ddd. dd.MM.yyyy"
 
             ' An end before the start goes to the last Else, which hides the end time and the
             ' remaining time.
@@ -386,7 +384,7 @@ Partial Public Class AppointmentDetails
                     ' more takes the Else branch.
                     If span.Days = 1 And (span.Hours = 0 And span.Minutes = 0) And selectedApp.StartTime = selectedApp.StartTime.Date Then
 
-                        Starttime.Text = selectedApp.StartTime.ToString(utagujenix)
+                        Starttime.Text = selectedApp.StartTime.ToString(dateFormat)
 
                         If selectedApp.StartTime.Hour > 0 Or selectedApp.StartTime.Minute > 0 Then
 
@@ -460,7 +458,7 @@ Partial Public Class AppointmentDetails
 
                         span = selectedApp.EndTime - selectedApp.StartTime
 
-                        start_till_end_format = selectedApp.StartTime.ToString(utagujenix)
+                        start_till_end_format = selectedApp.StartTime.ToString(dateFormat)
 
                         If selectedApp.StartTime.Hour > 0 Or selectedApp.StartTime.Minute > 0 Then
 
@@ -471,15 +469,15 @@ Partial Public Class AppointmentDetails
 
                         If selectedApp.IsAllDayEvent = True Then
 
-                            start_till_end_format = "- " & selectedApp.EndTime.AddDays(-1).ToString(utagujenix) 'AddDays(-1) so the last date is always shown
+                            start_till_end_format = "- " & selectedApp.EndTime.AddDays(-1).ToString(dateFormat) 'AddDays(-1) so the last date is always shown
                         Else
-                            start_till_end_format = "- " & selectedApp.EndTime.ToString(utagujenix) 'just shows the endtime
+                            start_till_end_format = "- " & selectedApp.EndTime.ToString(dateFormat) 'just shows the endtime
                         End If
 
                         If selectedApp.IsPrivate = True Then 'Private Event
                             If selectedApp.StartTime.Hour = 0 And selectedApp.StartTime.Minute = 0 And selectedApp.StartTime.Second = 0 Then 'It is like an allday event
                                 If selectedApp.EndTime.Hour = 0 Then  'if endtime hour = 0 then show the day before
-                                    start_till_end_format = "- " & selectedApp.EndTime.AddDays(-1).ToString(utagujenix)
+                                    start_till_end_format = "- " & selectedApp.EndTime.AddDays(-1).ToString(dateFormat)
                                 End If
                             End If
 
@@ -630,8 +628,8 @@ Partial Public Class AppointmentDetails
                             Else 'Appointment is currently in progress between Start Time and End Time
                                 'Remaining time
                                 Dim span3 As TimeSpan = selectedApp.EndTime - System.DateTime.Now
-                                ' String.Concat treats the Nothing first element as empty. The
-                                ' trailing "" in each array adds nothing.
+                                ' The & operator treats the Nothing first value as empty. The
+                                ' trailing "" on each line adds nothing.
                                 start_till_end_format = Nothing
                                 Select Case span3.Days
                                     Case 0
@@ -641,8 +639,7 @@ Partial Public Class AppointmentDetails
 
                                                 If span3.Minutes <> 0 Then
 
-                                                    Start_Time = {start_till_end_format, " ", span3.Minutes.ToString, txtMinutes, txtAndLater, ""}
-                                                    start_till_end_format = String.Concat(Start_Time)
+                                                    start_till_end_format = start_till_end_format & " " & span3.Minutes.ToString & txtMinutes & txtAndLater & ""
                                                 End If
                                             Case 1
 
@@ -652,8 +649,7 @@ Partial Public Class AppointmentDetails
                                                         start_till_end_format = start_till_end_format & txtAndLater & ""
                                                     Case Else
 
-                                                        Start_Time = {start_till_end_format, " und ", span3.Minutes.ToString, txtMinutes, txtAndLater, ""}
-                                                        start_till_end_format = String.Concat(Start_Time)
+                                                        start_till_end_format = start_till_end_format & " und " & span3.Minutes.ToString & txtMinutes & txtAndLater & ""
                                                 End Select
                                             Case Else
 
@@ -662,8 +658,7 @@ Partial Public Class AppointmentDetails
                                                     Case 0
                                                         start_till_end_format = start_till_end_format & txtAndLater & ""
                                                     Case Else
-                                                        Start_Time = {start_till_end_format, " und ", span3.Minutes.ToString, txtMinutes, txtAndLater, ""}
-                                                        start_till_end_format = String.Concat(Start_Time)
+                                                        start_till_end_format = start_till_end_format & " und " & span3.Minutes.ToString & txtMinutes & txtAndLater & ""
                                                 End Select
                                         End Select
                                     Case 1
@@ -673,8 +668,7 @@ Partial Public Class AppointmentDetails
                                             Case 0
                                                 If span3.Minutes <> 0 Then
 
-                                                    Start_Time = {start_till_end_format, " und ", span3.Minutes.ToString, txtMinutes, txtAndLater, ""}
-                                                    start_till_end_format = String.Concat(Start_Time)
+                                                    start_till_end_format = start_till_end_format & " und " & span3.Minutes.ToString & txtMinutes & txtAndLater & ""
                                                 End If
                                             Case 1
                                                 start_till_end_format = start_till_end_format & " " & span3.Hours.ToString & txtHour
@@ -684,8 +678,7 @@ Partial Public Class AppointmentDetails
 
                                                     Case Else
 
-                                                        Start_Time = {start_till_end_format, " und ", span3.Minutes.ToString, txtMinutes, txtAndLater, ""}
-                                                        start_till_end_format = String.Concat(Start_Time)
+                                                        start_till_end_format = start_till_end_format & " und " & span3.Minutes.ToString & txtMinutes & txtAndLater & ""
                                                 End Select
 
                                             Case Else
@@ -695,8 +688,7 @@ Partial Public Class AppointmentDetails
                                                     Case 0
                                                         start_till_end_format = start_till_end_format & txtAndLater & ""
                                                     Case Else
-                                                        Start_Time = {start_till_end_format, " und ", span3.Minutes.ToString, txtMinutes, txtAndLater, ""}
-                                                        start_till_end_format = String.Concat(Start_Time)
+                                                        start_till_end_format = start_till_end_format & " und " & span3.Minutes.ToString & txtMinutes & txtAndLater & ""
 
                                                 End Select
                                         End Select
@@ -711,8 +703,7 @@ Partial Public Class AppointmentDetails
                                                     Case 0
 
                                                     Case Else
-                                                        Start_Time = {start_till_end_format, " ", span3.Minutes.ToString, txtMinutes, txtAndLater, ""}
-                                                        start_till_end_format = String.Concat(Start_Time)
+                                                        start_till_end_format = start_till_end_format & " " & span3.Minutes.ToString & txtMinutes & txtAndLater & ""
 
                                                 End Select
                                             Case 1
@@ -721,8 +712,7 @@ Partial Public Class AppointmentDetails
                                                     Case 0
                                                         start_till_end_format = start_till_end_format & txtAndLater & ""
                                                     Case Else
-                                                        Start_Time = {start_till_end_format, " und ", span3.Minutes.ToString, txtMinutes, txtAndLater, ""}
-                                                        start_till_end_format = String.Concat(Start_Time)
+                                                        start_till_end_format = start_till_end_format & " und " & span3.Minutes.ToString & txtMinutes & txtAndLater & ""
 
                                                 End Select
                                             Case Else
@@ -731,8 +721,7 @@ Partial Public Class AppointmentDetails
                                                     Case 0
                                                         start_till_end_format = start_till_end_format & txtAndLater & ""
                                                     Case Else
-                                                        Start_Time = {start_till_end_format, " und ", span3.Minutes.ToString, txtMinutes, txtAndLater, ""}
-                                                        start_till_end_format = String.Concat(Start_Time)
+                                                        start_till_end_format = start_till_end_format & " und " & span3.Minutes.ToString & txtMinutes & txtAndLater & ""
                                                 End Select
                                         End Select
                                 End Select
@@ -782,9 +771,9 @@ Partial Public Class AppointmentDetails
                     ' Because span is under 24 hours here, an equal day of month means the same
                     ' calendar date.
                     If selectedApp.StartTime.Day = selectedApp.EndTime.Day Then
-                        Starttime.Text = selectedApp.StartTime.ToString(utagujenix)
+                        Starttime.Text = selectedApp.StartTime.ToString(dateFormat)
                     Else
-                        Starttime.Text = selectedApp.StartTime.ToString(utagujenix) & " " & selectedApp.StartTime.ToString("HH:mm")
+                        Starttime.Text = selectedApp.StartTime.ToString(dateFormat) & " " & selectedApp.StartTime.ToString("HH:mm")
                     End If
 
                     If selectedApp.StartTime.Day = selectedApp.EndTime.Day Then
@@ -793,7 +782,7 @@ Partial Public Class AppointmentDetails
                         Endtime.Text = selectedApp.StartTime.ToString("HH:mm") & " - " & selectedApp.EndTime.ToString("HH:mm")
                     Else
 
-                        start_till_end_format = "- " & selectedApp.EndTime.ToString(utagujenix)
+                        start_till_end_format = "- " & selectedApp.EndTime.ToString(dateFormat)
 
                         If selectedApp.EndTime.Hour > 0 Or selectedApp.EndTime.Minute > 0 Then
                             start_till_end_format = start_till_end_format & " " & selectedApp.EndTime.ToString("HH:mm") 'end-time shown if not zero
@@ -1100,13 +1089,13 @@ Partial Public Class AppointmentDetails
             If lstAttendees.SelectedIndex > -1 Then
 
                 Dim email As Attendee = DirectCast(lstAttendees.SelectedItem, Attendee)
-                Dim clickToCall As New EmailComposeTask
+                Dim emailTask As New EmailComposeTask
 
-                clickToCall.To = email.EmailAddress
-                clickToCall.Body = Nothing
+                emailTask.To = email.EmailAddress
+                emailTask.Body = Nothing
                 ' The subject is a fixed English placeholder for all cultures.
-                clickToCall.Subject = "Enter your message"
-                clickToCall.Show()
+                emailTask.Subject = "Enter your message"
+                emailTask.Show()
             End If
             ' Resetting to -1 raises SelectionChanged again. The guard above then skips it, and
             ' the same attendee can be tapped again.
@@ -1125,7 +1114,7 @@ Partial Public Class AppointmentDetails
 
     End Sub
 
-    Private Sub tmp_Hold(ByVal sender As Object, ByVal e As System.Windows.Input.GestureEventArgs) Handles TitlePanel.Hold
+    Private Sub TitlePanel_Hold(ByVal sender As Object, ByVal e As System.Windows.Input.GestureEventArgs) Handles TitlePanel.Hold
 
     End Sub
 

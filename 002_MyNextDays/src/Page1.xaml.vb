@@ -148,9 +148,9 @@ Partial Public Class Page1
 
         Dim _spacing As Double
 
-        ' Despite its name, this value is used as the x position of the label separator and as the
+        ' This value is used as the x position of the label separator and as the
         ' left offset of every appointment column.
-        Dim _cellHeight As Double = 60
+        Dim TitelX As Double = 60
         Dim IstVergangen As Boolean = False
         Dim i As Integer = 0
         Dim wo1 As Integer = 0
@@ -198,11 +198,11 @@ Partial Public Class Page1
                 .Stroke = CType(System.Windows.Application.Current.Resources.Item(ResourceVault.ReadEmbeddedString(25466)), System.Windows.Media.Brush)
                 .StrokeThickness = 0.75
                 Dim myP1 As New Point()
-                myP1.X = _cellHeight
+                myP1.X = TitelX
                 myP1.Y = 0
 
                 Dim myP2 As New Point()
-                myP2.X = _cellHeight
+                myP2.X = TitelX
                 myP2.Y = GesamtHoehe / 2
 
                 .X1 = myP1.X
@@ -218,11 +218,11 @@ Partial Public Class Page1
                 .StrokeThickness = 0.75
 
                 Dim myP1 As New Point()
-                myP1.X = _cellHeight
+                myP1.X = TitelX
                 myP1.Y = GesamtHoehe / 2
 
                 Dim myP2 As New Point()
-                myP2.X = _cellHeight
+                myP2.X = TitelX
                 myP2.Y = GesamtHoehe
 
 
@@ -330,10 +330,10 @@ Partial Public Class Page1
 
             ' Column width is the space right of the time labels shared by the column count.
             ' Example: portrait with z = 2 gives (480 - 2 - 60) / 2 = 209.
-            Breite = (BreiteClassic - 2 - _cellHeight) / z
+            Breite = (BreiteClassic - 2 - TitelX) / z
 
             ' The second pass restarts at column 0, so the first appointment sits directly at x =
-            ' _cellHeight.
+            ' TitelX.
             LastTop = 0
             z = 0
 
@@ -460,12 +460,11 @@ Partial Public Class Page1
                         'Liste text bearbeiten
                         Dim textfarbe_liste As List(Of System.Windows.Documents.Inline) = New List(Of System.Windows.Documents.Inline)
                         Dim strtext As String = mytext.Text
-                        Dim _split As String = strtext.ToString
                         Dim delimiters As String() = {ResourceVault.ReadEmbeddedString(25896)}
                         ' The split pieces are coloured by position: 0 is the date range and 1 is
                         ' the subject. IndexOf returns the first occurrence, so a repeated piece
                         ' takes the index of the first one.
-                        Dim words As String() = _split.Split(delimiters, StringSplitOptions.RemoveEmptyEntries)
+                        Dim words As String() = strtext.Split(delimiters, StringSplitOptions.RemoveEmptyEntries)
 
                         For Each word As String In words
                             Select Case words.ToList.IndexOf(word)
@@ -665,7 +664,7 @@ Partial Public Class Page1
                         .Width = Breite
                         ' Each column is shifted right by its index times the column width,
                         ' starting after the label area.
-                        .Margin = New Thickness(_cellHeight + z * Breite, GesamtHoehe * miTop, 0, 0)
+                        .Margin = New Thickness(TitelX + z * Breite, GesamtHoehe * miTop, 0, 0)
 
                         'Rahmenfarbe
                         If MainPage.AccountsFarbe = False Then
@@ -720,7 +719,7 @@ Partial Public Class Page1
                         .Width = 10
                         ' A 10 px strip in the account colour sits 1 px inside the left edge of
                         ' the rectangle.
-                        .Margin = New Thickness(_cellHeight + 1 + z * Breite, GesamtHoehe * miTop, 0, 0)
+                        .Margin = New Thickness(TitelX + 1 + z * Breite, GesamtHoehe * miTop, 0, 0)
                         .Fill = myBrush
                         .StrokeThickness = 1
                         If IstVergangen Then
@@ -791,7 +790,7 @@ Partial Public Class Page1
                         .Width = Breite - 12
                         ' Text starts past the strip: 11 + 60 + 3 px from the left, plus the
                         ' column offset.
-                        .Margin = New Thickness(11 + _cellHeight + 3 + z * Breite, GesamtHoehe * miTop, 0, 0)
+                        .Margin = New Thickness(11 + TitelX + 3 + z * Breite, GesamtHoehe * miTop, 0, 0)
 
                         ' Every matching keyword overwrites the foreground, so the last match in
                         ' WortListe wins. Errors from the list are ignored.
@@ -970,9 +969,8 @@ Partial Public Class Page1
 
             Dim textfarbe_liste As List(Of System.Windows.Documents.Inline) = New List(Of System.Windows.Documents.Inline)
             Dim strtext As String = Page1Titel.Text
-            Dim _split As String = strtext.ToString
             Dim delimiters As String() = {ResourceVault.ReadEmbeddedString(26334)}
-            Dim words As String() = _split.Split(delimiters, StringSplitOptions.RemoveEmptyEntries)
+            Dim words As String() = strtext.Split(delimiters, StringSplitOptions.RemoveEmptyEntries)
             For Each word As String In words
                 ' The first two pieces of the title are drawn in magenta, the rest in white.
                 Select Case words.ToList.IndexOf(word)
@@ -1231,7 +1229,7 @@ Partial Public Class Page1
                 GesamtHoehe = 1800
 
             Else
-                GesamtHoehe = 480 - CDbl(TitlePanel.ActualHeight.ToString)
+                GesamtHoehe = 480 - TitlePanel.ActualHeight
             End If
         End If
         Gridaufbau()

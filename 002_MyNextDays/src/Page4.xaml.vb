@@ -105,10 +105,10 @@ Partial Public Class Page4
         ApplicationBar.Buttons.Add(saveButton)
         AddHandler saveButton.Click, AddressOf TermindatumAendern_Click
         'Button vorwärts
-        Dim cancelButton As New ApplicationBarIconButton(New Uri("/Icons/next.png", UriKind.Relative))
-        cancelButton.Text = btnNext
-        ApplicationBar.Buttons.Add(cancelButton)
-        AddHandler cancelButton.Click, AddressOf Weiter_Click
+        Dim nextButton As New ApplicationBarIconButton(New Uri("/Icons/next.png", UriKind.Relative))
+        nextButton.Text = btnNext
+        ApplicationBar.Buttons.Add(nextButton)
+        AddHandler nextButton.Click, AddressOf Weiter_Click
         'Button zurück
         Dim VorButton As New ApplicationBarIconButton(New Uri("/Icons/back.png", UriKind.Relative))
         VorButton.Text = btnPrev
@@ -196,8 +196,7 @@ Partial Public Class Page4
 
                 Dim zeilendef As New RowDefinition()
                 zeilendef.Height = New GridLength(BestimmungKlzeilePortrait)
-                Dim Schwenkung As RowDefinition = zeilendef
-                ContentPanel.RowDefinitions.Add(Schwenkung)
+                ContentPanel.RowDefinitions.Add(zeilendef)
             Next
 
         Else
@@ -205,8 +204,7 @@ Partial Public Class Page4
 
                 Dim zeilendef As New RowDefinition()
                 zeilendef.Height = New GridLength(BestimmungKlzeileLandscape)
-                Dim Schwenkung As RowDefinition = zeilendef
-                ContentPanel.RowDefinitions.Add(Schwenkung)
+                ContentPanel.RowDefinitions.Add(zeilendef)
             Next
         End If
 
@@ -426,10 +424,10 @@ Partial Public Class Page4
 
                                     End If
                                     Try
-                                        For Each abab In MainPage.WortListe
+                                        For Each ci In MainPage.WortListe
                                             ' Every matching keyword repaints the entry, so the
                                             ' last match in WortListe wins.
-                                            If subjStr.Contains(abab.Text) Then subjectBlock.Foreground = abab.Color
+                                            If subjStr.Contains(ci.Text) Then subjectBlock.Foreground = ci.Color
                                         Next
                                     Catch
 
@@ -639,13 +637,13 @@ Partial Public Class Page4
         Try
             For Each items As Object In ContentPanel.Children
                 If TypeOf items Is System.Windows.Controls.StackPanel Then
-                    Dim aplapl As New System.Windows.Controls.StackPanel
-                    aplapl = items
-                    For Each ltindex As Object In aplapl.Children
-                        If TypeOf ltindex Is System.Windows.Controls.ListBox Then
-                            Dim lindex As New System.Windows.Controls.ListBox
-                            lindex = ltindex
-                            lindex.FontSize = MainPage.Monthfontsize
+                    Dim cellPanel As New System.Windows.Controls.StackPanel
+                    cellPanel = items
+                    For Each child As Object In cellPanel.Children
+                        If TypeOf child Is System.Windows.Controls.ListBox Then
+                            Dim cellList As New System.Windows.Controls.ListBox
+                            cellList = child
+                            cellList.FontSize = MainPage.Monthfontsize
                         End If
                     Next
                 End If
@@ -791,13 +789,13 @@ Partial Public Class Page4
         Try
             For Each items As Object In ContentPanel.Children
                 If TypeOf items Is System.Windows.Controls.StackPanel Then
-                    Dim aplapl As New System.Windows.Controls.StackPanel
-                    aplapl = items
-                    For Each ltindex As Object In aplapl.Children
-                        If TypeOf ltindex Is System.Windows.Controls.ListBox Then
-                            Dim lindex As New System.Windows.Controls.ListBox
-                            lindex = ltindex
-                            lindex.FontSize = MainPage.Monthfontsize
+                    Dim cellPanel As New System.Windows.Controls.StackPanel
+                    cellPanel = items
+                    For Each child As Object In cellPanel.Children
+                        If TypeOf child Is System.Windows.Controls.ListBox Then
+                            Dim cellList As New System.Windows.Controls.ListBox
+                            cellList = child
+                            cellList.FontSize = MainPage.Monthfontsize
                         End If
                     Next
                 End If
@@ -819,13 +817,13 @@ Partial Public Class Page4
         Try
             For Each items As Object In ContentPanel.Children
                 If TypeOf items Is System.Windows.Controls.StackPanel Then
-                    Dim aplapl As New System.Windows.Controls.StackPanel
-                    aplapl = items
-                    For Each ltindex As Object In aplapl.Children
-                        If TypeOf ltindex Is System.Windows.Controls.ListBox Then
-                            Dim lindex As New System.Windows.Controls.ListBox
-                            lindex = ltindex
-                            lindex.FontSize = MainPage.Monthfontsize
+                    Dim cellPanel As New System.Windows.Controls.StackPanel
+                    cellPanel = items
+                    For Each child As Object In cellPanel.Children
+                        If TypeOf child Is System.Windows.Controls.ListBox Then
+                            Dim cellList As New System.Windows.Controls.ListBox
+                            cellList = child
+                            cellList.FontSize = MainPage.Monthfontsize
                         End If
                     Next
                 End If

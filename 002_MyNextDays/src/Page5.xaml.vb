@@ -302,7 +302,7 @@ Partial Public Class Page5
         Dim myStartPos As Double
 
 
-        Dim AppWidth As Double = 60
+        Dim AppWidth As Double = TitelX
         Dim myLeft As Double()
 
 
@@ -675,7 +675,7 @@ Partial Public Class Page5
                         ListAllday.Items.Add(item1)
 
                     Else
-                        txt.Text = anzahlSingle.StartTime.ToString("dd.MM") & " - " & anzahlSingle.StartTime.ToString("ddd") & " " & CStr(strSub)
+                        txt.Text = anzahlSingle.StartTime.ToString("dd.MM") & " - " & anzahlSingle.StartTime.ToString("ddd") & " " & strSub
                         txt.Foreground = MainPage.colorWeekFullday
 
                         Dim item1 As New ListBoxItem()
@@ -868,15 +868,15 @@ Partial Public Class Page5
                                 If myOverlap(CInt(myAppointmentListDayNum.TagNr)) <= 2 Then
                                     If myAppDuration < 1 Then
                                         If offset = 1 Then
-                                            appWeekSubj = CStr(myInPageListDayNum.Subject)
+                                            appWeekSubj = myInPageListDayNum.Subject
                                         Else
-                                            appWeekSubj = CStr(myInPageListDayNum.Subject)
+                                            appWeekSubj = myInPageListDayNum.Subject
                                         End If
                                     Else
-                                        appWeekSubj = CStr(myInPageListDayNum.Subject)
+                                        appWeekSubj = myInPageListDayNum.Subject
                                     End If
                                 Else
-                                    appWeekSubj = CStr(myInPageListDayNum.Subject)
+                                    appWeekSubj = myInPageListDayNum.Subject
                                 End If
 
                             End If
@@ -905,7 +905,7 @@ Partial Public Class Page5
                                     For Each ci As ColorItem In MainPage.WortListe
                                         If dtm2.Text.Contains(ci.Text) Then
 
-                                            .Foreground = CType(ci.Color, System.Windows.Media.Brush)
+                                            .Foreground = ci.Color
 
                                         End If
                                     Next
@@ -1111,7 +1111,7 @@ Partial Public Class Page5
                             Try
                                 For Each ci As ColorItem In MainPage.WortListe
                                     If tb2.Text.Contains(ci.Text) Then
-                                        .Foreground = CType(ci.Color, System.Windows.Media.Brush)
+                                        .Foreground = ci.Color
                                     End If
                                 Next
                             Catch
@@ -1666,7 +1666,7 @@ Partial Public Class Page5
                 Try
                     ' CDbl of Height.ToString reads the row heights as numbers, which assumes
                     ' pixel-sized rows.
-                    ApptHeight = (728 - CDbl(Col0.Height.ToString) - CDbl(Col1.Height.ToString) - CDbl(TitlePanel.ActualHeight.ToString))
+                    ApptHeight = (728 - CDbl(Col0.Height.ToString) - CDbl(Col1.Height.ToString) - TitlePanel.ActualHeight)
                 Catch
                     ApptHeight = (728 - CDbl(Col0.Height.ToString) - CDbl(Col1.Height.ToString))
                 End Try
@@ -1676,7 +1676,7 @@ Partial Public Class Page5
             If ApptHeight < 1800 Then
                 ApptHeight = 1800
             Else
-                ApptHeight = 480 - CDbl(TitlePanel.ActualHeight.ToString)
+                ApptHeight = 480 - TitlePanel.ActualHeight
             End If
         End If
 

@@ -339,7 +339,7 @@ Partial Public Class Page5
         Catch
         End Try
 
-        ' A display end of 0 means midnight, so 24 is used. This must happen before Raster at 352
+        ' A display end of 0 means midnight, so 24 is used. This must happen before Raster below
         ' recomputes DisplayHours. Example: start 8 and end 0 give 16 hours.
         If MainPage.DisplayEnde = 0 Then
             MainPage.DisplayEnde = 24
@@ -728,7 +728,7 @@ Partial Public Class Page5
 
                     ' Multibox if the Appointment starts in a day before or ends behind the last day.
                     If isAllDayEvent = False Then
-                        ' This must create exactly the same continuation copies as 398 to 399. The
+                        ' This must create exactly the same continuation copies as the first pass. The
                         ' first pass sizes the column widths from those counts, and the drawing
                         ' here places boxes using those widths.
                         If myDayNr > 1 Or anzahlSingle.EndTime.ToOADate - anzahlSingle.StartTime.ToOADate <= 1 Then
@@ -1040,8 +1040,8 @@ Partial Public Class Page5
                         End If
                         .Height = (AppDauer * ApptHeight)
                         .Width = 5
-                        ' The 5 px colour bar sits 1 px inside the box's left edge. The text at
-                        ' 1001 starts 7 px in and is 7 px narrower, so it clears the bar.
+                        ' The 5 px colour bar sits 1 px inside the box's left edge. The text
+                        ' below starts 7 px in and is 7 px narrower, so it clears the bar.
                         .Margin = New Thickness(AppWidth + 1 + ((myDayNr - 1) * Osize) + (myOverlap2(myDayNr) * myLeft(myDayNr)), ApptHeight * AppStartHour, 0, 0)
 
                         .StrokeThickness = 3
@@ -1568,7 +1568,7 @@ Partial Public Class Page5
                 p0.Y = 0
                 Dim p1 As New Point()
                 p1.X = myLeft + (k * RasterWidth)
-                ' The day header row is 24 px high. The horizontal line at 1426 marks its bottom.
+                ' The day header row is 24 px high. The horizontal line below marks its bottom.
                 p1.Y = 24
 
 

@@ -69,7 +69,7 @@ Partial Public Class Page3
     Private Sub AutocompleteBox_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
 
         Dim box As AutoCompleteBox = DirectCast(sender, AutoCompleteBox)
-        result = DirectCast(box.SelectedItem, Object)
+        result = box.SelectedItem
 
     End Sub
     
@@ -77,7 +77,7 @@ Partial Public Class Page3
 
     End Sub
     
-    Private Sub TextBoxSearch_GotFocus(sender As Object, e As RoutedEventArgs) Handles acBox.GotFocus
+    Private Sub acBox_GotFocus(sender As Object, e As RoutedEventArgs) Handles acBox.GotFocus
 
         ' The box is emptied on focus so a new term can be typed without deleting the old one.
         acBox.Text = Nothing

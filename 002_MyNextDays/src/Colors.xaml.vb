@@ -90,7 +90,6 @@ Partial Public Class Colors
 
     Private Sub ThemecolorMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         ColorChanged = True
-        Dim c As System.Windows.Media.Color = CType(Application.Current.Resources("PhoneAccentColor"), System.Windows.Media.Color)
         rctCurColor.Fill = Application.Current.Resources("PhoneAccentBrush")
         MainPage.SelectedColor = rctCurColor.Fill
     End Sub
@@ -101,7 +100,6 @@ Partial Public Class Colors
         ' the accent.
         If radThemecolor.IsChecked Then
             ColorChanged = True
-            Dim c As System.Windows.Media.Color = CType(Application.Current.Resources("PhoneAccentColor"), System.Windows.Media.Color)
             rctCurColor.Fill = Application.Current.Resources("PhoneAccentBrush")
             MainPage.SelectedColor = rctCurColor.Fill
         End If

@@ -13,7 +13,7 @@ Partial Public Class Page6TileAuswahl
     ''' <summary>
     ''' Label for the check button. The constructor always replaces it before it is used.
     ''' </summary>
-    Private sKultur As String = "BUTTON_TEXT_DEFAULT"
+    Private TextDone As String = "BUTTON_TEXT_DEFAULT"
     ''' <summary>
     ''' Holds the pageType value: "nrml", "allday", "monat" or "woche". Any other value leaves the
     ''' controls as declared in XAML, and nothing is saved on leaving.
@@ -27,18 +27,18 @@ Partial Public Class Page6TileAuswahl
         ' fallback text.
         Select Case MainPage.Kultur
             Case "CULTURE_1"
-                sKultur = "BUTTON_TEXT_1"
+                TextDone = "BUTTON_TEXT_1"
             Case "CULTURE_2"
-                sKultur = "BUTTON_TEXT_2"
+                TextDone = "BUTTON_TEXT_2"
             Case "CULTURE_3"
-                sKultur = "BUTTON_TEXT_3"
+                TextDone = "BUTTON_TEXT_3"
             Case "CULTURE_4"
-                sKultur = "BUTTON_TEXT_4"
+                TextDone = "BUTTON_TEXT_4"
             Case Else
-                sKultur = "BUTTON_TEXT_OTHER"
+                TextDone = "BUTTON_TEXT_OTHER"
         End Select
         Dim aba As New ApplicationBarIconButton(New Uri("/Images/appbar.check.rest.png", UriKind.Relative))
-        aba.Text = sKultur
+        aba.Text = TextDone
         ' The page's ApplicationBar must already exist here, because its Buttons collection is
         ' used directly.
         ApplicationBar.Buttons.Add(aba)

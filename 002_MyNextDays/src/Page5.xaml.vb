@@ -302,7 +302,7 @@ Partial Public Class Page5
         Dim myStartPos As Double
 
 
-        Dim AppWidth As Double = 60
+        Dim AppWidth As Double = TitelX
         Dim myLeft As Double()
 
 
@@ -339,7 +339,7 @@ Partial Public Class Page5
         Catch
         End Try
 
-        ' A display end of 0 means midnight, so 24 is used. This must happen before Raster at 352
+        ' A display end of 0 means midnight, so 24 is used. This must happen before Raster below
         ' recomputes DisplayHours. Example: start 8 and end 0 give 16 hours.
         If MainPage.DisplayEnde = 0 Then
             MainPage.DisplayEnde = 24
@@ -675,7 +675,7 @@ Partial Public Class Page5
                         ListAllday.Items.Add(item1)
 
                     Else
-                        txt.Text = anzahlSingle.StartTime.ToString("dd.MM") & " - " & anzahlSingle.StartTime.ToString("ddd") & " " & CStr(strSub)
+                        txt.Text = anzahlSingle.StartTime.ToString("dd.MM") & " - " & anzahlSingle.StartTime.ToString("ddd") & " " & strSub
                         txt.Foreground = MainPage.colorWeekFullday
 
                         Dim item1 As New ListBoxItem()
@@ -728,7 +728,7 @@ Partial Public Class Page5
 
                     ' Multibox if the Appointment starts in a day before or ends behind the last day.
                     If isAllDayEvent = False Then
-                        ' This must create exactly the same continuation copies as 398 to 399. The
+                        ' This must create exactly the same continuation copies as the first pass. The
                         ' first pass sizes the column widths from those counts, and the drawing
                         ' here places boxes using those widths.
                         If myDayNr > 1 Or anzahlSingle.EndTime.ToOADate - anzahlSingle.StartTime.ToOADate <= 1 Then
@@ -868,15 +868,15 @@ Partial Public Class Page5
                                 If myOverlap(CInt(myAppointmentListDayNum.TagNr)) <= 2 Then
                                     If myAppDuration < 1 Then
                                         If offset = 1 Then
-                                            appWeekSubj = CStr(myInPageListDayNum.Subject)
+                                            appWeekSubj = myInPageListDayNum.Subject
                                         Else
-                                            appWeekSubj = CStr(myInPageListDayNum.Subject)
+                                            appWeekSubj = myInPageListDayNum.Subject
                                         End If
                                     Else
-                                        appWeekSubj = CStr(myInPageListDayNum.Subject)
+                                        appWeekSubj = myInPageListDayNum.Subject
                                     End If
                                 Else
-                                    appWeekSubj = CStr(myInPageListDayNum.Subject)
+                                    appWeekSubj = myInPageListDayNum.Subject
                                 End If
 
                             End If
@@ -905,7 +905,7 @@ Partial Public Class Page5
                                     For Each ci As ColorItem In MainPage.WortListe
                                         If dtm2.Text.Contains(ci.Text) Then
 
-                                            .Foreground = CType(ci.Color, System.Windows.Media.Brush)
+                                            .Foreground = ci.Color
 
                                         End If
                                     Next
@@ -1040,8 +1040,8 @@ Partial Public Class Page5
                         End If
                         .Height = (AppDauer * ApptHeight)
                         .Width = 5
-                        ' The 5 px colour bar sits 1 px inside the box's left edge. The text at
-                        ' 1001 starts 7 px in and is 7 px narrower, so it clears the bar.
+                        ' The 5 px colour bar sits 1 px inside the box's left edge. The text
+                        ' below starts 7 px in and is 7 px narrower, so it clears the bar.
                         .Margin = New Thickness(AppWidth + 1 + ((myDayNr - 1) * Osize) + (myOverlap2(myDayNr) * myLeft(myDayNr)), ApptHeight * AppStartHour, 0, 0)
 
                         .StrokeThickness = 3
@@ -1111,7 +1111,7 @@ Partial Public Class Page5
                             Try
                                 For Each ci As ColorItem In MainPage.WortListe
                                     If tb2.Text.Contains(ci.Text) Then
-                                        .Foreground = CType(ci.Color, System.Windows.Media.Brush)
+                                        .Foreground = ci.Color
                                     End If
                                 Next
                             Catch
@@ -1568,7 +1568,7 @@ Partial Public Class Page5
                 p0.Y = 0
                 Dim p1 As New Point()
                 p1.X = myLeft + (k * RasterWidth)
-                ' The day header row is 24 px high. The horizontal line at 1426 marks its bottom.
+                ' The day header row is 24 px high. The horizontal line below marks its bottom.
                 p1.Y = 24
 
 
@@ -1666,7 +1666,7 @@ Partial Public Class Page5
                 Try
                     ' CDbl of Height.ToString reads the row heights as numbers, which assumes
                     ' pixel-sized rows.
-                    ApptHeight = (728 - CDbl(Col0.Height.ToString) - CDbl(Col1.Height.ToString) - CDbl(TitlePanel.ActualHeight.ToString))
+                    ApptHeight = (728 - CDbl(Col0.Height.ToString) - CDbl(Col1.Height.ToString) - TitlePanel.ActualHeight)
                 Catch
                     ApptHeight = (728 - CDbl(Col0.Height.ToString) - CDbl(Col1.Height.ToString))
                 End Try
@@ -1676,7 +1676,7 @@ Partial Public Class Page5
             If ApptHeight < 1800 Then
                 ApptHeight = 1800
             Else
-                ApptHeight = 480 - CDbl(TitlePanel.ActualHeight.ToString)
+                ApptHeight = 480 - TitlePanel.ActualHeight
             End If
         End If
 

@@ -48,7 +48,7 @@ Partial Public Class Page4
         Dim btnNext As String = AppResources.Nächster
         Dim btnYes As String = AppResources.Speichern
         Dim miToday As String = AppResources.Zurücksetzen
-        Dim miExit As String = AppResources.MenüEinstellungen
+        Dim miSettings As String = AppResources.MenüEinstellungen
         Dim miOpenT As String = AppResources.TerminAufrufen
         Dim btnPrev As String = AppResources.Vorheriger
 
@@ -58,41 +58,41 @@ Partial Public Class Page4
             Case "ku-Latn-CU"
                 btnNext = AppResources.Nächster_Avansar
                 btnYes = AppResources.Speichern_Servar
-                miExit = AppResources.MenüEinstellungen_OpciónBoton
+                miSettings = AppResources.MenüEinstellungen_OpciónBoton
                 miOpenT = AppResources.TerminAufrufen_TerminAwer
                 btnPrev = AppResources.Vorheriger_Rétour
             Case "ku-Arab-IQ"
                 btnNext = AppResources.Nächster_دواتر
                 btnYes = AppResources.Speichern_پاشخەن
-                miExit = AppResources.MenüEinstellungen_هەڵبژاردەکان
+                miSettings = AppResources.MenüEinstellungen_هەڵبژاردەکان
                 miOpenT = AppResources.TerminAufrufen_بانگکردنیڕووداو
                 btnPrev = AppResources.Vorheriger_Ƥٻۼێ
             Case "ku-Cyrl-TR"
                 btnNext = AppResources.Nächster_Кёлõкваñ
                 btnYes = AppResources.Speichern_Дõрбезваñеқ
-                miExit = AppResources.MenüEinstellungen_Имконõ
+                miSettings = AppResources.MenüEinstellungen_Имконõ
                 miOpenT = AppResources.TerminAufrufen_БɣÑоварèñ
                 btnPrev = AppResources.Vorheriger_Мисоõ
             Case "ku-Latn-TR"
                 btnNext = AppResources.Nächster_Biçêwariyê
                 btnYes = AppResources.Speichern_Teyîdeke
-                miExit = AppResources.MenüEinstellungen_Sîstem
+                miSettings = AppResources.MenüEinstellungen_Sîstem
                 miOpenT = AppResources.TerminAufrufen_TêkiliWergir
                 btnPrev = AppResources.Vorheriger_Rêberî
             Case Else
                 btnNext = AppResources.Nächster_NessaIH
                 btnYes = AppResources.Speichern_Gorra
-                miExit = AppResources.MenüEinstellungen_Dewisyow
+                miSettings = AppResources.MenüEinstellungen_Dewisyow
                 miOpenT = AppResources.TerminAufrufen_GalwMdhyow
                 btnPrev = AppResources.Vorheriger_RHaghtu
         End Select
 
 
         ' The page markup must define at least two menu items, or these indexes throw.
-        Dim itemAbbrechen As ApplicationBarMenuItem = ApplicationBar.MenuItems(0)
-        itemAbbrechen.Text = miExit
-        Dim miToday2 As ApplicationBarMenuItem = ApplicationBar.MenuItems(1)
-        miToday2.Text = miOpenT
+        Dim itemSettings As ApplicationBarMenuItem = ApplicationBar.MenuItems(0)
+        itemSettings.Text = miSettings
+        Dim itemOpen As ApplicationBarMenuItem = ApplicationBar.MenuItems(1)
+        itemOpen.Text = miOpenT
         'Button Zoom
         Dim todayButton As New ApplicationBarIconButton(New Uri("/Icons/today.png", UriKind.Relative))
         todayButton.Text = miToday

@@ -155,10 +155,10 @@ Partial Public Class MainPage
 
             _accountSearchCounts(_currentAccountIndex) = _accountSearchCounts(_currentAccountIndex) + 1
 
-            _dayOffset = 0
+            _answeredAccounts = 0
             For k As Integer = 1 To numAccounts
                 If _accountSearchCounts(k) > 0 Then
-                    _dayOffset = _dayOffset + 1
+                    _answeredAccounts = _answeredAccounts + 1
                 End If
             Next
         Else
@@ -188,18 +188,18 @@ Partial Public Class MainPage
                 Me.SecondItemValue.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12698))
 
                 ' Prüfung: ist bereits ein Kalender gelesen worden?
-                _dayOffset = 0
-                ' _dayOffset counts the accounts that have answered so far. A value of 1 means
+                _answeredAccounts = 0
+                ' _answeredAccounts counts the accounts that have answered so far. A value of 1 means
                 ' this is the first answer of the run.
                 For k As Integer = 1 To numAccounts
                     If _accountSearchCounts(k) > 0 Then
-                        _dayOffset = _dayOffset + 1
+                        _answeredAccounts = _answeredAccounts + 1
                     End If
                 Next
 
                 ' The first answer in a run clears entries left from an earlier run before adding
                 ' its own.
-                If _dayOffset = 1 Then
+                If _answeredAccounts = 1 Then
                     mytmpList.Clear()
                 End If
 
@@ -216,10 +216,10 @@ Partial Public Class MainPage
             Else
                 _accountSearchCounts(_currentAccountIndex) = _accountSearchCounts(_currentAccountIndex) + 1
 
-                _dayOffset = 0
+                _answeredAccounts = 0
                 For k As Integer = 1 To numAccounts
                     If _accountSearchCounts(k) > 0 Then
-                        _dayOffset = _dayOffset + 1
+                        _answeredAccounts = _answeredAccounts + 1
                     End If
                 Next
             End If
@@ -227,7 +227,7 @@ Partial Public Class MainPage
 
         ' Merge only when every account has answered at least once, so the lists are rebuilt
         ' once per refresh instead of once per calendar.
-        If _dayOffset >= numAccounts Then
+        If _answeredAccounts >= numAccounts Then
 
             ' Frühere Listen löschen
             myList.Clear()
@@ -299,7 +299,7 @@ Partial Public Class MainPage
                 ' Overlaps today: inside the day, crossing its end, crossing its start, or
                 ' spanning it.
                 If (((app.StartTime >= DayStart) And (app.EndTime <= DayEnd)) Or ((app.StartTime <= DayEnd) And (app.EndTime >= DayEnd)) Or ((app.StartTime <= DayStart) And (app.EndTime > DayStart)) Or ((app.StartTime <= DayStart) And (app.EndTime >= DayEnd))) Then      ' = Tag
-                    _listedAppointments.Add(app)
+                    _todayAppointments.Add(app)
                 End If
             Catch ex As Exception
             End Try
@@ -307,7 +307,7 @@ Partial Public Class MainPage
 
         Me.SecondItemList.Items.Clear()
 
-        Listefüllen(Me.SecondItemList, _listedAppointments)
+        Listefüllen(Me.SecondItemList, _todayAppointments)
 
         Me.SecondItemList.SelectedIndex = -1
 
@@ -315,20 +315,20 @@ Partial Public Class MainPage
         Me.ThirdItemValue.Text = DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12786))
 
 
-        _dayAppointments.Clear()
+        _tomorrowAppointments.Clear()
         Me.ListBox1Tomorrow.DataContext = Nothing
 
-        Dim WeekStart1d As Date
-        Dim WeekEnd1d As Date
+        Dim TomorrowStart As Date
+        Dim TomorrowEnd As Date
 
         ' Tomorrow runs from 00:00:00 to 23:59:59 one day after today.
-        WeekStart1d = DayStart.AddDays(1)
-        WeekEnd1d = DayEnd.AddDays(1)
+        TomorrowStart = DayStart.AddDays(1)
+        TomorrowEnd = DayEnd.AddDays(1)
 
         For Each app In myList
             Try
-                If (((app.StartTime >= WeekStart1d) And (app.EndTime <= WeekEnd1d)) Or ((app.StartTime <= WeekEnd1d) And (app.EndTime >= WeekEnd1d)) Or ((app.StartTime <= WeekStart1d) And (app.EndTime > WeekStart1d)) Or ((app.StartTime <= WeekStart1d) And (app.EndTime >= WeekEnd1d))) Then
-                    _dayAppointments.Add(app)
+                If (((app.StartTime >= TomorrowStart) And (app.EndTime <= TomorrowEnd)) Or ((app.StartTime <= TomorrowEnd) And (app.EndTime >= TomorrowEnd)) Or ((app.StartTime <= TomorrowStart) And (app.EndTime > TomorrowStart)) Or ((app.StartTime <= TomorrowStart) And (app.EndTime >= TomorrowEnd))) Then
+                    _tomorrowAppointments.Add(app)
                 End If
             Catch ex As Exception
             End Try
@@ -336,7 +336,7 @@ Partial Public Class MainPage
 
         Me.ListBox1Tomorrow.Items.Clear()
 
-        Listefüllen(Me.ListBox1Tomorrow, _dayAppointments)
+        Listefüllen(Me.ListBox1Tomorrow, _tomorrowAppointments)
 
         Me.ListBox1Tomorrow.SelectedIndex = -1
 
@@ -347,19 +347,19 @@ Partial Public Class MainPage
 
         Me.ListBox1Week.DataContext = Nothing
 
-        Dim MonthStart As Date
-        Dim MonthEnd As Date
+        Dim WeekStart As Date
+        Dim WeekEnd As Date
 
-        MonthStart = PivotWeek.FirstDayOfWeek(Date.Today)
+        WeekStart = PivotWeek.FirstDayOfWeek(Date.Today)
         ' Week end is the last millisecond before the next week starts. For example, a week
         ' starting Monday 00:00 ends Sunday 23:59:59.999.
-        MonthEnd = MonthStart.AddDays(7)
-        MonthEnd = MonthEnd.AddMilliseconds(-1)
+        WeekEnd = WeekStart.AddDays(7)
+        WeekEnd = WeekEnd.AddMilliseconds(-1)
 
         For Each app In myList
             Try
-                If (((app.StartTime >= MonthStart) And (app.EndTime <= MonthEnd)) Or ((app.StartTime <= MonthEnd) And (app.EndTime >= MonthEnd)) Or ((app.StartTime <= MonthStart) And (app.EndTime >= MonthStart)) Or ((app.StartTime <= MonthStart) And (app.EndTime >= MonthEnd))) Then
-                    _allDayAppointments.Add(app)
+                If (((app.StartTime >= WeekStart) And (app.EndTime <= WeekEnd)) Or ((app.StartTime <= WeekEnd) And (app.EndTime >= WeekEnd)) Or ((app.StartTime <= WeekStart) And (app.EndTime >= WeekStart)) Or ((app.StartTime <= WeekStart) And (app.EndTime >= WeekEnd))) Then
+                    _weekAppointments.Add(app)
                 End If
             Catch ex As Exception
             End Try
@@ -367,7 +367,7 @@ Partial Public Class MainPage
 
         Me.ListBox1Week.Items.Clear()
 
-        Listefüllen(Me.ListBox1Week, _allDayAppointments)
+        Listefüllen(Me.ListBox1Week, _weekAppointments)
 
         Me.ListBox1Week.SelectedIndex = -1
 
@@ -377,18 +377,18 @@ Partial Public Class MainPage
         _laterAppointments.Clear()
         Me.ListBox1NextWeek.DataContext = Nothing
 
-        Dim MonthEnd2 As Date
+        Dim NextWeekEnd As Date
 
         ' The later window starts 2 ms after the week end and runs seven days. For example, Sunday
         ' 23:59:59.999 gives Monday 00:00:00.001 up to the next Sunday 23:59:59.999.
-        _lastRefreshDate = MonthEnd.AddMilliseconds(1)
-        MonthEnd2 = MonthEnd.AddDays(7)
-        _lastRefreshDate = _lastRefreshDate.AddMilliseconds(1)
+        _nextWeekStart = WeekEnd.AddMilliseconds(1)
+        NextWeekEnd = WeekEnd.AddDays(7)
+        _nextWeekStart = _nextWeekStart.AddMilliseconds(1)
 
 
         For Each app In myList
             Try
-                If (((app.StartTime >= _lastRefreshDate) And (app.EndTime <= MonthEnd2)) Or ((app.StartTime <= MonthEnd2) And (app.EndTime >= MonthEnd2)) Or ((app.StartTime <= _lastRefreshDate) And (app.EndTime >= _lastRefreshDate)) Or ((app.StartTime <= MonthEnd2) And (app.EndTime >= MonthEnd2))) Then
+                If (((app.StartTime >= _nextWeekStart) And (app.EndTime <= NextWeekEnd)) Or ((app.StartTime <= NextWeekEnd) And (app.EndTime >= NextWeekEnd)) Or ((app.StartTime <= _nextWeekStart) And (app.EndTime >= _nextWeekStart)) Or ((app.StartTime <= NextWeekEnd) And (app.EndTime >= NextWeekEnd))) Then
                     _laterAppointments.Add(app)
                 End If
             Catch ex As Exception

@@ -21,9 +21,9 @@ Partial Public Class MainPage
 
     Private _accountSearchCounts(20) As Integer
     Private _laterAppointments As New List(Of Appointment)
-    Private _dayAppointments As New List(Of Appointment)
-    Private _listedAppointments As New List(Of Appointment)
-    Private _allDayAppointments As New List(Of Appointment)
+    Private _tomorrowAppointments As New List(Of Appointment)
+    Private _todayAppointments As New List(Of Appointment)
+    Private _weekAppointments As New List(Of Appointment)
 
     ' Constructor
     Public Sub New()

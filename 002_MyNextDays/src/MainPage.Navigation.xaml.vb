@@ -251,9 +251,9 @@ Partial Public Class MainPage
         ListBox1Week.Items.Clear()
         ListBox1NextWeek.Items.Clear()
 
-        _listedAppointments.Clear()
-        _dayAppointments.Clear()
-        _allDayAppointments.Clear()
+        _todayAppointments.Clear()
+        _tomorrowAppointments.Clear()
+        _weekAppointments.Clear()
         _laterAppointments.Clear()
 
     End Sub
@@ -387,9 +387,9 @@ Partial Public Class MainPage
             If SecondItemList.SelectedIndex > -1 Then
 
                 Dim SelectedIndex As Integer = SecondItemList.SelectedIndex
-                ' _listedAppointments must hold the same appointments in the same order as the
+                ' _todayAppointments must hold the same appointments in the same order as the
                 ' list box, because the selected index is used directly.
-                Dim selectedapp As Appointment = _listedAppointments(SelectedIndex)
+                Dim selectedapp As Appointment = _todayAppointments(SelectedIndex)
 
                 Dim MyItem As Appointment
                 ' Matches on Subject and StartTime. With duplicates the last match wins. With no
@@ -428,9 +428,9 @@ Partial Public Class MainPage
                 Dim SelectedIndex As Integer = ListBox1Tomorrow.SelectedIndex
 
 
-                ' Same order rule as for the upcoming list: _dayAppointments must line up with the
+                ' Same order rule as for the upcoming list: _tomorrowAppointments must line up with the
                 ' primary list box.
-                Dim selectedapp As Appointment = _dayAppointments(SelectedIndex)
+                Dim selectedapp As Appointment = _tomorrowAppointments(SelectedIndex)
 
 
                 Dim MyItem As Appointment

@@ -89,11 +89,11 @@ Partial Public Class MainPage
     ''' a value between the two kinds changes whether it survives navigation.
     ''' </summary>
     Private _currentAccountIndex As Integer
-    Private _dayOffset As Integer
+    Private _answeredAccounts As Integer
     Public Shared Kalender(20) As Boolean
     Public Shared Kalendername(20) As String
     Public Shared AccountName(20) As String
-    Private _lastRefreshDate As DateTime
+    Private _nextWeekStart As DateTime
     Public Shared Heute As DateTime
     ''' <summary>
     ''' The initial True is applied only once per process. Later page instances see whatever value

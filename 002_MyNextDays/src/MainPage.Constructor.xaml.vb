@@ -442,12 +442,12 @@ Partial Public Class MainPage
             End Try
         Next
 
-        Dim AboutButton As ApplicationBarIconButton = New ApplicationBarIconButton(New Uri(ResourceVault.ReadEmbeddedString(9700), UriKind.Relative))
-        AboutButton.Text = ResourceVault.ReadEmbeddedString(9764)
+        Dim SearchButton As ApplicationBarIconButton = New ApplicationBarIconButton(New Uri(ResourceVault.ReadEmbeddedString(9700), UriKind.Relative))
+        SearchButton.Text = ResourceVault.ReadEmbeddedString(9764)
         ' This button is added first, so it is Buttons(0), which every language branch retitles
         ' before adding its two arrow buttons.
-        ApplicationBar.Buttons.Add(AboutButton)
-        AddHandler AboutButton.Click, AddressOf BuildAppointmentList
+        ApplicationBar.Buttons.Add(SearchButton)
+        AddHandler SearchButton.Click, AddressOf BuildAppointmentList
 
         Dim btngittergrid As Grid = FirstItemGrid
 
@@ -481,7 +481,7 @@ Partial Public Class MainPage
 
                 lblWeek.Header = ResourceVault.ReadEmbeddedString(9996)
                 lblNextWeek.Header = ResourceVault.ReadEmbeddedString(10022)
-                AboutButton.Text = ResourceVault.ReadEmbeddedString(10052)
+                SearchButton.Text = ResourceVault.ReadEmbeddedString(10052)
                 CType(ApplicationBar.MenuItems(1), ApplicationBarMenuItem).Text = ResourceVault.ReadEmbeddedString(10066)
                 CType(ApplicationBar.MenuItems(2), ApplicationBarMenuItem).Text = ResourceVault.ReadEmbeddedString(10096)
                 CType(ApplicationBar.MenuItems(3), ApplicationBarMenuItem).Text = ResourceVault.ReadEmbeddedString(10126)
@@ -514,7 +514,7 @@ Partial Public Class MainPage
                 ThirdPivotItem.Header = ResourceVault.ReadEmbeddedString(10422)
                 lblWeek.Header = ResourceVault.ReadEmbeddedString(10438)
                 lblNextWeek.Header = ResourceVault.ReadEmbeddedString(10468)
-                AboutButton.Text = ResourceVault.ReadEmbeddedString(10506)
+                SearchButton.Text = ResourceVault.ReadEmbeddedString(10506)
                 CType(ApplicationBar.MenuItems(1), ApplicationBarMenuItem).Text = ResourceVault.ReadEmbeddedString(10526)
                 CType(ApplicationBar.MenuItems(2), ApplicationBarMenuItem).Text = ResourceVault.ReadEmbeddedString(10546)
                 CType(ApplicationBar.MenuItems(3), ApplicationBarMenuItem).Text = ResourceVault.ReadEmbeddedString(10570)
@@ -546,7 +546,7 @@ Partial Public Class MainPage
                 ThirdPivotItem.Header = ResourceVault.ReadEmbeddedString(11050)
                 lblWeek.Header = ResourceVault.ReadEmbeddedString(11066)
                 lblNextWeek.Header = ResourceVault.ReadEmbeddedString(11102)
-                AboutButton.Text = ResourceVault.ReadEmbeddedString(11142)
+                SearchButton.Text = ResourceVault.ReadEmbeddedString(11142)
                 CType(ApplicationBar.MenuItems(1), ApplicationBarMenuItem).Text = ResourceVault.ReadEmbeddedString(11160)
                 CType(ApplicationBar.MenuItems(2), ApplicationBarMenuItem).Text = ResourceVault.ReadEmbeddedString(11182)
                 CType(ApplicationBar.MenuItems(3), ApplicationBarMenuItem).Text = ResourceVault.ReadEmbeddedString(11206)
@@ -583,7 +583,7 @@ Partial Public Class MainPage
                 ThirdPivotItem.Header = ResourceVault.ReadEmbeddedString(11466)
                 lblWeek.Header = ResourceVault.ReadEmbeddedString(11474)
                 lblNextWeek.Header = ResourceVault.ReadEmbeddedString(11482)
-                AboutButton.Text = ResourceVault.ReadEmbeddedString(11490)
+                SearchButton.Text = ResourceVault.ReadEmbeddedString(11490)
                 CType(ApplicationBar.MenuItems(0), ApplicationBarMenuItem).Text = ResourceVault.ReadEmbeddedString(11498)
                 CType(ApplicationBar.MenuItems(1), ApplicationBarMenuItem).Text = ResourceVault.ReadEmbeddedString(11506)
                 CType(ApplicationBar.MenuItems(2), ApplicationBarMenuItem).Text = ResourceVault.ReadEmbeddedString(11514)
@@ -617,7 +617,7 @@ Partial Public Class MainPage
                 ThirdPivotItem.Header = ResourceVault.ReadEmbeddedString(11874)
                 lblWeek.Header = ResourceVault.ReadEmbeddedString(11894)
                 lblNextWeek.Header = ResourceVault.ReadEmbeddedString(11916)
-                AboutButton.Text = ResourceVault.ReadEmbeddedString(11938)
+                SearchButton.Text = ResourceVault.ReadEmbeddedString(11938)
                 CType(ApplicationBar.MenuItems(1), ApplicationBarMenuItem).Text = ResourceVault.ReadEmbeddedString(11954)
                 CType(ApplicationBar.MenuItems(2), ApplicationBarMenuItem).Text = ResourceVault.ReadEmbeddedString(11974)
                 CType(ApplicationBar.MenuItems(3), ApplicationBarMenuItem).Text = ResourceVault.ReadEmbeddedString(11992)

@@ -36,7 +36,7 @@ Partial Public Class MainPage
         Dim RectHeight As Double
 
         Dim DateString As String
-        Dim Ende, Start As Date
+        Dim MonatsAnfang, Start As Date
         Dim HeuteDatum As Date
 
         Dim kopferg() As Integer = {20, 20, 20, 20, 20, 20, 20, 20}
@@ -46,8 +46,8 @@ Partial Public Class MainPage
         HeuteDatum = Date.Today
         Monat = HeuteDatum.Month
         ' Start des Kalenders bestimmen ==> Anfang der Woche         
-        Ende = CStr("1." & HeuteDatum.Month & "." & HeuteDatum.Year & Global.Localization.ResourceVault.ReadEmbeddedString(17830))
-        Dim WDay As Integer = Ende.DayOfWeek
+        MonatsAnfang = "1." & HeuteDatum.Month & "." & HeuteDatum.Year & Global.Localization.ResourceVault.ReadEmbeddedString(17830)
+        Dim WDay As Integer = MonatsAnfang.DayOfWeek
         ' Sunday becomes 7 so that Monday is 1.
         If WDay = 0 Then WDay = 7
         Dim TageJeMonat() As Integer = {0, 31, 28, 31, 30, 31, 30, 31, 31, 30, 31, 30, 31}
@@ -100,7 +100,7 @@ Partial Public Class MainPage
 
 
         For i = 1 To 7
-            Dim Dline As New Rectangle With {.Height = 142, .Width = 22}
+            Dim Dline As New Rectangle With {.Height = yfacTable, .Width = RectWith1}
             If i = Weekday(HeuteDatum, Microsoft.VisualBasic.FirstDayOfWeek.Monday) Then
                 Dline.Stroke = colorTileContrast
             Else
@@ -139,21 +139,19 @@ Partial Public Class MainPage
         TagesArray(0) = xmf
         Dim End1, Start1, Dauer As Double
         For Each termin As Appointment In myList
-            ' End1 holds the appointment's start and Start1 its end, so the names are the reverse
-            ' of what they hold.
-            End1 = termin.StartTime.ToOADate
-            Start1 = termin.EndTime.ToOADate
+            Start1 = termin.StartTime.ToOADate
+            End1 = termin.EndTime.ToOADate
 
             ' An appointment that began before this week but ends inside it is clipped to start at
             ' the week's first midnight.
-            If Start1 > xmf And End1 < xmf Then End1 = xmf
+            If End1 > xmf And Start1 < xmf Then Start1 = xmf
 
-            Dauer = Start1 - End1
+            Dauer = End1 - Start1
 
             ' Stopping here relies on myList being sorted by start time; any later entry that
             ' starts inside the week would be skipped.
-            If End1 >= ymf Then Exit For
-            If Start1 < xmf Then Continue For
+            If Start1 >= ymf Then Exit For
+            If End1 < xmf Then Continue For
             Dim isAllday As Boolean = False
 
             ' Flagged all-day events, items that run past the second day after their start date,
@@ -183,10 +181,10 @@ Partial Public Class MainPage
                 ' start up to one day before the week gives 0 and is moved to the first column.
                 j = Math.Floor(differenz) + 1
                 If j = 0 Then j = 1
-                If Start1 >= TagesArray(j) Then
+                If End1 >= TagesArray(j) Then
                     Dim Start5, Ende3 As Double
-                    Start5 = (End1 - TagesArray(j))
-                    Ende3 = (Start1 - TagesArray(j))
+                    Start5 = (Start1 - TagesArray(j))
+                    Ende3 = (End1 - TagesArray(j))
 
                     ' Offsets become fractions of the visible hours. With DisplayStart 8 and
                     ' DisplayEnde 20, an appointment from 11:00 to 14:00 gives 0.25 to 0.5, which

@@ -318,16 +318,16 @@ Partial Public Class Settings
         ' The switch's Name must hold a whole number, which is used directly as the index into
         ' MainPage.Kalender. For example, a switch named "3" turned off sets Kalender(3) to False.
         ' A non-numeric Name throws FormatException here, and nothing in this method catches it.
-        Me._dayOffset = (Integer.Parse(DirectCast(toggleButton, FrameworkElement).Name))
+        Me._calendarIndex = (Integer.Parse(toggleButton.Name))
         ' IsChecked is a nullable Boolean. When it is Nothing, the comparison yields Nothing,
         ' which If treats as false, so an indeterminate switch falls through to the Else branch
         ' and marks the calendar as on.
         If (toggleButton.IsChecked = False) Then
             ' The index is not range-checked here. A Name outside the bounds of Kalender throws
             ' when the value is written.
-            MainPage.Kalender(Me._dayOffset) = False
+            MainPage.Kalender(Me._calendarIndex) = False
         Else
-            MainPage.Kalender(Me._dayOffset) = True
+            MainPage.Kalender(Me._calendarIndex) = True
         End If
     End Sub
 

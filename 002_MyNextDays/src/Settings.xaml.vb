@@ -18,7 +18,7 @@ Partial Public Class Settings
     ''' The Integer fields start at 0 and the String fields start as Nothing until assigned. Code
     ''' that reads them early must allow for both.
     ''' </summary>
-    Private _dayOffset As Integer
+    Private _calendarIndex As Integer
     Private _wordText As String
 
     Public CurrentWord As String

@@ -316,18 +316,18 @@ Partial Public Class Settings
         ' Valid input is clamped to 2 to 7 columns. For example, "9" becomes 7 and "1" becomes 2,
         ' and the box is rewritten to match. Anything that isInteger rejects restores the last
         ' stored value.
-        If isInteger(Me.LinkBox().Text, NumberStyles.Integer) Then
-            MainPage.NumSpaltenLandscapeMonatNormal = Int32.Parse(Me.LinkBox().Text)
+        If isInteger(Me.txtLandColsNorm().Text, NumberStyles.Integer) Then
+            MainPage.NumSpaltenLandscapeMonatNormal = Int32.Parse(Me.txtLandColsNorm().Text)
             If MainPage.NumSpaltenLandscapeMonatNormal < 2 Then
                 MainPage.NumSpaltenLandscapeMonatNormal = 2
-                Me.LinkBox().Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString()
+                Me.txtLandColsNorm().Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString()
             End If
             If MainPage.NumSpaltenLandscapeMonatNormal > 7 Then
                 MainPage.NumSpaltenLandscapeMonatNormal = 7
-                Me.LinkBox().Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString()
+                Me.txtLandColsNorm().Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString()
             End If
         Else
-            Me.LinkBox().Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString()
+            Me.txtLandColsNorm().Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString()
         End If
         ' Save is enabled after every edit, even when the input was rejected and restored.
         Dim appbarbuttonsave As ApplicationBarIconButton = CType(Me.ApplicationBar.Buttons(0), ApplicationBarIconButton)
@@ -337,19 +337,19 @@ Partial Public Class Settings
     Private Sub OnTallColumnsChanged(ByVal sender As Object, ByVal e As RoutedEventArgs)
         ' Same rule as the normal column count: clamped to 2 to 7, with invalid text replaced by
         ' the stored value.
-        If isInteger(Me.SearchBox().Text, NumberStyles.Integer) Then
+        If isInteger(Me.txtLandColsZoomed().Text, NumberStyles.Integer) Then
 
-            MainPage.NumSpaltenLandscapeMonatHoch = Int32.Parse(Me.SearchBox().Text)
+            MainPage.NumSpaltenLandscapeMonatHoch = Int32.Parse(Me.txtLandColsZoomed().Text)
             If MainPage.NumSpaltenLandscapeMonatHoch < 2 Then
                 MainPage.NumSpaltenLandscapeMonatHoch = 2
-                Me.SearchBox().Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString()
+                Me.txtLandColsZoomed().Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString()
             End If
             If MainPage.NumSpaltenLandscapeMonatHoch > 7 Then
                 MainPage.NumSpaltenLandscapeMonatHoch = 7
-                Me.SearchBox().Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString()
+                Me.txtLandColsZoomed().Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString()
             End If
         Else
-            Me.SearchBox().Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString()
+            Me.txtLandColsZoomed().Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString()
         End If
         Dim appbarbuttonsave As ApplicationBarIconButton = CType(Me.ApplicationBar.Buttons(0), ApplicationBarIconButton)
         appbarbuttonsave.IsEnabled = True
@@ -358,20 +358,20 @@ Partial Public Class Settings
     Private Sub OnNormalRowsChanged(ByVal sender As Object, ByVal e As RoutedEventArgs)
         ' Rows are clamped from 1 up to MainPage.CurZeilenMonat. With CurZeilenMonat = 6, "8"
         ' becomes 6 and "0" becomes 1.
-        If isInteger(Me.TagBox().Text, NumberStyles.Integer) Then
-            MainPage.NumZeilenLandscapeMonatNormal = Int32.Parse(Me.TagBox().Text)
+        If isInteger(Me.txtLandRowsNorm().Text, NumberStyles.Integer) Then
+            MainPage.NumZeilenLandscapeMonatNormal = Int32.Parse(Me.txtLandRowsNorm().Text)
             If MainPage.NumZeilenLandscapeMonatNormal < 1 Then
                 MainPage.NumZeilenLandscapeMonatNormal = 1
-                Me.TagBox().Text = MainPage.NumZeilenLandscapeMonatNormal.ToString()
+                Me.txtLandRowsNorm().Text = MainPage.NumZeilenLandscapeMonatNormal.ToString()
             End If
             ' The upper bound is checked second, so if CurZeilenMonat were below 1 it would win
             ' over the lower bound.
             If MainPage.NumZeilenLandscapeMonatNormal > MainPage.CurZeilenMonat Then
                 MainPage.NumZeilenLandscapeMonatNormal = MainPage.CurZeilenMonat
-                Me.TagBox().Text = MainPage.NumZeilenLandscapeMonatNormal.ToString()
+                Me.txtLandRowsNorm().Text = MainPage.NumZeilenLandscapeMonatNormal.ToString()
             End If
         Else
-            Me.TagBox().Text = MainPage.NumZeilenLandscapeMonatNormal.ToString()
+            Me.txtLandRowsNorm().Text = MainPage.NumZeilenLandscapeMonatNormal.ToString()
         End If
         Dim appbarbuttonsave As ApplicationBarIconButton = CType(Me.ApplicationBar.Buttons(0), ApplicationBarIconButton)
         appbarbuttonsave.IsEnabled = True

@@ -40,19 +40,13 @@ Partial Public Class Settings
     Friend WithEvents NoteText As System.Windows.Controls.TextBlock
     Friend WithEvents TimeText As System.Windows.Controls.TextBlock
     Friend WithEvents HintText As System.Windows.Controls.TextBlock
-    Friend WithEvents StartDateBox As System.Windows.Controls.TextBox
-    Friend WithEvents EndDateBox As System.Windows.Controls.TextBox
-    Friend WithEvents AmountBox As System.Windows.Controls.TextBox
     Friend WithEvents NoteBox As System.Windows.Controls.TextBox
     Friend WithEvents ErrorText As System.Windows.Controls.TextBlock
     Friend CaptionText As System.Windows.Controls.TextBlock
     Friend WithEvents FooterText As System.Windows.Controls.TextBlock
     Friend WithEvents HeadingText As System.Windows.Controls.TextBlock
     Friend WithEvents SummaryText As System.Windows.Controls.TextBlock
-    Friend WithEvents TagBox As System.Windows.Controls.TextBox
     Friend WithEvents LocationBox As System.Windows.Controls.TextBox
-    Friend WithEvents LinkBox As System.Windows.Controls.TextBox
-    Friend WithEvents SearchBox As System.Windows.Controls.TextBox
     Friend WithEvents HistoryPivotItem As Microsoft.Phone.Controls.PivotItem
     Friend WithEvents ButtonGrid As System.Windows.Controls.Grid
     ''' <summary>

@@ -102,17 +102,17 @@ Partial Public Class Settings
             SetDisplayPanel.Children.Add(Toggle)
         Next
 
-        StartDateBox().Text = MainPage.NumZeilenPortraitMonatNormal.ToString
-        EndDateBox.Text = MainPage.NumZeilenPortraitMonatHoch.ToString
+        txtPortRowsNorm().Text = MainPage.NumZeilenPortraitMonatNormal.ToString
+        txtPortRowsZoomed.Text = MainPage.NumZeilenPortraitMonatHoch.ToString
 
-        AmountBox().Text = MainPage.NumSpaltenPortraitMonatNormal.ToString
+        txtPortColsNorm().Text = MainPage.NumSpaltenPortraitMonatNormal.ToString
         NoteBox().Text = MainPage.NumSpaltenPortraitMonatHoch.ToString
 
-        TagBox().Text = MainPage.NumZeilenLandscapeMonatNormal.ToString
+        txtLandRowsNorm().Text = MainPage.NumZeilenLandscapeMonatNormal.ToString
         LocationBox().Text = MainPage.NumZeilenLandscapeMonatHoch.ToString
 
-        LinkBox().Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString
-        SearchBox().Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString
+        txtLandColsNorm().Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString
+        txtLandColsZoomed().Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString
 
         SetMonthFontSizeBox.Text = MainPage.Monthfontsize.ToString
         SetDayFontSizeBox.Text = MainPage.Dayfontsize.ToString

@@ -35,18 +35,18 @@ Partial Public Class Settings
 #Region "Kalender"
     Private Sub ValidateMonthColumnsNormal(sender As Object, e As System.Windows.RoutedEventArgs)
 
-        If (isInteger(AmountBox.Text, NumberStyles.Integer)) Then
-            MainPage.NumSpaltenPortraitMonatNormal = Integer.Parse(AmountBox.Text)
+        If (isInteger(txtPortColsNorm.Text, NumberStyles.Integer)) Then
+            MainPage.NumSpaltenPortraitMonatNormal = Integer.Parse(txtPortColsNorm.Text)
             If (MainPage.NumSpaltenPortraitMonatNormal < 2) Then
                 MainPage.NumSpaltenPortraitMonatNormal = 2
-                AmountBox.Text = MainPage.NumSpaltenPortraitMonatNormal.ToString
+                txtPortColsNorm.Text = MainPage.NumSpaltenPortraitMonatNormal.ToString
             End If
             If (MainPage.NumSpaltenPortraitMonatNormal > 7) Then
                 MainPage.NumSpaltenPortraitMonatNormal = 7
-                AmountBox.Text = MainPage.NumSpaltenPortraitMonatNormal.ToString
+                txtPortColsNorm.Text = MainPage.NumSpaltenPortraitMonatNormal.ToString
             End If
         Else
-            AmountBox.Text = MainPage.NumSpaltenPortraitMonatNormal.ToString
+            txtPortColsNorm.Text = MainPage.NumSpaltenPortraitMonatNormal.ToString
         End If
         ' The first application bar button is turned back on after every check, and
         ' DisableSaveButton turns it off, so that button has to stay at index 0.
@@ -78,20 +78,20 @@ Partial Public Class Settings
     End Sub
     Private Sub ValidateMonthRowsNormal(sender As Object, e As System.Windows.RoutedEventArgs)
 
-        If (isInteger(StartDateBox.Text, NumberStyles.Integer)) Then
-            MainPage.NumZeilenPortraitMonatNormal = Integer.Parse(StartDateBox.Text)
+        If (isInteger(txtPortRowsNorm.Text, NumberStyles.Integer)) Then
+            MainPage.NumZeilenPortraitMonatNormal = Integer.Parse(txtPortRowsNorm.Text)
             If (MainPage.NumZeilenPortraitMonatNormal < 2) Then
                 MainPage.NumZeilenPortraitMonatNormal = 2
-                StartDateBox.Text = MainPage.NumZeilenPortraitMonatNormal.ToString
+                txtPortRowsNorm.Text = MainPage.NumZeilenPortraitMonatNormal.ToString
             End If
             ' The upper limit is MainPage.CurZeilenMonat instead of a fixed number. The minimum of
             ' 2 is applied first, so if CurZeilenMonat is below 2, this cap decides the result.
             If (MainPage.NumZeilenPortraitMonatNormal > MainPage.CurZeilenMonat) Then
                 MainPage.NumZeilenPortraitMonatNormal = MainPage.CurZeilenMonat
-                StartDateBox.Text = MainPage.NumZeilenPortraitMonatNormal.ToString
+                txtPortRowsNorm.Text = MainPage.NumZeilenPortraitMonatNormal.ToString
             End If
         Else
-            StartDateBox.Text = MainPage.NumZeilenPortraitMonatNormal.ToString
+            txtPortRowsNorm.Text = MainPage.NumZeilenPortraitMonatNormal.ToString
         End If
         Dim but = ApplicationBar.Buttons(0)
         Dim CurbuttonMonat As ApplicationBarIconButton = CType(but, ApplicationBarIconButton)
@@ -100,20 +100,20 @@ Partial Public Class Settings
     End Sub
     Private Sub ValidateMonthRowsTall(sender As Object, e As System.Windows.RoutedEventArgs)
 
-        If (isInteger(EndDateBox.Text, NumberStyles.Integer)) Then
-            MainPage.NumZeilenPortraitMonatHoch = Integer.Parse(EndDateBox.Text)
+        If (isInteger(txtPortRowsZoomed.Text, NumberStyles.Integer)) Then
+            MainPage.NumZeilenPortraitMonatHoch = Integer.Parse(txtPortRowsZoomed.Text)
             If (MainPage.NumZeilenPortraitMonatHoch < 2) Then
                 MainPage.NumZeilenPortraitMonatHoch = 2
-                EndDateBox.Text = MainPage.NumZeilenPortraitMonatHoch.ToString
+                txtPortRowsZoomed.Text = MainPage.NumZeilenPortraitMonatHoch.ToString
             End If
             ' Same order as the normal rows: the floor of 2 first, then the cap at
             ' MainPage.CurZeilenMonat, which wins if the two conflict.
             If (MainPage.NumZeilenPortraitMonatHoch > MainPage.CurZeilenMonat) Then
                 MainPage.NumZeilenPortraitMonatHoch = MainPage.CurZeilenMonat
-                EndDateBox.Text = MainPage.NumZeilenPortraitMonatHoch.ToString
+                txtPortRowsZoomed.Text = MainPage.NumZeilenPortraitMonatHoch.ToString
             End If
         Else
-            EndDateBox.Text = MainPage.NumZeilenPortraitMonatHoch.ToString
+            txtPortRowsZoomed.Text = MainPage.NumZeilenPortraitMonatHoch.ToString
         End If
         Dim but = ApplicationBar.Buttons(0)
         Dim CurbuttonMonat As ApplicationBarIconButton = CType(but, ApplicationBarIconButton)

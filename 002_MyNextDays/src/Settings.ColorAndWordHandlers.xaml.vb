@@ -179,11 +179,11 @@ Partial Public Class Settings
     End Sub
 
     ''' <summary>
-    ''' Tapping an account swatch only opens the picker while ReminderToggle is checked.
+    ''' Tapping an account swatch only opens the picker while chkColAccount is checked.
     ''' </summary>
     Private Sub OnSwatchTapped(ByVal sender As Object, ByVal e As System.Windows.Input.GestureEventArgs)
         'selected AccountColor[i]
-        If Me.ReminderToggle().IsChecked = True Then
+        If Me.chkColAccount().IsChecked = True Then
             ' The sender must be a Rectangle. Its name selects the account slot.
             Dim tagrectangle = CType(sender, Rectangle)
             Select Case tagrectangle.Name
@@ -230,12 +230,12 @@ Partial Public Class Settings
     End Sub
 
     ''' <summary>
-    ''' Records the ReminderToggle state in MainPage.AccountsFarbe. The change counts as data either
+    ''' Records the chkColAccount state in MainPage.AccountsFarbe. The change counts as data either
     ''' way.
     ''' </summary>
     Private Sub OnAccountColorToggled(ByVal sender As Object, ByVal e As RoutedEventArgs)
         'wenn BtnApplyToAllAccounts gechecked
-        If Me.ReminderToggle().IsChecked = True Then
+        If Me.chkColAccount().IsChecked = True Then
             'alle setzen
             MainPage.AccountsFarbe = True
             ' Called only when the toggle becomes checked.
@@ -273,22 +273,22 @@ Partial Public Class Settings
             Dim item As ListBoxItem
             ' An index below 0 means nothing is selected. Exiting here avoids reading a missing
             ' item.
-            Dim selectedIndex As Int32 = Me.TaskList().SelectedIndex
+            Dim selectedIndex As Int32 = Me.SubjectListBox().SelectedIndex
             If selectedIndex < 0 Then
                 Exit Sub
             End If
             item = New ListBoxItem()
             Dim tB As New TextBlock()
-            item = CType(Me.TaskList().SelectedItem, ListBoxItem)
+            item = CType(Me.SubjectListBox().SelectedItem, ListBoxItem)
             ' Each list item's content must be a TextBlock. Any other content throws and is
             ' swallowed by the Catch below.
             tB = CType(item.Content, TextBlock)
             Dim word = tB.Text
             If MessageBox.Show(_deleteMessage, word, MessageBoxButton.OKCancel) = MessageBoxResult.OK Then
-                ' TaskList and MainPage.WortListe are removed at the same index, so the two must
+                ' SubjectListBox and MainPage.WortListe are removed at the same index, so the two must
                 ' stay in the same order and length. Otherwise the wrong word is deleted from the
                 ' stored list.
-                Me.TaskList().Items.RemoveAt(selectedIndex)
+                Me.SubjectListBox().Items.RemoveAt(selectedIndex)
                 MainPage.WortListe.RemoveAt(selectedIndex)
                 DataChanged = True
             End If

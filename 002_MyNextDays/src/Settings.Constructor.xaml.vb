@@ -35,7 +35,7 @@ Partial Public Class Settings
         InitializeComponent()
 
         'Set Text for horizon textboxes
-        SetColumnsInput.Text = MainPage.HorizonForward.ToString
+        TextBoxDays.Text = MainPage.HorizonForward.ToString
         ' Both values are read from MainPage once, at construction. Later changes there show up
         ' only when the page is created again.
         SetHorizonBackBox.Text = MainPage.HorizonBack.ToString
@@ -57,7 +57,7 @@ Partial Public Class Settings
                 TitleText().Text = ResourceVault.ReadEmbeddedString(41564)
                 SubtitleText().Text = ResourceVault.ReadEmbeddedString(41584)
                 DateText().Text = ResourceVault.ReadEmbeddedString(41604)
-                ReminderToggle().Header = ResourceVault.ReadEmbeddedString(41626)
+                chkColAccount().Header = ResourceVault.ReadEmbeddedString(41626)
                 SetHorizonInfoText.Text = ResourceVault.ReadEmbeddedString(41658)
                 _deleteMessage = ResourceVault.ReadEmbeddedString(41678)
                 _captionText = ResourceVault.ReadEmbeddedString(41698)
@@ -91,7 +91,7 @@ Partial Public Class Settings
                 TitleText().Text = ResourceVault.ReadEmbeddedString(42316)
                 SubtitleText().Text = ResourceVault.ReadEmbeddedString(42334)
                 DateText().Text = ResourceVault.ReadEmbeddedString(42368)
-                ReminderToggle().Header = ResourceVault.ReadEmbeddedString(42402)
+                chkColAccount().Header = ResourceVault.ReadEmbeddedString(42402)
                 SetHorizonInfoText.Text = ResourceVault.ReadEmbeddedString(42440)
                 _deleteMessage = ResourceVault.ReadEmbeddedString(42464)
                 _captionText = ResourceVault.ReadEmbeddedString(42490)
@@ -121,7 +121,7 @@ Partial Public Class Settings
                 TitleText().Text = ResourceVault.ReadEmbeddedString(43044)
                 SubtitleText().Text = ResourceVault.ReadEmbeddedString(43062)
                 DateText().Text = ResourceVault.ReadEmbeddedString(43096)
-                ReminderToggle().Header = ResourceVault.ReadEmbeddedString(43130)
+                chkColAccount().Header = ResourceVault.ReadEmbeddedString(43130)
                 SetHorizonInfoText.Text = ResourceVault.ReadEmbeddedString(43170)
                 _deleteMessage = ResourceVault.ReadEmbeddedString(43194)
                 _captionText = ResourceVault.ReadEmbeddedString(43216)
@@ -151,7 +151,7 @@ Partial Public Class Settings
                 TitleText().Text = ResourceVault.ReadEmbeddedString(43660)
                 SubtitleText().Text = ResourceVault.ReadEmbeddedString(43668)
                 DateText().Text = ResourceVault.ReadEmbeddedString(43676)
-                ReminderToggle().Header = ResourceVault.ReadEmbeddedString(43684)
+                chkColAccount().Header = ResourceVault.ReadEmbeddedString(43684)
                 SetHorizonInfoText.Text = ResourceVault.ReadEmbeddedString(43696)
                 _deleteMessage = ResourceVault.ReadEmbeddedString(43704)
                 _captionText = ResourceVault.ReadEmbeddedString(43714)
@@ -183,7 +183,7 @@ Partial Public Class Settings
                 TitleText().Text = ResourceVault.ReadEmbeddedString(44036)
                 SubtitleText().Text = ResourceVault.ReadEmbeddedString(44056)
                 DateText().Text = ResourceVault.ReadEmbeddedString(44074)
-                ReminderToggle().Header = ResourceVault.ReadEmbeddedString(44104)
+                chkColAccount().Header = ResourceVault.ReadEmbeddedString(44104)
                 SetHorizonInfoText.Text = ResourceVault.ReadEmbeddedString(44136)
                 _deleteMessage = ResourceVault.ReadEmbeddedString(44156)
                 _captionText = ResourceVault.ReadEmbeddedString(44174)

@@ -22,17 +22,11 @@ Partial Public Class Settings
     Friend WithEvents ActionPanel As System.Windows.Controls.StackPanel
     Friend WithEvents MarkerRectangle As System.Windows.Shapes.Rectangle
     Friend WithEvents StatusText As System.Windows.Controls.TextBlock
-    ''' <summary>
-    ''' This is the phone toolkit's ToggleSwitch rather than a CheckBox, so code reading or
-    ''' setting it uses that control's members.
-    ''' </summary>
-    Friend WithEvents ReminderToggle As Microsoft.Phone.Controls.ToggleSwitch
     Friend WithEvents OptionsPanel As System.Windows.Controls.StackPanel
     Friend WithEvents MainPivotItem As Microsoft.Phone.Controls.PivotItem
     Friend WithEvents MainGrid As System.Windows.Controls.Grid
     Friend WithEvents CountText As System.Windows.Controls.TextBlock
     Friend WithEvents NameBox As System.Windows.Controls.TextBox
-    Friend WithEvents TaskList As System.Windows.Controls.ListBox
     Friend WithEvents SettingsPivotItem As Microsoft.Phone.Controls.PivotItem
     Friend WithEvents FormGrid As System.Windows.Controls.Grid
     Friend WithEvents LabelText As System.Windows.Controls.TextBlock

@@ -32,7 +32,6 @@ Partial Public Class Settings
     Friend WithEvents SetFirstColumn As System.Windows.Controls.ColumnDefinition
     Friend WithEvents SetSecondColumn As System.Windows.Controls.ColumnDefinition
     Friend WithEvents SetColumnsLabel As System.Windows.Controls.TextBlock
-    Friend WithEvents SetColumnsInput As System.Windows.Controls.TextBox
     Friend WithEvents SetColumnsInfoText As System.Windows.Controls.TextBlock
     Friend WithEvents SetHorizonBackBox As System.Windows.Controls.TextBox
     Friend WithEvents SetHorizonInfoText As System.Windows.Controls.TextBlock
@@ -85,7 +84,7 @@ Partial Public Class Settings
         Me.SetFirstColumn = CType(Me.FindName(ResourceVault.ReadEmbeddedString(47342)),System.Windows.Controls.ColumnDefinition)
         Me.SetSecondColumn = CType(Me.FindName(ResourceVault.ReadEmbeddedString(47354)),System.Windows.Controls.ColumnDefinition)
         Me.SetColumnsLabel = CType(Me.FindName(ResourceVault.ReadEmbeddedString(47366)),System.Windows.Controls.TextBlock)
-        Me.SetColumnsInput = CType(Me.FindName(ResourceVault.ReadEmbeddedString(47390)),System.Windows.Controls.TextBox)
+        Me.TextBoxDays = CType(Me.FindName(ResourceVault.ReadEmbeddedString(47390)),System.Windows.Controls.TextBox)
         Me.SetColumnsInfoText = CType(Me.FindName(ResourceVault.ReadEmbeddedString(47416)),System.Windows.Controls.TextBlock)
         Me.SetHorizonBackBox = CType(Me.FindName(ResourceVault.ReadEmbeddedString(47442)),System.Windows.Controls.TextBox)
         Me.SetHorizonInfoText = CType(Me.FindName(ResourceVault.ReadEmbeddedString(47476)),System.Windows.Controls.TextBlock)
@@ -107,13 +106,13 @@ Partial Public Class Settings
         Me.ActionPanel = CType(Me.FindName(ResourceVault.ReadEmbeddedString(47872)),System.Windows.Controls.StackPanel)
         Me.MarkerRectangle = CType(Me.FindName(ResourceVault.ReadEmbeddedString(47904)),System.Windows.Shapes.Rectangle)
         Me.StatusText = CType(Me.FindName(ResourceVault.ReadEmbeddedString(47932)),System.Windows.Controls.TextBlock)
-        Me.ReminderToggle = CType(Me.FindName(ResourceVault.ReadEmbeddedString(47960)),Microsoft.Phone.Controls.ToggleSwitch)
+        Me.chkColAccount = CType(Me.FindName(ResourceVault.ReadEmbeddedString(47960)),Microsoft.Phone.Controls.ToggleSwitch)
         Me.OptionsPanel = CType(Me.FindName(ResourceVault.ReadEmbeddedString(47990)),System.Windows.Controls.StackPanel)
         Me.MainPivotItem = CType(Me.FindName(ResourceVault.ReadEmbeddedString(48020)),Microsoft.Phone.Controls.PivotItem)
         Me.MainGrid = CType(Me.FindName(ResourceVault.ReadEmbeddedString(48054)),System.Windows.Controls.Grid)
         Me.CountText = CType(Me.FindName(ResourceVault.ReadEmbeddedString(48076)),System.Windows.Controls.TextBlock)
         Me.NameBox = CType(Me.FindName(ResourceVault.ReadEmbeddedString(48098)),System.Windows.Controls.TextBox)
-        Me.TaskList = CType(Me.FindName(ResourceVault.ReadEmbeddedString(48118)),System.Windows.Controls.ListBox)
+        Me.SubjectListBox = CType(Me.FindName(ResourceVault.ReadEmbeddedString(48118)),System.Windows.Controls.ListBox)
         Me.SettingsPivotItem = CType(Me.FindName(ResourceVault.ReadEmbeddedString(48150)),Microsoft.Phone.Controls.PivotItem)
         Me.FormGrid = CType(Me.FindName(ResourceVault.ReadEmbeddedString(48180)),System.Windows.Controls.Grid)
         Me.LabelText = CType(Me.FindName(ResourceVault.ReadEmbeddedString(48202)),System.Windows.Controls.TextBlock)

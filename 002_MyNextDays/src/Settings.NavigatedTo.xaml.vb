@@ -22,7 +22,7 @@ Partial Public Class Settings
 
         ' The list is cleared and rebuilt from WortListe each time, so it shows the current words
         ' only once.
-        TaskList().Items.Clear()
+        SubjectListBox().Items.Clear()
         For Each wort As ColorItem In MainPage.WortListe
             Dim myListBoxItem As New ListBoxItem()
             Dim text As New TextBlock()
@@ -31,7 +31,7 @@ Partial Public Class Settings
 
             text.Foreground = wort.Color
             myListBoxItem.Content = text
-            TaskList().Items.Add(myListBoxItem)
+            SubjectListBox().Items.Add(myListBoxItem)
         Next
 
 
@@ -39,7 +39,7 @@ Partial Public Class Settings
         ColorRectangle().Fill = MainPage.colorWeekFullday
         AccentRectangle().Fill = MainPage.colorWeekFortsetzung
         MarkerRectangle().Fill = MainPage.TileColor
-        ReminderToggle().IsChecked = MainPage.AccountsFarbe
+        chkColAccount().IsChecked = MainPage.AccountsFarbe
 
 
         ' Values outside 0 to 6 leave every start view button unchecked.

@@ -12,13 +12,13 @@ Partial Public Class Settings
 
         'Die aktuell gesetzte Eingabe wieder prüfen - dazu die Textbox lesen
 
-        If isInteger(SetColumnsInput.Text, Globalization.NumberStyles.Integer) Then
+        If isInteger(TextBoxDays.Text, Globalization.NumberStyles.Integer) Then
             'War Zahl - dann übertragen
-            MainPage.HorizonForward = SetColumnsInput.Text
+            MainPage.HorizonForward = TextBoxDays.Text
             ' Zero is replaced with 90 and written back, so the box shows the value in use.
             If MainPage.HorizonForward = 0 Then
                 MainPage.HorizonForward = 90
-                SetColumnsInput.Text = MainPage.HorizonForward.ToString
+                TextBoxDays.Text = MainPage.HorizonForward.ToString
 
             End If
             ' The end date follows from the horizon, e.g. StartDatum plus 90 days.
@@ -35,7 +35,7 @@ Partial Public Class Settings
 
         End If
 
-        MainPage.AccountsFarbe = ReminderToggle().IsChecked
+        MainPage.AccountsFarbe = chkColAccount().IsChecked
 
         'Standardansicht handeln : 0 = Tagesansicht / 1 = ersten Tag in Wochenansicht / 2 = letzter Tag in Wochenansicht
         If SetStartNormalRadio.IsChecked Then
@@ -103,7 +103,7 @@ Partial Public Class Settings
 
         'In DATEI schreiben : 
         'Zuerst die Kalender selektieren 
-        writer.WriteLine(SetColumnsInput.Text)
+        writer.WriteLine(TextBoxDays.Text)
 
         ' Accounts are indexed from 1, so Kalender and AccountColor must hold entries 1 to Count.
         ' The file has ten account slots; accounts past the tenth get none, so the fields after
@@ -121,7 +121,7 @@ Partial Public Class Settings
         End If
 
         ' A Boolean joined to a string gives "True" or "False".
-        writer.WriteLine("cbAccountscolor:" & ReminderToggle().IsChecked)
+        writer.WriteLine("cbAccountscolor:" & chkColAccount().IsChecked)
 
         'Wochenfarben alle so in die Datei schreiben hintereinander weg
         Try
@@ -323,13 +323,13 @@ Partial Public Class Settings
         Try
             ' CType rounds a decimal entry to the nearest whole number (banker's rounding, so
             ' "12.6" gives 13 and "2.5" gives 2) and the box is rewritten with that result.
-            Dim zwerg As Integer = CType(SetColumnsInput.Text, Integer)
-            SetColumnsInput.Text = zwerg.ToString
+            Dim zwerg As Integer = CType(TextBoxDays.Text, Integer)
+            TextBoxDays.Text = zwerg.ToString
             If zwerg = 0 Then
                 zwerg = 90
                 ' The box shows the 90 in use, as OnNavigatedFrom does, so it stays numeric for
                 ' OnNavigatedFrom and StoreData.
-                SetColumnsInput.Text = zwerg.ToString
+                TextBoxDays.Text = zwerg.ToString
 
             End If
             MainPage.EndeDatum = MainPage.StartDatum.AddDays(zwerg)
@@ -337,7 +337,7 @@ Partial Public Class Settings
         Catch
             ' Non-numeric or out-of-range input only changes the box text; EndeDatum keeps its
             ' earlier value.
-            SetColumnsInput.Text = "90 (because not numeric input)"
+            TextBoxDays.Text = "90 (because not numeric input)"
         End Try
 
     End Sub

@@ -22,16 +22,16 @@ Partial Public Class Settings
         Select Case _colorTarget
             Case ResourceVault.ReadEmbeddedString(45606)
                 MainPage.colorWeekFullday = MainPage.SelectedColor
-                Me.ColorRectangle().Fill = MainPage.colorWeekFullday
+                Me.rctAllday().Fill = MainPage.colorWeekFullday
             Case ResourceVault.ReadEmbeddedString(45626)
                 MainPage.colorWeekStandard = MainPage.SelectedColor
-                Me.HeaderRectangle.Fill = MainPage.colorWeekStandard
+                Me.rctStandard.Fill = MainPage.colorWeekStandard
             Case ResourceVault.ReadEmbeddedString(45650)
                 MainPage.colorWeekFortsetzung = MainPage.SelectedColor
-                Me.AccentRectangle().Fill = MainPage.colorWeekFortsetzung
+                Me.rctContday().Fill = MainPage.colorWeekFortsetzung
             Case ResourceVault.ReadEmbeddedString(45672)
                 MainPage.TileColor = MainPage.SelectedColor
-                Me.MarkerRectangle().Fill = MainPage.TileColor
+                Me.rctTileColor().Fill = MainPage.TileColor
             Case ResourceVault.ReadEmbeddedString(45698)
                 ' Each account row is a StackPanel in OptionsPanel whose first child must be a
                 ' Rectangle, or the cast throws. Every row whose rectangle name contains the

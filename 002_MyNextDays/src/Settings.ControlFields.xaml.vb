@@ -11,16 +11,12 @@ Partial Public Class Settings
     ''' instance, and setting a field to Nothing detaches them. Friend makes the fields
     ''' reachable from the rest of the assembly.
     ''' </summary>
-    Friend WithEvents HeaderRectangle As System.Windows.Shapes.Rectangle
     Friend WithEvents TitleText As System.Windows.Controls.TextBlock
     Friend WithEvents ContentPanel As System.Windows.Controls.StackPanel
-    Friend WithEvents ColorRectangle As System.Windows.Shapes.Rectangle
     Friend WithEvents SubtitleText As System.Windows.Controls.TextBlock
     Friend WithEvents ListPanel As System.Windows.Controls.StackPanel
-    Friend WithEvents AccentRectangle As System.Windows.Shapes.Rectangle
     Friend WithEvents DateText As System.Windows.Controls.TextBlock
     Friend WithEvents ActionPanel As System.Windows.Controls.StackPanel
-    Friend WithEvents MarkerRectangle As System.Windows.Shapes.Rectangle
     Friend WithEvents StatusText As System.Windows.Controls.TextBlock
     Friend WithEvents OptionsPanel As System.Windows.Controls.StackPanel
     Friend WithEvents MainPivotItem As Microsoft.Phone.Controls.PivotItem

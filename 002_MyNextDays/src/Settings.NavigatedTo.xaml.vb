@@ -35,10 +35,10 @@ Partial Public Class Settings
         Next
 
 
-        HeaderRectangle.Fill = MainPage.colorWeekStandard
-        ColorRectangle().Fill = MainPage.colorWeekFullday
-        AccentRectangle().Fill = MainPage.colorWeekFortsetzung
-        MarkerRectangle().Fill = MainPage.TileColor
+        rctStandard.Fill = MainPage.colorWeekStandard
+        rctAllday().Fill = MainPage.colorWeekFullday
+        rctContday().Fill = MainPage.colorWeekFortsetzung
+        rctTileColor().Fill = MainPage.TileColor
         chkColAccount().IsChecked = MainPage.AccountsFarbe
 
 

@@ -142,8 +142,8 @@ Partial Public Class MainPage
         ' An empty result adds nothing but still counts as this account's answer for the merge
         ' check further down.
         If (e.Results.Count() = 0) Then
-            Me.FirstItemLink.Text = e.StartTimeInclusive.ToString(ResourceVault.ReadEmbeddedString(12620))
-            Me.SecondItemLink.Text = e.EndTimeInclusive.ToString(ResourceVault.ReadEmbeddedString(12626))
+            Me.StartDate.Text = e.StartTimeInclusive.ToString(ResourceVault.ReadEmbeddedString(12620))
+            Me.EndDate.Text = e.EndTimeInclusive.ToString(ResourceVault.ReadEmbeddedString(12626))
             Me.SecondItemHeader.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12632))
             Me.SecondItemValue.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12638))
             Me.ThirdItemHeader.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12644))
@@ -182,8 +182,8 @@ Partial Public Class MainPage
             If (Kalender(_currentAccountIndex) = True) And (_accountSearchCounts(_currentAccountIndex) = 0) Then
 
                 _accountSearchCounts(_currentAccountIndex) = _accountSearchCounts(_currentAccountIndex) + 1
-                Me.FirstItemLink.Text = e.StartTimeInclusive.ToString(ResourceVault.ReadEmbeddedString(12680))
-                Me.SecondItemLink.Text = e.EndTimeInclusive.ToString(ResourceVault.ReadEmbeddedString(12686))
+                Me.StartDate.Text = e.StartTimeInclusive.ToString(ResourceVault.ReadEmbeddedString(12680))
+                Me.EndDate.Text = e.EndTimeInclusive.ToString(ResourceVault.ReadEmbeddedString(12686))
                 Me.SecondItemHeader.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12692))
                 Me.SecondItemValue.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12698))
 

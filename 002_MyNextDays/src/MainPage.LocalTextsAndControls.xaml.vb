@@ -144,9 +144,7 @@ Partial Public Class MainPage
     Friend WithEvents FirstColumn As ColumnDefinition
     Friend WithEvents SecondColumn As ColumnDefinition
     Friend WithEvents FirstItemHeader As TextBlock
-    Friend WithEvents FirstItemLink As TextBlock
     Friend WithEvents FirstItemValue As TextBlock
-    Friend WithEvents SecondItemLink As TextBlock
     Friend WithEvents AccentBar As Rectangle
     Friend WithEvents FirstItemList As ListBox
     Friend WithEvents SecondPivotItem As PivotItem

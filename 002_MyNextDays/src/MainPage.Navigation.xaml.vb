@@ -172,8 +172,8 @@ Partial Public Class MainPage
 
         End Select
 
-        Me.FirstItemLink.Text = UserDataStart.ToString("ddd. dd.MM.yyyy")
-        Me.SecondItemLink.Text = EndeDatum.ToString("ddd. dd.MM.yyyy")
+        Me.StartDate.Text = UserDataStart.ToString("ddd. dd.MM.yyyy")
+        Me.EndDate.Text = EndeDatum.ToString("ddd. dd.MM.yyyy")
 
 
         ' Sizes must match those in OnOrientationChanged: landscape 641/630, portrait 464/455.

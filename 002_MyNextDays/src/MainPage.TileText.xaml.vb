@@ -232,11 +232,11 @@ Partial Public Class MainPage
     End Function
 
     ''' <summary>
-    ''' Renders a 173x173 tile image with `last` as the heading and the "|"-separated `cat` as
-    ''' lines. It saves the image under the name `first` and returns its isostore URI. TileColor,
+    ''' Renders a 173x173 tile image with `strTitel` as the heading and the "|"-separated `strInhalt` as
+    ''' lines. It saves the image under the name `imgName` and returns its isostore URI. TileColor,
     ''' the shared brushes and WortListe must be set first.
     ''' </summary>
-    Private Function RenderTileImage(ByVal first As String, ByVal last As String, ByVal cat As String) As String
+    Private Function RenderTileImage(ByVal imgName As String, ByVal strTitel As String, ByVal strInhalt As String) As String
         Dim helper As Integer = ComputeBrightness(TileColor.Color)
         ' Dark tiles (below 130) get white text and light tiles get black text.
         If helper < 130 Then
@@ -248,14 +248,14 @@ Partial Public Class MainPage
         End If
         Dim strIsostoreFilename As String
         Dim farbe As System.Windows.Media.Color = CType(System.Windows.Application.Current.Resources("PhoneAccentColor"), System.Windows.Media.Color)
-        Dim titel As String = farbe.ToString
+        Dim farbCode As String = farbe.ToString
         Dim kategory As String = ""
 
         colorTileContrast = colormagenta
 
         ' The contrast colour depends on the phone accent colour, not on TileColor. The cases
         ' compare against Color.ToString, which has the form "#AARRGGBB".
-        Select Case titel
+        Select Case farbCode
             Case System.Windows.Media.Colors.Yellow.ToString
                 colorTileContrast = yellow
             Case "#FFFFD700"
@@ -297,7 +297,7 @@ Partial Public Class MainPage
         myrec.Fill = TileColor
 
         Dim txt As New TextBlock
-        txt.Text = last
+        txt.Text = strTitel
         txt.Foreground = colorTileForeground
         txt.FontSize = 20
         txt.MaxWidth = 163
@@ -307,7 +307,7 @@ Partial Public Class MainPage
 
 
         Dim txtTermine As New TextBlock
-        txtTermine.Text = cat.ToString
+        txtTermine.Text = strInhalt.ToString
         txtTermine.Foreground = colorTileForeground
         txtTermine.FontSize = 17
         txtTermine.TextTrimming = TextTrimming.WordEllipsis
@@ -376,8 +376,8 @@ Partial Public Class MainPage
         ' background.
         strIsostoreFilename = "/Shared/ShellContent/"
 
-        ' Because kategory is empty, the same `first` always writes to the same file.
-        Dim strTmp As String = strIsostoreFilename & first & kategory & ".jpg"
+        ' Because kategory is empty, the same `imgName` always writes to the same file.
+        Dim strTmp As String = strIsostoreFilename & imgName & kategory & ".jpg"
 
         Using appStorage = IsolatedStorageFile.GetUserStoreForApplication()
             If Not appStorage.DirectoryExists(strIsostoreFilename) Then

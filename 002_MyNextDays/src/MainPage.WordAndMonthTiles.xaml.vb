@@ -13,7 +13,7 @@ Partial Public Class MainPage
 
     ' Tileerstellungen
     ' Hintergrund
-    Private Function RenderWordTile(ByVal imgName As String, ByVal strMargin As String, _
+    Private Function RenderWordTile(ByVal imgName As String, ByVal strTitel As String, _
                                         ByVal strInhalt As String) As String
 
         ' Draws the 173 by 173 text tile, saves it as a JPEG in isolated storage and returns its
@@ -38,7 +38,7 @@ Partial Public Class MainPage
         ' ------------------------------------------
 
         Dim tb As New TextBlock()
-        tb.Text = strMargin
+        tb.Text = strTitel
         tb.Foreground = MainPage.colorTileForeground
         tb.FontSize = 20
         tb.MaxWidth = 163

@@ -206,7 +206,6 @@ Partial Public Class MainPage
 
                 Try
                     For Each appt In e.Results
-                        Dim _tmpAppointment As Boolean = appt.IsPrivate
                         mytmpList.Add(appt)
                     Next
                 Catch ex As Exception

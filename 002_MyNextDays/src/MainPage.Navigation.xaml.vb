@@ -311,20 +311,12 @@ Partial Public Class MainPage
 
     Private Sub OnOrientationChanged(ByVal sender As Object, ByVal e As Microsoft.Phone.Controls.OrientationChangedEventArgs)
 
-        Dim VerticalRect As Rectangle = AccentBar
         ' The accent bars follow the page width, so they must be resized whenever the orientation
         ' changes.
-        VerticalRect.Width = Me.ActualWidth
-        VerticalRect = Nothing
-        Dim VerticalRect1 As Rectangle = SecondAccentBar
-        VerticalRect1.Width = Me.ActualWidth
-        VerticalRect1 = Nothing
-        Dim VerticalRect2 As Rectangle = Rectangle1Tomorrow
-        VerticalRect2.Width = Me.ActualWidth
-        VerticalRect2 = Nothing
-        Dim VerticalRect3 As Rectangle = Rectangle1Week
-        VerticalRect3.Width = Me.ActualWidth
-        VerticalRect3 = Nothing
+        AccentBar.Width = Me.ActualWidth
+        SecondAccentBar.Width = Me.ActualWidth
+        Rectangle1Tomorrow.Width = Me.ActualWidth
+        Rectangle1Week.Width = Me.ActualWidth
 
         Select Case Orientation
 

@@ -332,7 +332,7 @@ Partial Public Class MainPage
                 Try
                     For Each tmp As ColorItem In WortListe
                         If aktlowercase.Contains(tmp.Text) Then
-                            inlinen.Add(New Run With {.Text = aktlowercase, .Foreground = CType(tmp.Color, Brush)})
+                            inlinen.Add(New Run With {.Text = aktlowercase, .Foreground = tmp.Color})
                             Alles = True
                             Exit For
                         End If

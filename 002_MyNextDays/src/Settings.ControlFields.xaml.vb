@@ -11,28 +11,18 @@ Partial Public Class Settings
     ''' instance, and setting a field to Nothing detaches them. Friend makes the fields
     ''' reachable from the rest of the assembly.
     ''' </summary>
-    Friend WithEvents HeaderRectangle As System.Windows.Shapes.Rectangle
     Friend WithEvents TitleText As System.Windows.Controls.TextBlock
     Friend WithEvents ContentPanel As System.Windows.Controls.StackPanel
-    Friend WithEvents ColorRectangle As System.Windows.Shapes.Rectangle
     Friend WithEvents SubtitleText As System.Windows.Controls.TextBlock
     Friend WithEvents ListPanel As System.Windows.Controls.StackPanel
-    Friend WithEvents AccentRectangle As System.Windows.Shapes.Rectangle
     Friend WithEvents DateText As System.Windows.Controls.TextBlock
     Friend WithEvents ActionPanel As System.Windows.Controls.StackPanel
-    Friend WithEvents MarkerRectangle As System.Windows.Shapes.Rectangle
     Friend WithEvents StatusText As System.Windows.Controls.TextBlock
-    ''' <summary>
-    ''' This is the phone toolkit's ToggleSwitch rather than a CheckBox, so code reading or
-    ''' setting it uses that control's members.
-    ''' </summary>
-    Friend WithEvents ReminderToggle As Microsoft.Phone.Controls.ToggleSwitch
     Friend WithEvents OptionsPanel As System.Windows.Controls.StackPanel
     Friend WithEvents MainPivotItem As Microsoft.Phone.Controls.PivotItem
     Friend WithEvents MainGrid As System.Windows.Controls.Grid
     Friend WithEvents CountText As System.Windows.Controls.TextBlock
     Friend WithEvents NameBox As System.Windows.Controls.TextBox
-    Friend WithEvents TaskList As System.Windows.Controls.ListBox
     Friend WithEvents SettingsPivotItem As Microsoft.Phone.Controls.PivotItem
     Friend WithEvents FormGrid As System.Windows.Controls.Grid
     Friend WithEvents LabelText As System.Windows.Controls.TextBlock
@@ -40,19 +30,13 @@ Partial Public Class Settings
     Friend WithEvents NoteText As System.Windows.Controls.TextBlock
     Friend WithEvents TimeText As System.Windows.Controls.TextBlock
     Friend WithEvents HintText As System.Windows.Controls.TextBlock
-    Friend WithEvents StartDateBox As System.Windows.Controls.TextBox
-    Friend WithEvents EndDateBox As System.Windows.Controls.TextBox
-    Friend WithEvents AmountBox As System.Windows.Controls.TextBox
     Friend WithEvents NoteBox As System.Windows.Controls.TextBox
     Friend WithEvents ErrorText As System.Windows.Controls.TextBlock
     Friend CaptionText As System.Windows.Controls.TextBlock
     Friend WithEvents FooterText As System.Windows.Controls.TextBlock
     Friend WithEvents HeadingText As System.Windows.Controls.TextBlock
     Friend WithEvents SummaryText As System.Windows.Controls.TextBlock
-    Friend WithEvents TagBox As System.Windows.Controls.TextBox
     Friend WithEvents LocationBox As System.Windows.Controls.TextBox
-    Friend WithEvents LinkBox As System.Windows.Controls.TextBox
-    Friend WithEvents SearchBox As System.Windows.Controls.TextBox
     Friend WithEvents HistoryPivotItem As Microsoft.Phone.Controls.PivotItem
     Friend WithEvents ButtonGrid As System.Windows.Controls.Grid
     ''' <summary>

@@ -22,7 +22,7 @@ Partial Public Class Settings
 
         ' The list is cleared and rebuilt from WortListe each time, so it shows the current words
         ' only once.
-        TaskList().Items.Clear()
+        SubjectListBox().Items.Clear()
         For Each wort As ColorItem In MainPage.WortListe
             Dim myListBoxItem As New ListBoxItem()
             Dim text As New TextBlock()
@@ -31,15 +31,15 @@ Partial Public Class Settings
 
             text.Foreground = wort.Color
             myListBoxItem.Content = text
-            TaskList().Items.Add(myListBoxItem)
+            SubjectListBox().Items.Add(myListBoxItem)
         Next
 
 
-        HeaderRectangle.Fill = MainPage.colorWeekStandard
-        ColorRectangle().Fill = MainPage.colorWeekFullday
-        AccentRectangle().Fill = MainPage.colorWeekFortsetzung
-        MarkerRectangle().Fill = MainPage.TileColor
-        ReminderToggle().IsChecked = MainPage.AccountsFarbe
+        rctStandard.Fill = MainPage.colorWeekStandard
+        rctAllday().Fill = MainPage.colorWeekFullday
+        rctContday().Fill = MainPage.colorWeekFortsetzung
+        rctTileColor().Fill = MainPage.TileColor
+        chkColAccount().IsChecked = MainPage.AccountsFarbe
 
 
         ' Values outside 0 to 6 leave every start view button unchecked.
@@ -102,17 +102,17 @@ Partial Public Class Settings
             SetDisplayPanel.Children.Add(Toggle)
         Next
 
-        StartDateBox().Text = MainPage.NumZeilenPortraitMonatNormal.ToString
-        EndDateBox.Text = MainPage.NumZeilenPortraitMonatHoch.ToString
+        txtPortRowsNorm().Text = MainPage.NumZeilenPortraitMonatNormal.ToString
+        txtPortRowsZoomed.Text = MainPage.NumZeilenPortraitMonatHoch.ToString
 
-        AmountBox().Text = MainPage.NumSpaltenPortraitMonatNormal.ToString
+        txtPortColsNorm().Text = MainPage.NumSpaltenPortraitMonatNormal.ToString
         NoteBox().Text = MainPage.NumSpaltenPortraitMonatHoch.ToString
 
-        TagBox().Text = MainPage.NumZeilenLandscapeMonatNormal.ToString
+        txtLandRowsNorm().Text = MainPage.NumZeilenLandscapeMonatNormal.ToString
         LocationBox().Text = MainPage.NumZeilenLandscapeMonatHoch.ToString
 
-        LinkBox().Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString
-        SearchBox().Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString
+        txtLandColsNorm().Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString
+        txtLandColsZoomed().Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString
 
         SetMonthFontSizeBox.Text = MainPage.Monthfontsize.ToString
         SetDayFontSizeBox.Text = MainPage.Dayfontsize.ToString

@@ -22,16 +22,16 @@ Partial Public Class Settings
         Select Case _colorTarget
             Case ResourceVault.ReadEmbeddedString(45606)
                 MainPage.colorWeekFullday = MainPage.SelectedColor
-                Me.ColorRectangle().Fill = MainPage.colorWeekFullday
+                Me.rctAllday().Fill = MainPage.colorWeekFullday
             Case ResourceVault.ReadEmbeddedString(45626)
                 MainPage.colorWeekStandard = MainPage.SelectedColor
-                Me.HeaderRectangle.Fill = MainPage.colorWeekStandard
+                Me.rctStandard.Fill = MainPage.colorWeekStandard
             Case ResourceVault.ReadEmbeddedString(45650)
                 MainPage.colorWeekFortsetzung = MainPage.SelectedColor
-                Me.AccentRectangle().Fill = MainPage.colorWeekFortsetzung
+                Me.rctContday().Fill = MainPage.colorWeekFortsetzung
             Case ResourceVault.ReadEmbeddedString(45672)
                 MainPage.TileColor = MainPage.SelectedColor
-                Me.MarkerRectangle().Fill = MainPage.TileColor
+                Me.rctTileColor().Fill = MainPage.TileColor
             Case ResourceVault.ReadEmbeddedString(45698)
                 ' Each account row is a StackPanel in OptionsPanel whose first child must be a
                 ' Rectangle, or the cast throws. Every row whose rectangle name contains the
@@ -179,11 +179,11 @@ Partial Public Class Settings
     End Sub
 
     ''' <summary>
-    ''' Tapping an account swatch only opens the picker while ReminderToggle is checked.
+    ''' Tapping an account swatch only opens the picker while chkColAccount is checked.
     ''' </summary>
     Private Sub OnSwatchTapped(ByVal sender As Object, ByVal e As System.Windows.Input.GestureEventArgs)
         'selected AccountColor[i]
-        If Me.ReminderToggle().IsChecked = True Then
+        If Me.chkColAccount().IsChecked = True Then
             ' The sender must be a Rectangle. Its name selects the account slot.
             Dim tagrectangle = CType(sender, Rectangle)
             Select Case tagrectangle.Name
@@ -230,12 +230,12 @@ Partial Public Class Settings
     End Sub
 
     ''' <summary>
-    ''' Records the ReminderToggle state in MainPage.AccountsFarbe. The change counts as data either
+    ''' Records the chkColAccount state in MainPage.AccountsFarbe. The change counts as data either
     ''' way.
     ''' </summary>
     Private Sub OnAccountColorToggled(ByVal sender As Object, ByVal e As RoutedEventArgs)
         'wenn BtnApplyToAllAccounts gechecked
-        If Me.ReminderToggle().IsChecked = True Then
+        If Me.chkColAccount().IsChecked = True Then
             'alle setzen
             MainPage.AccountsFarbe = True
             ' Called only when the toggle becomes checked.
@@ -273,22 +273,22 @@ Partial Public Class Settings
             Dim item As ListBoxItem
             ' An index below 0 means nothing is selected. Exiting here avoids reading a missing
             ' item.
-            Dim selectedIndex As Int32 = Me.TaskList().SelectedIndex
+            Dim selectedIndex As Int32 = Me.SubjectListBox().SelectedIndex
             If selectedIndex < 0 Then
                 Exit Sub
             End If
             item = New ListBoxItem()
             Dim tB As New TextBlock()
-            item = CType(Me.TaskList().SelectedItem, ListBoxItem)
+            item = CType(Me.SubjectListBox().SelectedItem, ListBoxItem)
             ' Each list item's content must be a TextBlock. Any other content throws and is
             ' swallowed by the Catch below.
             tB = CType(item.Content, TextBlock)
             Dim word = tB.Text
             If MessageBox.Show(_deleteMessage, word, MessageBoxButton.OKCancel) = MessageBoxResult.OK Then
-                ' TaskList and MainPage.WortListe are removed at the same index, so the two must
+                ' SubjectListBox and MainPage.WortListe are removed at the same index, so the two must
                 ' stay in the same order and length. Otherwise the wrong word is deleted from the
                 ' stored list.
-                Me.TaskList().Items.RemoveAt(selectedIndex)
+                Me.SubjectListBox().Items.RemoveAt(selectedIndex)
                 MainPage.WortListe.RemoveAt(selectedIndex)
                 DataChanged = True
             End If
@@ -316,18 +316,18 @@ Partial Public Class Settings
         ' Valid input is clamped to 2 to 7 columns. For example, "9" becomes 7 and "1" becomes 2,
         ' and the box is rewritten to match. Anything that isInteger rejects restores the last
         ' stored value.
-        If isInteger(Me.LinkBox().Text, NumberStyles.Integer) Then
-            MainPage.NumSpaltenLandscapeMonatNormal = Int32.Parse(Me.LinkBox().Text)
+        If isInteger(Me.txtLandColsNorm().Text, NumberStyles.Integer) Then
+            MainPage.NumSpaltenLandscapeMonatNormal = Int32.Parse(Me.txtLandColsNorm().Text)
             If MainPage.NumSpaltenLandscapeMonatNormal < 2 Then
                 MainPage.NumSpaltenLandscapeMonatNormal = 2
-                Me.LinkBox().Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString()
+                Me.txtLandColsNorm().Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString()
             End If
             If MainPage.NumSpaltenLandscapeMonatNormal > 7 Then
                 MainPage.NumSpaltenLandscapeMonatNormal = 7
-                Me.LinkBox().Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString()
+                Me.txtLandColsNorm().Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString()
             End If
         Else
-            Me.LinkBox().Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString()
+            Me.txtLandColsNorm().Text = MainPage.NumSpaltenLandscapeMonatNormal.ToString()
         End If
         ' Save is enabled after every edit, even when the input was rejected and restored.
         Dim appbarbuttonsave As ApplicationBarIconButton = CType(Me.ApplicationBar.Buttons(0), ApplicationBarIconButton)
@@ -337,19 +337,19 @@ Partial Public Class Settings
     Private Sub OnTallColumnsChanged(ByVal sender As Object, ByVal e As RoutedEventArgs)
         ' Same rule as the normal column count: clamped to 2 to 7, with invalid text replaced by
         ' the stored value.
-        If isInteger(Me.SearchBox().Text, NumberStyles.Integer) Then
+        If isInteger(Me.txtLandColsZoomed().Text, NumberStyles.Integer) Then
 
-            MainPage.NumSpaltenLandscapeMonatHoch = Int32.Parse(Me.SearchBox().Text)
+            MainPage.NumSpaltenLandscapeMonatHoch = Int32.Parse(Me.txtLandColsZoomed().Text)
             If MainPage.NumSpaltenLandscapeMonatHoch < 2 Then
                 MainPage.NumSpaltenLandscapeMonatHoch = 2
-                Me.SearchBox().Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString()
+                Me.txtLandColsZoomed().Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString()
             End If
             If MainPage.NumSpaltenLandscapeMonatHoch > 7 Then
                 MainPage.NumSpaltenLandscapeMonatHoch = 7
-                Me.SearchBox().Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString()
+                Me.txtLandColsZoomed().Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString()
             End If
         Else
-            Me.SearchBox().Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString()
+            Me.txtLandColsZoomed().Text = MainPage.NumSpaltenLandscapeMonatHoch.ToString()
         End If
         Dim appbarbuttonsave As ApplicationBarIconButton = CType(Me.ApplicationBar.Buttons(0), ApplicationBarIconButton)
         appbarbuttonsave.IsEnabled = True
@@ -358,20 +358,20 @@ Partial Public Class Settings
     Private Sub OnNormalRowsChanged(ByVal sender As Object, ByVal e As RoutedEventArgs)
         ' Rows are clamped from 1 up to MainPage.CurZeilenMonat. With CurZeilenMonat = 6, "8"
         ' becomes 6 and "0" becomes 1.
-        If isInteger(Me.TagBox().Text, NumberStyles.Integer) Then
-            MainPage.NumZeilenLandscapeMonatNormal = Int32.Parse(Me.TagBox().Text)
+        If isInteger(Me.txtLandRowsNorm().Text, NumberStyles.Integer) Then
+            MainPage.NumZeilenLandscapeMonatNormal = Int32.Parse(Me.txtLandRowsNorm().Text)
             If MainPage.NumZeilenLandscapeMonatNormal < 1 Then
                 MainPage.NumZeilenLandscapeMonatNormal = 1
-                Me.TagBox().Text = MainPage.NumZeilenLandscapeMonatNormal.ToString()
+                Me.txtLandRowsNorm().Text = MainPage.NumZeilenLandscapeMonatNormal.ToString()
             End If
             ' The upper bound is checked second, so if CurZeilenMonat were below 1 it would win
             ' over the lower bound.
             If MainPage.NumZeilenLandscapeMonatNormal > MainPage.CurZeilenMonat Then
                 MainPage.NumZeilenLandscapeMonatNormal = MainPage.CurZeilenMonat
-                Me.TagBox().Text = MainPage.NumZeilenLandscapeMonatNormal.ToString()
+                Me.txtLandRowsNorm().Text = MainPage.NumZeilenLandscapeMonatNormal.ToString()
             End If
         Else
-            Me.TagBox().Text = MainPage.NumZeilenLandscapeMonatNormal.ToString()
+            Me.txtLandRowsNorm().Text = MainPage.NumZeilenLandscapeMonatNormal.ToString()
         End If
         Dim appbarbuttonsave As ApplicationBarIconButton = CType(Me.ApplicationBar.Buttons(0), ApplicationBarIconButton)
         appbarbuttonsave.IsEnabled = True

@@ -172,8 +172,8 @@ Partial Public Class MainPage
 
         End Select
 
-        Me.FirstItemLink.Text = UserDataStart.ToString("ddd. dd.MM.yyyy")
-        Me.SecondItemLink.Text = EndeDatum.ToString("ddd. dd.MM.yyyy")
+        Me.StartDate.Text = UserDataStart.ToString("ddd. dd.MM.yyyy")
+        Me.EndDate.Text = EndeDatum.ToString("ddd. dd.MM.yyyy")
 
 
         ' Sizes must match those in OnOrientationChanged: landscape 641/630, portrait 464/455.
@@ -251,9 +251,9 @@ Partial Public Class MainPage
         ListBox1Week.Items.Clear()
         ListBox1NextWeek.Items.Clear()
 
-        _listedAppointments.Clear()
-        _dayAppointments.Clear()
-        _allDayAppointments.Clear()
+        _todayAppointments.Clear()
+        _tomorrowAppointments.Clear()
+        _weekAppointments.Clear()
         _laterAppointments.Clear()
 
     End Sub
@@ -311,20 +311,12 @@ Partial Public Class MainPage
 
     Private Sub OnOrientationChanged(ByVal sender As Object, ByVal e As Microsoft.Phone.Controls.OrientationChangedEventArgs)
 
-        Dim VerticalRect As Rectangle = AccentBar
         ' The accent bars follow the page width, so they must be resized whenever the orientation
         ' changes.
-        VerticalRect.Width = Me.ActualWidth
-        VerticalRect = Nothing
-        Dim VerticalRect1 As Rectangle = SecondAccentBar
-        VerticalRect1.Width = Me.ActualWidth
-        VerticalRect1 = Nothing
-        Dim VerticalRect2 As Rectangle = Rectangle1Tomorrow
-        VerticalRect2.Width = Me.ActualWidth
-        VerticalRect2 = Nothing
-        Dim VerticalRect3 As Rectangle = Rectangle1Week
-        VerticalRect3.Width = Me.ActualWidth
-        VerticalRect3 = Nothing
+        AccentBar.Width = Me.ActualWidth
+        SecondAccentBar.Width = Me.ActualWidth
+        Rectangle1Tomorrow.Width = Me.ActualWidth
+        Rectangle1Week.Width = Me.ActualWidth
 
         Select Case Orientation
 
@@ -387,9 +379,9 @@ Partial Public Class MainPage
             If SecondItemList.SelectedIndex > -1 Then
 
                 Dim SelectedIndex As Integer = SecondItemList.SelectedIndex
-                ' _listedAppointments must hold the same appointments in the same order as the
+                ' _todayAppointments must hold the same appointments in the same order as the
                 ' list box, because the selected index is used directly.
-                Dim selectedapp As Appointment = _listedAppointments(SelectedIndex)
+                Dim selectedapp As Appointment = _todayAppointments(SelectedIndex)
 
                 Dim MyItem As Appointment
                 ' Matches on Subject and StartTime. With duplicates the last match wins. With no
@@ -428,9 +420,9 @@ Partial Public Class MainPage
                 Dim SelectedIndex As Integer = ListBox1Tomorrow.SelectedIndex
 
 
-                ' Same order rule as for the upcoming list: _dayAppointments must line up with the
+                ' Same order rule as for the upcoming list: _tomorrowAppointments must line up with the
                 ' primary list box.
-                Dim selectedapp As Appointment = _dayAppointments(SelectedIndex)
+                Dim selectedapp As Appointment = _tomorrowAppointments(SelectedIndex)
 
 
                 Dim MyItem As Appointment

@@ -85,7 +85,7 @@ Partial Public Class MainPage
     Private Sub ReadAppointmentsFromCalendar(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
 
-        Me.FirstItemList.DataContext = Nothing
+        Me.ListBox1.DataContext = Nothing
 
         Dim userData As Appointments = New Appointments()
         AddHandler userData.SearchCompleted, AddressOf OnAppointmentsSearchCompleted
@@ -144,10 +144,10 @@ Partial Public Class MainPage
         If (e.Results.Count() = 0) Then
             Me.StartDate.Text = e.StartTimeInclusive.ToString(ResourceVault.ReadEmbeddedString(12620))
             Me.EndDate.Text = e.EndTimeInclusive.ToString(ResourceVault.ReadEmbeddedString(12626))
-            Me.SecondItemHeader.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12632))
-            Me.SecondItemValue.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12638))
-            Me.ThirdItemHeader.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12644))
-            Me.ThirdItemValue.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12650))
+            Me.StartDateToday.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12632))
+            Me.EndDateToday.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12638))
+            Me.StartDateTomorrow.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12644))
+            Me.EndDateTomorrow.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12650))
             Me.StartDateWeek.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12656))
             Me.EndDateWeek.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12662))
             Me.StartDateNextWeek.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12668))
@@ -184,8 +184,8 @@ Partial Public Class MainPage
                 _accountSearchCounts(_currentAccountIndex) = _accountSearchCounts(_currentAccountIndex) + 1
                 Me.StartDate.Text = e.StartTimeInclusive.ToString(ResourceVault.ReadEmbeddedString(12680))
                 Me.EndDate.Text = e.EndTimeInclusive.ToString(ResourceVault.ReadEmbeddedString(12686))
-                Me.SecondItemHeader.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12692))
-                Me.SecondItemValue.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12698))
+                Me.StartDateToday.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12692))
+                Me.EndDateToday.Text = System.DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12698))
 
                 ' Prüfung: ist bereits ein Kalender gelesen worden?
                 _answeredAccounts = 0
@@ -252,7 +252,7 @@ Partial Public Class MainPage
     Private Sub RefreshAppointmentViews()
         LokaleStringsSetzen()
 
-        Me.FirstItemList.Items.Clear()
+        Me.ListBox1.Items.Clear()
 
         Dim tmpDatumsTyp As String
 
@@ -262,7 +262,7 @@ Partial Public Class MainPage
         myList.Sort(AddressOf CompareByStart)
 
         Heute = Date.Today
-        Listefüllen(Me.FirstItemList, myList)
+        Listefüllen(Me.ListBox1, myList)
 
         If ErsterAufruf = True Then
 
@@ -270,11 +270,11 @@ Partial Public Class MainPage
             ' leave the pivot as it is.
             Select Case StartWithWeekView
                 Case 0
-                    Me.MainPivot.SelectedIndex = 1
+                    Me.PivotMain.SelectedIndex = 1
                 Case 5
-                    Me.MainPivot.SelectedIndex = 0
+                    Me.PivotMain.SelectedIndex = 0
                 Case 6
-                    Me.MainPivot.SelectedIndex = 3
+                    Me.PivotMain.SelectedIndex = 3
             End Select
             ErsterAufruf = False
         End If
@@ -282,9 +282,9 @@ Partial Public Class MainPage
         mytmpList.Clear()
 
         ' Setting -1 leaves no item shown as selected after the refill.
-        Me.FirstItemList.SelectedIndex = -1
+        Me.ListBox1.SelectedIndex = -1
 
-        Me.SecondItemList.DataContext = Nothing
+        Me.ListBox1Today.DataContext = Nothing
 
         Dim DayStart As Date
         Dim DayEnd As Date
@@ -304,14 +304,14 @@ Partial Public Class MainPage
             End Try
         Next
 
-        Me.SecondItemList.Items.Clear()
+        Me.ListBox1Today.Items.Clear()
 
-        Listefüllen(Me.SecondItemList, _todayAppointments)
+        Listefüllen(Me.ListBox1Today, _todayAppointments)
 
-        Me.SecondItemList.SelectedIndex = -1
+        Me.ListBox1Today.SelectedIndex = -1
 
-        Me.ThirdItemHeader.Text = DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12780))
-        Me.ThirdItemValue.Text = DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12786))
+        Me.StartDateTomorrow.Text = DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12780))
+        Me.EndDateTomorrow.Text = DateTime.Now.ToString(ResourceVault.ReadEmbeddedString(12786))
 
 
         _tomorrowAppointments.Clear()

@@ -449,7 +449,7 @@ Partial Public Class MainPage
         ApplicationBar.Buttons.Add(SearchButton)
         AddHandler SearchButton.Click, AddressOf BuildAppointmentList
 
-        Dim btngittergrid As Grid = FirstItemGrid
+        Dim btngittergrid As Grid = MainGrid
 
         ' Only the two-letter language code is compared; any unmatched language takes Case Else.
         Select Case Kultur
@@ -475,9 +475,9 @@ Partial Public Class MainPage
 
                 CType(ApplicationBar.Buttons(0), ApplicationBarIconButton).Text = ResourceVault.ReadEmbeddedString(9950)
 
-                SecondPivotItem.Header = ResourceVault.ReadEmbeddedString(9966)
+                lblToday.Header = ResourceVault.ReadEmbeddedString(9966)
 
-                ThirdPivotItem.Header = ResourceVault.ReadEmbeddedString(9980)
+                lblTomorrow.Header = ResourceVault.ReadEmbeddedString(9980)
 
                 lblWeek.Header = ResourceVault.ReadEmbeddedString(9996)
                 lblNextWeek.Header = ResourceVault.ReadEmbeddedString(10022)
@@ -510,8 +510,8 @@ Partial Public Class MainPage
 
                 CType(ApplicationBar.Buttons(0), ApplicationBarIconButton).Text = ResourceVault.ReadEmbeddedString(10380)
 
-                SecondPivotItem.Header = ResourceVault.ReadEmbeddedString(10396)
-                ThirdPivotItem.Header = ResourceVault.ReadEmbeddedString(10422)
+                lblToday.Header = ResourceVault.ReadEmbeddedString(10396)
+                lblTomorrow.Header = ResourceVault.ReadEmbeddedString(10422)
                 lblWeek.Header = ResourceVault.ReadEmbeddedString(10438)
                 lblNextWeek.Header = ResourceVault.ReadEmbeddedString(10468)
                 SearchButton.Text = ResourceVault.ReadEmbeddedString(10506)
@@ -542,8 +542,8 @@ Partial Public Class MainPage
 
                 CType(ApplicationBar.Buttons(0), ApplicationBarIconButton).Text = ResourceVault.ReadEmbeddedString(11014)
 
-                SecondPivotItem.Header = ResourceVault.ReadEmbeddedString(11038)
-                ThirdPivotItem.Header = ResourceVault.ReadEmbeddedString(11050)
+                lblToday.Header = ResourceVault.ReadEmbeddedString(11038)
+                lblTomorrow.Header = ResourceVault.ReadEmbeddedString(11050)
                 lblWeek.Header = ResourceVault.ReadEmbeddedString(11066)
                 lblNextWeek.Header = ResourceVault.ReadEmbeddedString(11102)
                 SearchButton.Text = ResourceVault.ReadEmbeddedString(11142)
@@ -570,7 +570,7 @@ Partial Public Class MainPage
 
 
                 ' This branch leaves DirektWeekString unset. It is the only one that also retitles
-                ' MenuItems(0) and FirstPivotItem; the other branches keep the page's own text for
+                ' MenuItems(0) and lblAgenda; the other branches keep the page's own text for
                 ' those.
                 AboutText = ResourceVault.ReadEmbeddedString(11390)
 
@@ -578,9 +578,9 @@ Partial Public Class MainPage
 
                 CType(ApplicationBar.Buttons(0), ApplicationBarIconButton).Text = ResourceVault.ReadEmbeddedString(11442)
 
-                FirstPivotItem.Header = ResourceVault.ReadEmbeddedString(11450)
-                SecondPivotItem.Header = ResourceVault.ReadEmbeddedString(11458)
-                ThirdPivotItem.Header = ResourceVault.ReadEmbeddedString(11466)
+                lblAgenda.Header = ResourceVault.ReadEmbeddedString(11450)
+                lblToday.Header = ResourceVault.ReadEmbeddedString(11458)
+                lblTomorrow.Header = ResourceVault.ReadEmbeddedString(11466)
                 lblWeek.Header = ResourceVault.ReadEmbeddedString(11474)
                 lblNextWeek.Header = ResourceVault.ReadEmbeddedString(11482)
                 SearchButton.Text = ResourceVault.ReadEmbeddedString(11490)
@@ -592,7 +592,7 @@ Partial Public Class MainPage
 
             Case Else
 
-                ' The width of FirstItemGrid's first column depends on the language, ranging from
+                ' The width of MainGrid's first column depends on the language, ranging from
                 ' 100 to 140 across the branches.
                 btngittergrid.ColumnDefinitions(0).Width = New GridLength(120)
 
@@ -613,8 +613,8 @@ Partial Public Class MainPage
 
                 CType(ApplicationBar.Buttons(0), ApplicationBarIconButton).Text = ResourceVault.ReadEmbeddedString(11848)
 
-                SecondPivotItem.Header = ResourceVault.ReadEmbeddedString(11860)
-                ThirdPivotItem.Header = ResourceVault.ReadEmbeddedString(11874)
+                lblToday.Header = ResourceVault.ReadEmbeddedString(11860)
+                lblTomorrow.Header = ResourceVault.ReadEmbeddedString(11874)
                 lblWeek.Header = ResourceVault.ReadEmbeddedString(11894)
                 lblNextWeek.Header = ResourceVault.ReadEmbeddedString(11916)
                 SearchButton.Text = ResourceVault.ReadEmbeddedString(11938)
@@ -651,15 +651,15 @@ Partial Public Class MainPage
 
         ' Trial copies never open a saved start view and keep the logo hidden.
         If App.IsTrial Then
-            LogoImage.Visibility = Windows.Visibility.Collapsed
+            InitMessage.Visibility = Windows.Visibility.Collapsed
         Else
             ' Start views 1 to 4 hide the list, title and application bar behind the logo; other
             ' values show the list normally.
             If StartWithWeekView > 0 And StartWithWeekView < 5 Then
 
-                MainPivot.Opacity = 0
-                TitleText.Opacity = 0
-                LogoImage.Visibility = Windows.Visibility.Visible
+                PivotMain.Opacity = 0
+                ApplicationTitle.Opacity = 0
+                InitMessage.Visibility = Windows.Visibility.Visible
                 ApplicationBar.IsVisible = False
 
                 If LiveTileGenerated = True Then
@@ -668,7 +668,7 @@ Partial Public Class MainPage
                     ApplyStartView(Nothing, Nothing)
                 End If
             Else
-                LogoImage.Visibility = Windows.Visibility.Collapsed
+                InitMessage.Visibility = Windows.Visibility.Collapsed
             End If
 
         End If

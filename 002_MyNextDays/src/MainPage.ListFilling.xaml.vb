@@ -392,8 +392,8 @@ Partial Public Class MainPage
             End If
         End If
 
-        secondItemValue.Text = DateTime.Now.ToString("HH:mm", CultureInfo.CurrentCulture)
-        thirdItemValue.Text = DateTime.Now.ToString("dd.MM.yy", CultureInfo.CurrentCulture)
+        EndDateToday.Text = DateTime.Now.ToString("HH:mm", CultureInfo.CurrentCulture)
+        EndDateTomorrow.Text = DateTime.Now.ToString("dd.MM.yy", CultureInfo.CurrentCulture)
         EndDateWeek.Text = DateTime.Now.ToString("dd.MM.yy", CultureInfo.CurrentCulture)
         EndDateNextWeek.Text = DateTime.Now.ToString("dd.MM.yy", CultureInfo.CurrentCulture)
 
@@ -401,10 +401,10 @@ Partial Public Class MainPage
     Private Sub ListSelectionChanged(sender As Object, e As SelectionChangedEventArgs)
         Try
 
-            ' Reads firstItemList whatever the sender is.
-            If firstItemList.SelectedIndex > -1 Then
+            ' Reads ListBox1 whatever the sender is.
+            If ListBox1.SelectedIndex > -1 Then
 
-                Dim selectedItem As ListBoxItem = TryCast(firstItemList.SelectedItem, ListBoxItem)
+                Dim selectedItem As ListBoxItem = TryCast(ListBox1.SelectedItem, ListBoxItem)
 
 
                 ' The TypeOf test skips day headers and separator lines, since they carry no

@@ -111,7 +111,7 @@ Partial Public Class MainPage
     ''' name are sent to another page; all other items, and all items for full-licence users,
     ''' load as usual.
     ''' </summary>
-    Private Sub OnPivotItemLoading(sender As Object, e As PivotItemEventArgs) Handles MainPivot.LoadingPivotItem
+    Private Sub OnPivotItemLoading(sender As Object, e As PivotItemEventArgs) Handles PivotMain.LoadingPivotItem
 
         If App.IsTrial = True Then
 
@@ -128,40 +128,4 @@ Partial Public Class MainPage
 
     End Sub
 
-    ''' <summary>
-    ''' Controls on the page. WithEvents is needed for Handles clauses such as
-    ''' MainPivot.LoadingPivotItem, so removing it or renaming MainPivot stops
-    ''' OnPivotItemLoading from compiling or running.
-    ''' </summary>
-    Friend WithEvents RootGrid As Grid
-    Friend WithEvents HeaderPanel As StackPanel
-    Friend WithEvents LogoImage As Image
-    Friend WithEvents TitleText As TextBlock
-    Friend WithEvents MainPivot As Pivot
-    Friend WithEvents FirstPivotItem As PivotItem
-    Friend WithEvents FirstItemPanel As StackPanel
-    Friend WithEvents FirstItemGrid As Grid
-    Friend WithEvents FirstColumn As ColumnDefinition
-    Friend WithEvents SecondColumn As ColumnDefinition
-    Friend WithEvents FirstItemHeader As TextBlock
-    Friend WithEvents FirstItemValue As TextBlock
-    Friend WithEvents AccentBar As Rectangle
-    Friend WithEvents FirstItemList As ListBox
-    Friend WithEvents SecondPivotItem As PivotItem
-    Friend WithEvents SecondItemPanel As StackPanel
-    Friend WithEvents SecondItemGrid As Grid
-    Friend WithEvents ThirdColumn As ColumnDefinition
-    Friend WithEvents FourthColumn As ColumnDefinition
-    Friend WithEvents SecondItemHeader As TextBlock
-    Friend WithEvents SecondItemValue As TextBlock
-    Friend WithEvents SecondAccentBar As Rectangle
-    Friend WithEvents SecondItemList As ListBox
-    Friend WithEvents ThirdPivotItem As PivotItem
-    Friend WithEvents ThirdItemPanel As StackPanel
-    Friend WithEvents ThirdItemGrid As Grid
-    Friend WithEvents FifthColumn As ColumnDefinition
-    Friend WithEvents SixthColumn As ColumnDefinition
-    Friend WithEvents ThirdItemHeader As TextBlock
-    Friend WithEvents ThirdItemValue As TextBlock
-    Friend WithEvents ThirdAccentBar As Rectangle
 End Class

@@ -154,21 +154,21 @@ Partial Public Class MainPage
 
         Select Case Kultur
             Case "de-DE"
-                Me.FirstItemHeader.Text = "Passende Termine: "
-                Me.FirstItemValue.Text = "(findet keine passenden Vorschläge?" + Environment.NewLine + "Ja, aber machen Sie sich nichts daraus)"
+                Me.StartLabel.Text = "Passende Termine: "
+                Me.EndLabel.Text = "(findet keine passenden Vorschläge?" + Environment.NewLine + "Ja, aber machen Sie sich nichts daraus)"
             Case "en-US"
-                Me.FirstItemHeader.Text = "Matching dates: "
-                Me.FirstItemValue.Text = "(doesn't find matching dates?" + Environment.NewLine + "Yes, but don't worry about it)"
+                Me.StartLabel.Text = "Matching dates: "
+                Me.EndLabel.Text = "(doesn't find matching dates?" + Environment.NewLine + "Yes, but don't worry about it)"
             Case "fr-FR"
-                Me.FirstItemHeader.Text = "Dates correspondantes: "
-                Me.FirstItemValue.Text = "(vous ne trouvez pas rendez-vous correspondants?" + Environment.NewLine + "Oui, mais ne vous inquiétez pas)"
+                Me.StartLabel.Text = "Dates correspondantes: "
+                Me.EndLabel.Text = "(vous ne trouvez pas rendez-vous correspondants?" + Environment.NewLine + "Oui, mais ne vous inquiétez pas)"
             Case "it-IT"
-                Me.FirstItemHeader.Text = "appuntamenti corrispondenti: "
-                Me.FirstItemValue.Text = "(non trovare gli appuntamenti corrispondenti?" + Environment.NewLine + "Sì, ma non ci si preoccupa)"
+                Me.StartLabel.Text = "appuntamenti corrispondenti: "
+                Me.EndLabel.Text = "(non trovare gli appuntamenti corrispondenti?" + Environment.NewLine + "Sì, ma non ci si preoccupa)"
             ' Any other culture falls back to English text.
             Case Else
-                Me.FirstItemHeader.Text = "Matching dates: "
-                Me.FirstItemValue.Text = "(don't find a single entry?" + Environment.NewLine + "Yes, but don't worry about it)"
+                Me.StartLabel.Text = "Matching dates: "
+                Me.EndLabel.Text = "(don't find a single entry?" + Environment.NewLine + "Yes, but don't worry about it)"
 
         End Select
 
@@ -180,12 +180,12 @@ Partial Public Class MainPage
         Select Case Orientation
 
             Case PageOrientation.Landscape, PageOrientation.LandscapeLeft, PageOrientation.LandscapeRight
-                FirstItemGrid.Height = 320
-                FirstItemGrid.Width = 641
-                FirstItemList.MinWidth = 630
-                FirstItemList.Width = 630
-                SecondItemList.MinWidth = 630
-                SecondItemList.Width = 630
+                MainGrid.Height = 320
+                MainGrid.Width = 641
+                ListBox1.MinWidth = 630
+                ListBox1.Width = 630
+                ListBox1Today.MinWidth = 630
+                ListBox1Today.Width = 630
                 ListBox1Week.MinWidth = 630
                 ListBox1Week.Width = 630
                 ListBox1NextWeek.MinWidth = 630
@@ -193,12 +193,12 @@ Partial Public Class MainPage
 
             Case Else
 
-                FirstItemGrid.Height = 550
-                FirstItemGrid.Width = 464
-                FirstItemList.MinWidth = 455
-                FirstItemList.Width = 455
-                SecondItemList.MinWidth = 455
-                SecondItemList.Width = 455
+                MainGrid.Height = 550
+                MainGrid.Width = 464
+                ListBox1.MinWidth = 455
+                ListBox1.Width = 455
+                ListBox1Today.MinWidth = 455
+                ListBox1Today.Width = 455
                 ListBox1Week.MinWidth = 455
                 ListBox1Week.Width = 455
                 ListBox1NextWeek.MinWidth = 455
@@ -229,10 +229,10 @@ Partial Public Class MainPage
         ' then the logo stays visible.
         If ErsterAufruf = False Then
             'Enable screen elements
-            MainPivot.Opacity = 1
-            TitleText.Opacity = 1
+            PivotMain.Opacity = 1
+            ApplicationTitle.Opacity = 1
 
-            LogoImage.Visibility = Visibility.Collapsed
+            InitMessage.Visibility = Visibility.Collapsed
             ApplicationBar.IsVisible = True
         End If
 
@@ -245,8 +245,8 @@ Partial Public Class MainPage
     ''' rely on both matching by index.
     ''' </summary>
     Public Sub ListenLoeschen()
-        FirstItemList.Items.Clear()
-        SecondItemList.Items.Clear()
+        ListBox1.Items.Clear()
+        ListBox1Today.Items.Clear()
         ListBox1Tomorrow.Items.Clear()
         ListBox1Week.Items.Clear()
         ListBox1NextWeek.Items.Clear()
@@ -313,32 +313,32 @@ Partial Public Class MainPage
 
         ' The accent bars follow the page width, so they must be resized whenever the orientation
         ' changes.
-        AccentBar.Width = Me.ActualWidth
-        SecondAccentBar.Width = Me.ActualWidth
+        Rectangle1.Width = Me.ActualWidth
+        Rectangle1Today.Width = Me.ActualWidth
         Rectangle1Tomorrow.Width = Me.ActualWidth
         Rectangle1Week.Width = Me.ActualWidth
 
         Select Case Orientation
 
             Case PageOrientation.Landscape, PageOrientation.LandscapeLeft, PageOrientation.LandscapeRight
-                FirstItemGrid.Height = 320
-                FirstItemGrid.Width = 641
-                FirstItemList.MinWidth = 630
-                FirstItemList.Width = 630
-                SecondItemList.MinWidth = 630
-                SecondItemList.Width = 630
+                MainGrid.Height = 320
+                MainGrid.Width = 641
+                ListBox1.MinWidth = 630
+                ListBox1.Width = 630
+                ListBox1Today.MinWidth = 630
+                ListBox1Today.Width = 630
                 ListBox1Week.MinWidth = 630
                 ListBox1Week.Width = 630
                 ListBox1NextWeek.MinWidth = 630
                 ListBox1NextWeek.Width = 630
 
             Case Else
-                FirstItemGrid.Height = 550
-                FirstItemGrid.Width = 464
-                FirstItemList.MinWidth = 455
-                FirstItemList.Width = 455
-                SecondItemList.MinWidth = 455
-                SecondItemList.Width = 455
+                MainGrid.Height = 550
+                MainGrid.Width = 464
+                ListBox1.MinWidth = 455
+                ListBox1.Width = 455
+                ListBox1Today.MinWidth = 455
+                ListBox1Today.Width = 455
                 ListBox1Week.MinWidth = 455
                 ListBox1Week.Width = 455
                 ListBox1NextWeek.MinWidth = 455
@@ -351,10 +351,10 @@ Partial Public Class MainPage
         Try
 
             ' Without the count check an empty list would throw on Items(0).
-            If FirstItemList.Items.Count > 0 Then
-                Dim listElement As Object = FirstItemList.Items(0)
+            If ListBox1.Items.Count > 0 Then
+                Dim listElement As Object = ListBox1.Items(0)
 
-                FirstItemList.ScrollIntoView(listElement)
+                ListBox1.ScrollIntoView(listElement)
             End If
         Catch ex As Exception
 
@@ -363,10 +363,10 @@ Partial Public Class MainPage
 
     Private Sub ScrollListToBottom(ByVal sender As System.Object, ByVal e As System.Windows.Input.GestureEventArgs)
         Try
-            If FirstItemList.Items.Count > 0 Then
-                Dim listElement As Object = FirstItemList.Items(FirstItemList.Items.Count - 1)
+            If ListBox1.Items.Count > 0 Then
+                Dim listElement As Object = ListBox1.Items(ListBox1.Items.Count - 1)
 
-                FirstItemList.ScrollIntoView(listElement)
+                ListBox1.ScrollIntoView(listElement)
             End If
         Catch ex As Exception
 
@@ -376,9 +376,9 @@ Partial Public Class MainPage
     Private Sub OnUpcomingSelectionChanged(sender As System.Object, e As System.Windows.Controls.SelectionChangedEventArgs)
         Try
 
-            If SecondItemList.SelectedIndex > -1 Then
+            If ListBox1Today.SelectedIndex > -1 Then
 
-                Dim SelectedIndex As Integer = SecondItemList.SelectedIndex
+                Dim SelectedIndex As Integer = ListBox1Today.SelectedIndex
                 ' _todayAppointments must hold the same appointments in the same order as the
                 ' list box, because the selected index is used directly.
                 Dim selectedapp As Appointment = _todayAppointments(SelectedIndex)

@@ -21,10 +21,10 @@ Partial Public Class Settings
     ''' accounts 1 to 3 appear. Any account beyond the tenth is never shown.
     ''' </summary>
     Sub generate_AccountRct()
-        ' This call sits outside every Try, so if OptionsPanel() does not return a Panel, the
+        ' This call sits outside every Try, so if AccColorPanel() does not return a Panel, the
         ' InvalidCastException leaves the method. The clear runs even when the colour option is
         ' off, so turning that option off empties the list.
-        DirectCast(OptionsPanel(), Panel).Children.Clear()
+        DirectCast(AccColorPanel(), Panel).Children.Clear()
         ' Nothing is listed unless the account colour option is on. The panel has already been
         ' cleared above in either case.
         If (MainPage.AccountsFarbe = True) Then
@@ -68,7 +68,7 @@ Partial Public Class Settings
                     ' the text.
                     stackPan.Children.Add(rect)
                     stackPan.Children.Add(textBlockName)
-                    DirectCast(OptionsPanel(), Panel).Children.Add(stackPan)
+                    DirectCast(AccColorPanel(), Panel).Children.Add(stackPan)
                 End If
             Catch : End Try
             Try
@@ -94,7 +94,7 @@ Partial Public Class Settings
                     AddHandler rect.Tap, AddressOf Me.OnSwatchTapped
                     stackPan.Children.Add(rect)
                     stackPan.Children.Add(textBlockName)
-                    DirectCast(OptionsPanel(), Panel).Children.Add(stackPan)
+                    DirectCast(AccColorPanel(), Panel).Children.Add(stackPan)
                 End If
             Catch : End Try
             Try
@@ -120,7 +120,7 @@ Partial Public Class Settings
                     AddHandler rect.Tap, AddressOf Me.OnSwatchTapped
                     stackPan.Children.Add(rect)
                     stackPan.Children.Add(textBlockName)
-                    DirectCast(OptionsPanel(), Panel).Children.Add(stackPan)
+                    DirectCast(AccColorPanel(), Panel).Children.Add(stackPan)
                 End If
             Catch : End Try
             Try
@@ -146,7 +146,7 @@ Partial Public Class Settings
                     AddHandler rect.Tap, AddressOf Me.OnSwatchTapped
                     stackPan.Children.Add(rect)
                     stackPan.Children.Add(textBlockName)
-                    DirectCast(OptionsPanel(), Panel).Children.Add(stackPan)
+                    DirectCast(AccColorPanel(), Panel).Children.Add(stackPan)
                 End If
             Catch : End Try
             Try
@@ -172,7 +172,7 @@ Partial Public Class Settings
                     AddHandler rect.Tap, AddressOf Me.OnSwatchTapped
                     stackPan.Children.Add(rect)
                     stackPan.Children.Add(textBlockName)
-                    DirectCast(OptionsPanel(), Panel).Children.Add(stackPan)
+                    DirectCast(AccColorPanel(), Panel).Children.Add(stackPan)
                 End If
             Catch : End Try
             Try
@@ -198,7 +198,7 @@ Partial Public Class Settings
                     AddHandler rect.Tap, AddressOf Me.OnSwatchTapped
                     stackPan.Children.Add(rect)
                     stackPan.Children.Add(textBlockName)
-                    DirectCast(OptionsPanel(), Panel).Children.Add(stackPan)
+                    DirectCast(AccColorPanel(), Panel).Children.Add(stackPan)
                 End If
             Catch : End Try
             Try
@@ -224,7 +224,7 @@ Partial Public Class Settings
                     AddHandler rect.Tap, AddressOf Me.OnSwatchTapped
                     stackPan.Children.Add(rect)
                     stackPan.Children.Add(textBlockName)
-                    DirectCast(OptionsPanel(), Panel).Children.Add(stackPan)
+                    DirectCast(AccColorPanel(), Panel).Children.Add(stackPan)
                 End If
             Catch : End Try
             Try
@@ -250,7 +250,7 @@ Partial Public Class Settings
                     AddHandler rect.Tap, AddressOf Me.OnSwatchTapped
                     stackPan.Children.Add(rect)
                     stackPan.Children.Add(textBlockName)
-                    DirectCast(OptionsPanel(), Panel).Children.Add(stackPan)
+                    DirectCast(AccColorPanel(), Panel).Children.Add(stackPan)
                 End If
             Catch : End Try
             Try
@@ -276,7 +276,7 @@ Partial Public Class Settings
                     AddHandler rect.Tap, AddressOf Me.OnSwatchTapped
                     stackPan.Children.Add(rect)
                     stackPan.Children.Add(textBlockName)
-                    DirectCast(OptionsPanel(), Panel).Children.Add(stackPan)
+                    DirectCast(AccColorPanel(), Panel).Children.Add(stackPan)
                 End If
             Catch : End Try
             Try
@@ -303,7 +303,7 @@ Partial Public Class Settings
                     AddHandler rect.Tap, AddressOf Me.OnSwatchTapped
                     stackPan.Children.Add(rect)
                     stackPan.Children.Add(textBlockName)
-                    DirectCast(OptionsPanel(), Panel).Children.Add(stackPan)
+                    DirectCast(AccColorPanel(), Panel).Children.Add(stackPan)
                 End If
             Catch : End Try
         End If

@@ -33,11 +33,11 @@ Partial Public Class Settings
                 MainPage.TileColor = MainPage.SelectedColor
                 Me.rctTileColor().Fill = MainPage.TileColor
             Case ResourceVault.ReadEmbeddedString(45698)
-                ' Each account row is a StackPanel in OptionsPanel whose first child must be a
+                ' Each account row is a StackPanel in AccColorPanel whose first child must be a
                 ' Rectangle, or the cast throws. Every row whose rectangle name contains the
                 ' marker is repainted, not just the first.
                 Dim sp As StackPanel
-                For Each child As Object In Me.OptionsPanel().Children
+                For Each child As Object In Me.AccColorPanel().Children
                     If TypeOf child Is StackPanel Then
                         sp = CType(child, StackPanel)
                         Dim rect = CType(sp.Children(0), Rectangle)
@@ -51,7 +51,7 @@ Partial Public Class Settings
                 Next
             Case ResourceVault.ReadEmbeddedString(45732)
                 Dim sp As StackPanel
-                For Each child As Object In Me.OptionsPanel().Children
+                For Each child As Object In Me.AccColorPanel().Children
                     If TypeOf child Is StackPanel Then
                         sp = CType(child, StackPanel)
                         Dim rect = CType(sp.Children(0), Rectangle)
@@ -64,7 +64,7 @@ Partial Public Class Settings
                 Next
             Case ResourceVault.ReadEmbeddedString(45766)
                 Dim sp As StackPanel
-                For Each child As Object In Me.OptionsPanel().Children
+                For Each child As Object In Me.AccColorPanel().Children
                     If TypeOf child Is StackPanel Then
                         sp = CType(child, StackPanel)
                         Dim rect = CType(sp.Children(0), Rectangle)
@@ -77,7 +77,7 @@ Partial Public Class Settings
                 Next
             Case ResourceVault.ReadEmbeddedString(45800)
                 Dim sp As StackPanel
-                For Each child As Object In Me.OptionsPanel().Children
+                For Each child As Object In Me.AccColorPanel().Children
                     If TypeOf child Is StackPanel Then
                         sp = CType(child, StackPanel)
                         Dim rect = CType(sp.Children(0), Rectangle)
@@ -90,7 +90,7 @@ Partial Public Class Settings
                 Next
             Case ResourceVault.ReadEmbeddedString(45834)
                 Dim sp As StackPanel
-                For Each child As Object In Me.OptionsPanel().Children
+                For Each child As Object In Me.AccColorPanel().Children
                     If TypeOf child Is StackPanel Then
                         sp = CType(child, StackPanel)
                         Dim rect = CType(sp.Children(0), Rectangle)
@@ -103,7 +103,7 @@ Partial Public Class Settings
                 Next
             Case ResourceVault.ReadEmbeddedString(45868)
                 Dim sp As StackPanel
-                For Each child As Object In Me.OptionsPanel().Children
+                For Each child As Object In Me.AccColorPanel().Children
                     If TypeOf child Is StackPanel Then
                         sp = CType(child, StackPanel)
                         Dim rect = CType(sp.Children(0), Rectangle)
@@ -116,7 +116,7 @@ Partial Public Class Settings
                 Next
             Case ResourceVault.ReadEmbeddedString(45902)
                 Dim sp As StackPanel
-                For Each child As Object In Me.OptionsPanel().Children
+                For Each child As Object In Me.AccColorPanel().Children
                     If TypeOf child Is StackPanel Then
                         sp = CType(child, StackPanel)
                         Dim rect = CType(sp.Children(0), Rectangle)
@@ -129,7 +129,7 @@ Partial Public Class Settings
                 Next
             Case ResourceVault.ReadEmbeddedString(45936)
                 Dim sp As StackPanel
-                For Each child As Object In Me.OptionsPanel().Children
+                For Each child As Object In Me.AccColorPanel().Children
                     If TypeOf child Is StackPanel Then
                         sp = CType(child, StackPanel)
                         Dim rect = CType(sp.Children(0), Rectangle)
@@ -142,7 +142,7 @@ Partial Public Class Settings
                 Next
             Case ResourceVault.ReadEmbeddedString(45970)
                 Dim sp As StackPanel
-                For Each child As Object In Me.OptionsPanel().Children
+                For Each child As Object In Me.AccColorPanel().Children
                     If TypeOf child Is StackPanel Then
                         sp = CType(child, StackPanel)
                         Dim rect = CType(sp.Children(0), Rectangle)
@@ -155,7 +155,7 @@ Partial Public Class Settings
                 Next
             Case ResourceVault.ReadEmbeddedString(46004)
                 Dim sp As StackPanel
-                For Each child As Object In Me.OptionsPanel().Children
+                For Each child As Object In Me.AccColorPanel().Children
                     If TypeOf child Is StackPanel Then
                         sp = CType(child, StackPanel)
                         Dim rect = CType(sp.Children(0), Rectangle)
@@ -251,12 +251,12 @@ Partial Public Class Settings
         ' change.
         Dim appbarbuttonsave As ApplicationBarIconButton = CType(Me.ApplicationBar.Buttons(0), ApplicationBarIconButton)
         appbarbuttonsave.IsEnabled = False
-        Me.NameBox().Text = String.Empty
+        Me.txtTitle().Text = String.Empty
     End Sub
 
     Private Sub OnSaveWordClick(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
         ' Leading and trailing spaces never reach CurrentWord.
-        Me.CurrentWord = Me.NameBox().Text.Trim()
+        Me.CurrentWord = Me.txtTitle().Text.Trim()
         ' Set before navigating so the returning page knows the pending result is a word and not a
         ' colour.
         _colorTarget = ResourceVault.ReadEmbeddedString(46414)

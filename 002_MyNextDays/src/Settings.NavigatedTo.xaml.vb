@@ -56,7 +56,7 @@ Partial Public Class Settings
             Case 4
                 SetStartDayGraphRadio.IsChecked = True
             Case 5
-                DailyRadio().IsChecked = True
+                radStartAgenda().IsChecked = True
             Case 6
                 SetStartThisWeekRadio.IsChecked = True
         End Select

@@ -48,7 +48,7 @@ Partial Public Class Settings
             MainPage.StartWithWeekView = 3
         ElseIf SetStartDayGraphRadio.IsChecked Then
             MainPage.StartWithWeekView = 4
-        ElseIf DailyRadio().IsChecked Then
+        ElseIf radStartAgenda().IsChecked Then
             MainPage.StartWithWeekView = 5
         ElseIf SetStartThisWeekRadio.IsChecked Then
             MainPage.StartWithWeekView = 6
@@ -188,7 +188,7 @@ Partial Public Class Settings
             MainPage.StartWithWeekView = 3
         ElseIf SetStartDayGraphRadio.IsChecked Then
             MainPage.StartWithWeekView = 4
-        ElseIf DailyRadio().IsChecked Then
+        ElseIf radStartAgenda().IsChecked Then
             MainPage.StartWithWeekView = 5
         ElseIf SetStartThisWeekRadio.IsChecked Then
             MainPage.StartWithWeekView = 6
